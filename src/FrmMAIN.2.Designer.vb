@@ -1,0 +1,53 @@
+Partial Class FrmMAIN
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents 显示二级子分部以上ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 只显示定额ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem19 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 主窗体显示列设置ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem22 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 定额库维护ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 机械库维护ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 土石方状态转换系数表ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 人民币大小写转换系数ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 帮助文件ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 软件注册ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 关于本软件ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton3 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton6 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton7 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton10 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton12 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents BG_XT As FlexCell.Grid
+    Friend WithEvents ToolStripStatusLabel4 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripStatusLabel5 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripStatusLabel3 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripProgressBar1 As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents BG_SJCL As FlexCell.Grid
+    Friend WithEvents TabControl3 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage15 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage16 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents ToolStripButton22 As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents 套单个定额ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 人工价格ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Grid2 As FlexCell.Grid
+    Friend WithEvents BG_YYDJ As FlexCell.Grid
+    Friend WithEvents ToolStripMenuItem27 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 引用单价ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 选择基数ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BG_XZJS As FlexCell.Grid
+    Friend WithEvents ToolStripTextBox1 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents 从已经存在的工程中导入定额ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents ContextMenuStrip6 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents 插入行ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,66 @@
+Partial Class KZJ
+    Inherits System.Windows.Forms.Form
+
+
+    Friend WithEvents TabPage12 As System.Windows.Forms.TabPage
+    Friend WithEvents SplitContainer13 As System.Windows.Forms.SplitContainer
+    Friend WithEvents TextBox9 As System.Windows.Forms.TextBox
+    Friend WithEvents TabStrip3 As Messir.Windows.Forms.TabStrip
+    Friend WithEvents ToolStripButton5 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton6 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SplitContainer14 As System.Windows.Forms.SplitContainer
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents SplitContainer15 As System.Windows.Forms.SplitContainer
+    Friend WithEvents TabStrip2 As Messir.Windows.Forms.TabStrip
+    Friend WithEvents ToolStripButton4 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton7 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents NumericUpDown1 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents NumericUpDown2 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents SplitContainer16 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainer17 As System.Windows.Forms.SplitContainer
+    Friend WithEvents TabPage13 As System.Windows.Forms.TabPage
+    Friend WithEvents SplitContainer18 As System.Windows.Forms.SplitContainer
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents TreeView3 As System.Windows.Forms.TreeView
+    Friend WithEvents DomainUpDown1 As System.Windows.Forms.DomainUpDown
+    Friend WithEvents ToolStripMenuItem18 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem22 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem25 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem19001 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem27 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplitContainer1 As UserCtrl.SplitContainerEx
+    Friend WithEvents SplitContainer2 As UserCtrl.SplitContainerEx
+    Friend WithEvents ToolStripMenuItem30 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplitContainer20 As System.Windows.Forms.SplitContainer
+    Friend WithEvents GroupBox9 As System.Windows.Forms.GroupBox
+    Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents RichTextBox5 As System.Windows.Forms.RichTextBox
+    Friend WithEvents RichTextBox6 As System.Windows.Forms.RichTextBox
+    Friend WithEvents ToolStripMenuItem31 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem32 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TabPage14 As System.Windows.Forms.TabPage
+    Friend WithEvents SplitContainer21 As System.Windows.Forms.SplitContainer
+    Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox11 As System.Windows.Forms.GroupBox
+    Friend WithEvents Grid9 As FlexCell.Grid
+    Friend WithEvents Grid10 As FlexCell.Grid
+    Friend WithEvents SplitContainer22 As System.Windows.Forms.SplitContainer
+    Friend WithEvents TabStrip4 As Messir.Windows.Forms.TabStrip
+    Friend WithEvents ToolStripButton8 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SplitContainer23 As System.Windows.Forms.SplitContainer
+    Friend WithEvents TabStrip5 As Messir.Windows.Forms.TabStrip
+    Friend WithEvents ToolStripButton9 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton10 As System.Windows.Forms.ToolStripButton
+End Class

@@ -1,0 +1,4 @@
+Partial Class KZJ
+    Inherits System.Windows.Forms.Form
+
+End Class
