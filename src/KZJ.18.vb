@@ -98,9 +98,6 @@ Partial Public Class KZJ
         YNsrdeh = True
     End Sub
 
-    Private Sub Grid_KeyDown(ByVal Sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Grid1.KeyDown, Grid3.KeyDown, Grid0.KeyDown
-    End Sub
-
     Private Sub ToolStripButton12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton12.Click
         FPGWS.ShowDialog()
     End Sub

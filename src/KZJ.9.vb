@@ -1,10 +1,6 @@
 Partial Public Class KZJ
     Inherits System.Windows.Forms.Form
 
-    Public TJ_CLHJ As Double '建安费材料费
-    Public TJ_JXHJ As Double '建安费机械费
-    Public TJ_ZJGCF As Double '直接工程费
-    Public TJ_JRZJGCF As Double '计入直接工程费金额
 
     Public Sub deggjs()
         ' Errors do not stop this routine: each failing statement is skipped, so a row whose

@@ -27,4 +27,53 @@ Module Module_qzzip
         DecryptStr = C
     End Function
 
+    Public zip_ht As String
+    Public Delegate Sub BeginStep_t(ByVal Msg As String, ByVal Count As Integer)
+    Public Delegate Sub Step_t(ByVal Msg As String, ByVal Position As Integer)
+    Public Delegate Sub EndStep_t()
+    Public Structure StepFunc_t
+        Dim BeginStep As BeginStep_t
+        Dim Step_ As Step_t
+        Dim EndStep As EndStep_t
+    End Structure
+
+    ''' <summary>
+    ''' Passed by reference to native code, so field order and types must match the layout the
+    ''' library expects.
+    ''' </summary>
+    Public Structure ZipOption_t
+        Dim FileType As String '文件类型
+        Dim pwd As String '密码
+        Dim Version As String '版本说明
+        Dim Memos As String '备注
+        Dim Reserved As String '预留内容
+        Dim src As String '源文件列表,分号分隔
+        Dim dst As String '打包成文件名
+        Dim IncludeSubDir As Boolean '是否包括子目录
+
+    End Structure
+
+    ''' <summary>
+    ''' Declare marshals these strings as ANSI by default.
+    ''' </summary>
+    Public Declare Function ZipFile Lib "dsZip.dll" (ByRef ZipOption As ZipOption_t, ByRef StepFunc As StepFunc_t) As Boolean
+    Public Declare Function UnzipFile Lib "dsZip.dll" (ByRef UnZipOption As ZipOption_t, ByRef StepFunc As StepFunc_t) As Boolean
+    ''' <summary>
+    ''' Delegates handed to native code must stay referenced for the whole call; a module field
+    ''' keeps them from garbage collection.
+    ''' </summary>
+    Public BB As StepFunc_t
+    Sub BeginStep(ByVal Msg As String, ByVal Count As Integer)
+        zip_ht = Msg
+    End Sub
+
+    Sub Step_(ByVal Msg As String, ByVal Position As Integer)
+        ' Message "x" at position 3 gives "x-3"; Count is never stored.
+        zip_ht = Msg + "-" & Position
+    End Sub
+
+    Sub EndStep()
+        zip_ht = "完成"
+    End Sub
+
 End Module
