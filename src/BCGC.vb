@@ -53,7 +53,7 @@ Public Class BCGC
         ff = Strmul & mm & ".qzp"
         My.Computer.FileSystem.CopyFile(Stpath, ff, True)
         ' TT is a Long, so the elapsed time shown at the end is in whole seconds.
-        TT = Timer
+        TT = DateAndTime.Timer
 
         Jllevel()
         Jllevel9()
@@ -775,7 +775,7 @@ Public Class BCGC
             UpdateRecentFiles(findex)
         End If
 
-        TT = Timer - TT
+        TT = DateAndTime.Timer - TT
         FrmMAIN.ToolStripStatusLabel5.Text = "保存数据完成,耗时：" & TT & "秒"
 
         FrmMAIN.Text = "garvidor-" & Stpath & "-最新保存于   " & TimeOfDay & "  " & WLBZCDWMM

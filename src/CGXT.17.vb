@@ -15,7 +15,7 @@ Partial Public Class CGXT
                 ' A fresh row is inserted at each target before writing, so template rows below
                 ' the header are pushed down past the data. Source column 2 is skipped; columns 3
                 ' to 8 map to 2 to 7.
-                Grid1.InsertRow(i + 3)
+                Grid1.InsertRow(i + 3, 1)
                 Grid1.Cell(i + 3, 1).Text = .Cell(i, 1).Text
                 Grid1.Cell(i + 3, 2).Text = .Cell(i, 3).Text
                 Grid1.Cell(i + 3, 3).Text = .Cell(i, 4).Text
@@ -148,7 +148,7 @@ Partial Public Class CGXT
                 Next
                 ' Each pass inserts a row just above the current last row, so that row stays at
                 ' the bottom as the grid grows. Two rows are trimmed afterwards.
-                Grid1.InsertRow(Grid1.Rows - 1)
+                Grid1.InsertRow(Grid1.Rows - 1, 1)
             Next
             Grid1.Rows = Grid1.Rows - 2
             Grid1.AutoRedraw = True

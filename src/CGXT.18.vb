@@ -318,7 +318,7 @@ Partial Public Class CGXT
         End If
     End Sub
 
-    Private Sub Grid1_KeyDown(ByVal Sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Grid1.KeyDown, Grid2.KeyDown, Grid3.KeyDown, Grid4.KeyDown
+    Private Sub Grid1_KeyDown(ByVal Sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Grid1.KeyDown, Grid2.KeyDown, Grid3.KeyDown, Grid4.KeyDown, Grid5.KeyDown
         If e.Control And e.KeyCode = Keys.C Then
             e.Handled = True
         End If

@@ -203,7 +203,7 @@ Partial Public Class CGXT
         Grid5.Refresh()
 
     End Sub
-    Private Sub Grid2_OwnerDrawCell(ByVal Sender As Object, ByVal e As FlexCell.Grid.OwnerDrawCellEventArgs) Handles Grid2.OwnerDrawCell
+    Private Sub Grid2_OwnerDrawCell(ByVal Sender As Object, ByVal e As FlexCell.Grid.OwnerDrawCellEventArgs) Handles Grid2.OwnerDrawCell, Grid5.OwnerDrawCell
         On Error Resume Next
         Dim X As Rectangle
         Dim Pen As Pen
@@ -215,7 +215,7 @@ Partial Public Class CGXT
 
         ' Only the tree column m_Col is custom drawn, and never the header row.
         If (e.Row = 0) Or (e.Col <> m_Col) Then Exit Sub
-        objNode = m_Tree.FindNode(e.Row + 1)
+        objNode = IIf(Sender Is Grid5, m_BZTree, m_Tree).FindNode(e.Row + 1)
         If objNode Is Nothing Then Exit Sub
 
         ' Each tree level indents 10 px. For example, Level 3 gives Ident 2, so the text starts at
@@ -248,24 +248,24 @@ Partial Public Class CGXT
             ElseIf i = Ident - 1 Then
                 ' The upper half of the connector is always drawn. The lower half is drawn only
                 ' when this node has a next sibling, which forms an elbow for the last child.
-                e.Graphics.DrawLine(Pen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2)
+                e.Graphics.DrawLine(Pen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2)
 
                 If Not (objNode.NextNode Is Nothing) Then
-                    e.Graphics.DrawLine(Pen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(Pen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                 End If
 
             ElseIf i = Ident Then
                 ' The line below this node's own box is drawn only when VisibleNodesCount exceeds
                 ' 1.
                 If objNode.VisibleNodesCount > 1 Then
-                    e.Graphics.DrawLine(Pen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(Pen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                 End If
             End If
 
             If Ident > 0 Then
                 ' The horizontal tick runs from Left - 4 + 10 * Ident to Left + 6 + 10 * Ident at
                 ' mid-height.
-                e.Graphics.DrawLine(Pen, e.Bounds.Left - 4 + 10 * Ident, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * Ident, e.Bounds.Top + e.Bounds.Height / 2)
+                e.Graphics.DrawLine(Pen, e.Bounds.Left - 4 + 10 * Ident, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * Ident, e.Bounds.Top + e.Bounds.Height \ 2)
             End If
         Next i
 
@@ -288,7 +288,7 @@ Partial Public Class CGXT
                 e.Graphics.DrawLine(Pens.Black, X.Left + 4, X.Top + 2, X.Left + 4, X.Bottom - 2)
             End If
         End If
-        With Grid2.Cell(e.Row, e.Col)
+        With CType(Sender, FlexCell.Grid).Cell(e.Row, e.Col)
             ' The text starts 12 px past the indent, just right of the box, which ends at Left +
             ' 10 * Ident + 10.
             e.Graphics.DrawString(objNode.Text, .Font, Brushes.Navy, e.Bounds.Left + 10 * Ident + 12, e.Bounds.Top + (e.Bounds.Height - e.Graphics.MeasureString(objNode.Text, .Font).Height) / 2 + 1)

@@ -561,4 +561,67 @@ Partial Public Class CGXT
         End If
     End Sub
 
+    ''' <summary>
+    ''' The tender report tree (m_BZTree), as Grid2_Click does for m_Tree: the expand box opens or
+    ''' closes a branch; a report node lists the templates of its folder FLEXGRID\浙江清单\parent\node.
+    ''' </summary>
+    Private Sub Grid5_Click(ByVal Sender As Object, ByVal e As System.EventArgs) Handles Grid5.Click
+        On Error Resume Next
+        Dim pt As System.Drawing.Point = Grid5.PointToClient(Cursor.Position)
+        Dim c As FlexCell.Cell = Grid5.HitTest(pt.X, pt.Y)
+        Dim nd As Node, k As Integer
+        If Not c Is Nothing AndAlso c.Row > 0 And c.Col = m_Col Then
+            nd = m_BZTree.FindNode(c.Row + 1)
+            If Not nd Is Nothing AndAlso New System.Drawing.Rectangle(c.Bounds.Left + 2 + (nd.Level - 1) * 10, c.Bounds.Top + (c.Bounds.Height - 9) / 2, 8, 8).Contains(pt) Then
+                If nd.Expanded Then nd.Collapse() Else nd.Expand()
+                Grid5.AutoRedraw = False
+                For k = 1 To nd.ChildrenCount
+                    Grid5.Row(c.Row + k).Visible = nd.Expanded And nd.FindNode(k + 1).Visible
+                Next k
+                Grid5.AutoRedraw = True
+                Grid5.Refresh()
+            End If
+        End If
+        nd = m_BZTree.FindNode(Grid5.ActiveCell.Row + 1)
+        jdmc_str = nd.Text
+        If nd.Level < 3 Then Exit Sub
+        Label5.Text = "浙江清单\" & nd.Parent.Text & "\" & nd.Text
+        hqqdb()
+        ComboBox1.Enabled = True
+        ComboBox3.Enabled = False
+        ToolStripButton25.Enabled = True
+        ' 分项报价 (18 under the tender, 16 under the bid) is built for the division chosen in ComboBox2.
+        NumericUpDown2.Enabled = (nd.Parent.Text = ZT_TenderMan And nd.Text.Substring(0, 2) = "18") Or (nd.Parent.Text = ZT_BidMan And nd.Text.Substring(0, 2) = "16")
+        ComboBox2.Enabled = NumericUpDown2.Enabled
+        If ComboBox2.Enabled Then NumericUpDown2_ValueChanged(Nothing, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' A new choice in ComboBox3 reads the report's candidate items again, as the report's own branch does.
+    ''' </summary>
+    Private Sub ComboBox3_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox3.SelectedValueChanged
+        Select Case ComboBox3.Text
+            Case "全部材料" : sjhx("工料机数据")
+            Case "主要材料" : sjhx("主材")
+            Case "仅输出用到项", "全部输出" : sjhx("混凝土数据")
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Another branch: the summary data (qddjfxb, run while hc is 0) is read again for it.
+    ''' </summary>
+    Private Sub ComboBox4_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox4.TextChanged
+        hc = 0
+    End Sub
+
+    Private Sub NumericUpDown4_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumericUpDown4.ValueChanged
+        Grid1.PageSetup.FirstPageNumber = NumericUpDown4.Value
+    End Sub
+
+    Private Sub ToolStripButton25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton25.Click
+        ' CGMB edits the template MBLJ that the report was built from.
+        Dim mb As New CGMB
+        mb.ShowDialog()
+    End Sub
+
 End Class

@@ -517,7 +517,7 @@ Partial Public Class CGXT
         End If
         ' Selection mode 0 is used only when both ZCMS and RetCod are 0. Any other value of either
         ' gives mode 3.
-        If ZCMS = 0 And RetCod = 0 Then
+        If ZCMS = 0 And Mog.RetCod = 0 Then
             Grid1.SelectionMode = 0
         Else
             Grid1.SelectionMode = 3

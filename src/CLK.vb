@@ -100,7 +100,7 @@ Public Class CLK
                 If e.Col = 8 Then
                     ' A unit price typed as a formula starting with "=" is replaced by its
                     ' evaluated result before the split below uses it.
-                    If Left(.Cell(e.Row, 8).Text, 1) = "=" Then
+                    If Microsoft.VisualBasic.Left(.Cell(e.Row, 8).Text, 1) = "=" Then
                         .Cell(e.Row, 8).Text = SimpleRPN.ComputeRPN(.Cell(e.Row, 8).Text)
                     End If
                 End If

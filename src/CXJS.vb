@@ -9,7 +9,7 @@ Partial Public Class CXJS
     Dim jbms As Double
     Dim objNode As Node
     Dim zz As Short
-    Dim TT = Timer
+    Dim TT = DateAndTime.Timer
     Dim sfzd As Boolean
     Dim Rtn As Long
     Dim HardwareID(32) As Byte
@@ -32,7 +32,7 @@ Partial Public Class CXJS
         FrmMAIN.ToolStripProgressBar1.Visible = True
         FrmMAIN.ToolStripProgressBar1.Maximum = 100
 
-        TT = Timer
+        TT = DateAndTime.Timer
         If GetPValuebyCode("GCSJ") = 0 Then MsgBox("工程税金费率为0，请检查！")
         ' A zero tax rate only warns, while a zero stage factor or class-one machine cost stops
         ' the run.
@@ -174,7 +174,7 @@ Partial Public Class CXJS
         cxjsing = True '正在计算
 
         YNCX = False
-        TT = Timer
+        TT = DateAndTime.Timer
         Sckh()  '设置编码
         Jsgclhgx() '手动查询定额
         gxxbjggcl()
@@ -197,7 +197,7 @@ Partial Public Class CXJS
         End With
         jjj()
         ' Elapsed seconds are rounded to 2 decimals for display.
-        TT = Math.Round(Timer - TT, 2)
+        TT = Math.Round(DateAndTime.Timer - TT, 2)
         YNCX = True
         cxjsing = False
         MsgBox(TT)

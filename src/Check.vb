@@ -604,19 +604,19 @@ Public Class Check
                 End If
             ElseIf i = j Then
                 If e.Row > 1 Then
-                    e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2)
                 End If
                 If node.NextNode IsNot Nothing Then
-                    e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                 End If
             ElseIf i = j + 1 Then
                 If node.VisibleNodesCount > 1 Then
-                    e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                 End If
             End If
 
             'draw the horizontal line to the "+"/"-" box
-            e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 16 + 10 * j, e.Bounds.Top + e.Bounds.Height / 2)
+            e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 16 + 10 * j, e.Bounds.Top + e.Bounds.Height \ 2)
         Next
         linePen.Dispose()
 

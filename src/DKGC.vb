@@ -33,6 +33,9 @@ Public Class DKGC
     ''' Needs the dongle and an existing file. It stamps a project ID, upgrades an old file on disk
     ''' and refuses a file newer than the program, all before any form is filled.
     ''' </summary>
+    Sub h()
+        MSBEL()
+    End Sub
     Sub MSBEL()
         ' Checked before the file is touched, so without the dongle nothing is read or written.
         If Dog.f1() <> 1 Then MsgBox("当前没有检测到加密狗，请插入加密狗，") : Exit Sub
@@ -47,6 +50,7 @@ Public Class DKGC
             ' Reads the password and the version attributes and sets nd. It must run before jcbb
             ' and newdk.
             wjset()
+            If mmzqyf = False Then Exit Sub
             ' A file without 项目ID, or with an empty one, gets a new upper-case GUID and is saved
             ' at once. The ID is therefore on disk before any upgrade runs.
             If xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("项目ID") Is Nothing Then
@@ -293,7 +297,7 @@ Public Class DKGC
         Dim T As Short = 19, Q1 As Object
         ' Timer counts seconds since midnight. The difference taken at the end is the load time,
         ' rounded to two decimals.
-        Q1 = Timer
+        Q1 = DateAndTime.Timer
         hc = 0
         ' Both flags stay False until every table is loaded, and they are set True together at the
         ' end.
@@ -368,7 +372,7 @@ Public Class DKGC
         CDZL()
         lockcell()
         FrmMAIN.ToolStripProgressBar1.Value = Int((19 / T) * 100)
-        Q1 = Math.Round(Timer - Q1, 2)
+        Q1 = Math.Round(DateAndTime.Timer - Q1, 2)
         FrmMAIN.ToolStripStatusLabel5.Text = "工程已经打开,耗时：" & Q1 & "秒"
         FrmMAIN.ToolStripProgressBar1.Visible = False
         FrmMAIN.Text = "garvidor [" & Stpath & "]  " & WLBZCDWMM

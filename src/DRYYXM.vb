@@ -53,12 +53,12 @@ Public Class DRYYXM
                 ElseIf k = cokl - 1 Then
 
                     '						'draw line at cell top 3/4 height
-                    e.Graphics.DrawLine(vLine, e.Bounds.Left + 6 + 10 * k, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * k, e.Bounds.Top + (e.Bounds.Height / 2))
+                    e.Graphics.DrawLine(vLine, e.Bounds.Left + 6 + 10 * k, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * k, e.Bounds.Top + (e.Bounds.Height \ 2))
 
                     ' The lower half is drawn only when a later sibling follows, so the last child
                     ' ends in an elbow.
                     If Not oNode.NextNode Is Nothing Then
-                        e.Graphics.DrawLine(vLine, e.Bounds.Left + 6 + 10 * k, e.Bounds.Top + (e.Bounds.Height / 2), e.Bounds.Left + 6 + 10 * k, e.Bounds.Bottom + 1)
+                        e.Graphics.DrawLine(vLine, e.Bounds.Left + 6 + 10 * k, e.Bounds.Top + (e.Bounds.Height \ 2), e.Bounds.Left + 6 + 10 * k, e.Bounds.Bottom + 1)
                     End If
 
                 Else
@@ -68,7 +68,7 @@ Public Class DRYYXM
                         ' More than one visible node means expanded children lie below, so the
                         ' line drops from the box.
                         If oNode.VisibleNodesCount > 1 Then
-                            e.Graphics.DrawLine(vLine, e.Bounds.Left + 6 + 10 * k, e.Bounds.Top + (e.Bounds.Height / 2), e.Bounds.Left + 6 + 10 * k, e.Bounds.Bottom + 1)
+                            e.Graphics.DrawLine(vLine, e.Bounds.Left + 6 + 10 * k, e.Bounds.Top + (e.Bounds.Height \ 2), e.Bounds.Left + 6 + 10 * k, e.Bounds.Bottom + 1)
                         End If
 
                     End If
@@ -77,7 +77,7 @@ Public Class DRYYXM
 
 
                 If cokl > 0 Then
-                    e.Graphics.DrawLine(vLine, e.Bounds.Left - 4 + 10 * cokl, e.Bounds.Top + (e.Bounds.Height / 2), e.Bounds.Left + 6 + 10 * cokl, e.Bounds.Top + (e.Bounds.Height / 2))
+                    e.Graphics.DrawLine(vLine, e.Bounds.Left - 4 + 10 * cokl, e.Bounds.Top + (e.Bounds.Height \ 2), e.Bounds.Left + 6 + 10 * cokl, e.Bounds.Top + (e.Bounds.Height \ 2))
                 End If
             Next
 

@@ -4,6 +4,8 @@ Imports System.Management
 ''' executable.
 ''' </summary>
 Public Class Dog
+    ' The entry points of qzhd.dll (f1 … f26, SearchDog …) come from its stand-in, stubs/Dongle/qzhd.vb.
+    Inherits qzhd
 
     Public MogBytes As Integer = 0
     Public MogDZ As Integer = 1
@@ -18,16 +20,6 @@ Public Class Dog
     Public gsju(199) As Byte
     Public RetCod As Integer = 0
     Public dogCode As String
-
-    Declare Function f1 Lib "qzhd.dll" () As Byte
-    Declare Function f16 Lib "qzhd.dll" () As Byte
-    Declare Function f13 Lib "qzhd.dll" (ByVal s1() As Byte, ByVal i1 As Integer) As Byte
-    Declare Function f5 Lib "qzhd.dll" (ByVal i1 As Integer, ByVal i2 As Integer) As Byte
-    Declare Function f26 Lib "qzhd.dll" (ByVal i1 As Integer, ByRef AResult As String) As Byte
-    Declare Function f20 Lib "qzhd.dll" (ByVal s1() As Byte) As Byte
-    Declare Function f7 Lib "qzhd.dll" (ByVal i1 As Integer) As String
-    Declare Function f23 Lib "qzhd.dll" () As Boolean
-
 
     ''' <summary>
     ''' Each byte of the string in the system default code page is followed by a zero byte, and one

@@ -9,6 +9,7 @@ Public Class FLK
         InitializeComponent()
 
         ' 在 InitializeComponent() 调用之后添加任何初始化。
+        Me.TreeView1.Nodes.Add(New TreeNode("载入措施费", New TreeNode() {New TreeNode("载入-措施费低值"), New TreeNode("载入-措施费中值"), New TreeNode("载入-措施费高值")}))
         Me.TreeView1.ExpandAll()
 
     End Sub

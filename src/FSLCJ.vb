@@ -134,17 +134,17 @@ Public Class FSLCJ
                     End If
                 ElseIf i = level Then
                     If e.Row > 1 Then
-                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2)
+                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2)
                     End If
                     If Not nd.NextNode Is Nothing Then
-                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                     End If
                 ElseIf i = level + 1 Then
                     If nd.VisibleNodesCount > 1 Then
-                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                     End If
                 End If
-                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 16 + 10 * level, e.Bounds.Top + e.Bounds.Height / 2)
+                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 16 + 10 * level, e.Bounds.Top + e.Bounds.Height \ 2)
             Next
             linePen.Dispose()
             Dim rect As Rectangle

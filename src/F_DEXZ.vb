@@ -333,7 +333,7 @@ Public Class F_DEXZ
             ' The decoded string alternates code and consumption, so it is read in pairs;
             ' "a,0.5,b,2" has length 4 and gives rows x = 0 and 1.
             For x = 0 To SSS1.Length / 2 - 1
-                .AddItem()
+                .AddItem("")
                 .Cell(x + 1, 1).Text = SSS1(x * 2)
                 If ComboBox1.Text = "浙江市政" Or ComboBox1.Text = "浙江建筑" Then
                     ' These two libraries store consumption as a fraction and show it ×100 with
@@ -400,7 +400,7 @@ Public Class F_DEXZ
                 .Cell(.Rows - 1, 3).WrapText = True
                 .Row(.Rows - 1).AutoFit()
                 .Cell(.Rows - 1, 4).Text = 1
-                .AddItem()
+                .AddItem("")
 
             End With
 

@@ -12,13 +12,14 @@ Partial Public Class F_TQDE
     ''' Writes the form back into the active row of FJCDJ.GridM as comma-joined fields, then closes
     ''' the form. Field order in each column must match what chakan reads back by position.
     ''' </summary>
-    Sub baocunjcdj()
+    Sub baocunjcdj(Optional ByVal mg As FlexCell.Grid = Nothing)
         ' Any failing statement is skipped, so a bad cell leaves that target cell as it was and
         ' the rest of the row is still written.
         On Error Resume Next
         YNsrdeh = False
+        If mg Is Nothing Then mg = FJCDJ.GridM
         '判断用户是否填完定额，如果没有填完就保存弹出此窗口
-        With FJCDJ.GridM
+        With mg
             TQDErow = .ActiveCell.Row
             .AutoRedraw = False
             YNCX = False
@@ -118,6 +119,12 @@ Partial Public Class F_TQDE
         YNsrdeh = True
         Me.Close()
         Me.Dispose()
+    End Sub
+    ''' <summary>
+    ''' Writes the applied quota into the active row of FXMQD.GridM, as baocunjcdj does for FJCDJ.
+    ''' </summary>
+    Sub baocun()
+        baocunjcdj(FXMQD.GridM)
     End Sub
     ''' <summary>
     ''' Fills the form from ROWCELL using the same column numbers and field order that baocunjcdj

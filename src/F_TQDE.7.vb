@@ -184,6 +184,14 @@ Partial Public Class F_TQDE
         End If
     End Sub
 
+    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
+        If FrmMAIN.TabControl3.SelectedIndex = 4 Then baocunjcdj() Else baocun()
+    End Sub
+
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
+        jsdj()
+    End Sub
+
     Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
         Grid1.AddItem("", True)
         Grid1.Cell(Grid1.Rows - 1, 7).Text = "1" : Grid1.Cell(Grid1.Rows - 1, 17).Text = "1"

@@ -74,7 +74,7 @@ Public Class F_YYJCDJ
                         If DEMC(FJCDJ.GridM.Cell(i, 23).Text) Then
 
                         Else
-                            .AddItem()
+                            .AddItem("")
                             .Cell(k, 1).Text = FJCDJ.GridM.Cell(i, 6).Text
                             .Cell(k, 2).Text = FJCDJ.GridM.Cell(i, 10).Text
                             .Cell(k, 3).Text = FJCDJ.GridM.Cell(i, 15).Text
@@ -124,7 +124,7 @@ Public Class F_YYJCDJ
                     For i = 1 To FHNTK.BG_HNT.Rows - 1
                         ' Only mixes with column 12 filled are offered.
                         If FHNTK.BG_HNT.Cell(i, 12).Text <> "" Then
-                            .AddItem()
+                            .AddItem("")
                             .Cell(k, 1).Text = FHNTK.BG_HNT.Cell(i, 3).Text & "-" & FHNTK.BG_HNT.Cell(i, 4).Text & "-" & FHNTK.BG_HNT.Cell(i, 5).Text
                             .Cell(k, 2).Text = FHNTK.BG_HNT.Cell(i, 8).Text
                             .Cell(k, 3).Text = FHNTK.BG_HNT.Cell(i, 11).Text

@@ -327,7 +327,7 @@ Partial Public Class FrmMAIN
         CNNBC.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & BCDEStpath & ";Jet OLEDB:Database Password=" & mGetString_mSst())
         CNNQD.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & qdkpath & ";Jet OLEDB:Database Password=YOUR_DB_PASSWORD")
         '接收外部参数
-        Dim tsss As String = Command()
+        Dim tsss As String = Interaction.Command()
         If tsss <> "" Then
             tsss = Replace(tsss, Chr(34), "")
             Stpath = tsss

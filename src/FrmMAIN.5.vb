@@ -424,7 +424,7 @@ Partial Public Class FrmMAIN
 
     End Sub
 
-    Private Sub ToolStripMenuItem87_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem87_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem87.Click
         '''浮锚设置
         F_FGSZ.ShowDialog()
 
@@ -458,17 +458,17 @@ Partial Public Class FrmMAIN
         MsgBox("建筑/机电/金结工程各项费用统计人工费=" & FYTJ_RGF & vbLf & "材料费=" & FYTJ_CLF & vbLf & "机械费=" & FYTJ_JXF & vbLf & "措施费=" & FYTJ_CSF & vbLf & "间接费=" & FYTJ_JJF & vbLf & "利润=" & FYTJ_LRF & vbLf & "人工补差=" & FYTJ_RGBC & vbLf & "材料补差=" & FYTJ_CLBC & vbLf & "税金=" & FYTJ_SJF)
     End Sub
 
-    Private Sub ToolStripMenuItem80_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem80_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem80.Click
         ' DATA_OUT gets lx = 1 here and lx = 2 in the other handler that opens it.
         DATA_OUT.lx = 1
         DATA_OUT.ShowDialog()
     End Sub
 
-    Private Sub ToolStripMenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 导出电子投标文件ToolStripMenuItem.Click
         DZBS_OUT_PM.DZBS_zbwj()
     End Sub
 
-    Private Sub ToolStripMenuItem21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 导出电子招标ToolStripMenuItem.Click
         ''导出招标项目
         Dim jmdb As String
         jmdb = Application.StartupPath & "\电子招标\招标文件\a.mdb"
@@ -501,12 +501,12 @@ Partial Public Class FrmMAIN
 
     End Sub
 
-    Private Sub ToolStripMenuItem81_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem81_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem81.Click
         DATA_OUT.lx = 2
         DATA_OUT.ShowDialog()
     End Sub
 
-    Private Sub ToolStripMenuItem39_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem39_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 打开电子招标ToolStripMenuItem.Click
         Dim ofg As New OpenFileDialog()
         ofg.Title = "选择打开的工程"
         ofg.Filter = "garvidor(*.电子招标)|*.电子招标|all files(*.*)|*.*"
@@ -528,11 +528,11 @@ Partial Public Class FrmMAIN
 
     End Sub
 
-    Private Sub ToolStripMenuItem43_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem43_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 导出擎洲水利清单ToolStripMenuItem.Click
         DCHYQD.ShowDialog()
     End Sub
 
-    Private Sub ToolStripMenuItem44_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem44_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 导入擎洲水利清单ToolStripMenuItem.Click
         '导入清单
         Dim xmldoc As New XmlDocument
         xmldoc.XmlResolver = Nothing

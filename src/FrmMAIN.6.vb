@@ -427,18 +427,18 @@ Partial Public Class FrmMAIN
                 ElseIf nIndent = nLevel - 1 Then
                     ' At the node's own level the line runs to mid-row, then on to the bottom only
                     ' if a sibling follows.
-                    e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Top + e.Bounds.Height \ 2)
                     If Not (curNode.NextNode Is Nothing) Then
-                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Bottom + 1)
+                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Bottom + 1)
                     End If
                 ElseIf nIndent = nLevel Then
                     ' A line drops from mid-row when the node's children are visible below it.
                     If curNode.VisibleNodesCount > 1 Then
-                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Bottom + 1)
+                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * nIndent, e.Bounds.Bottom + 1)
                     End If
                 End If
                 If nLevel > 0 Then '横
-                    e.Graphics.DrawLine(linePen, e.Bounds.Left - 4 + 10 * nLevel, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * nLevel, e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(linePen, e.Bounds.Left - 4 + 10 * nLevel, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * nLevel, e.Bounds.Top + e.Bounds.Height \ 2)
                 End If
             Next nIndent
             linePen.Dispose()

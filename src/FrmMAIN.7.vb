@@ -34,19 +34,19 @@ Partial Public Class FrmMAIN
                     If p.NextNode Is Nothing Then bHasNext = False
                     If bHasNext Then e.Graphics.DrawLine(myPen, e.Bounds.Left + 6 + 10 * x, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * x, e.Bounds.Bottom + 1)
                 ElseIf x = iL - 1 Then
-                    e.Graphics.DrawLine(myPen, e.Bounds.Left + 6 + 10 * x, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * x, e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(myPen, e.Bounds.Left + 6 + 10 * x, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * x, e.Bounds.Top + e.Bounds.Height \ 2)
                     If Not nNode.NextNode Is Nothing Then
-                        e.Graphics.DrawLine(myPen, e.Bounds.Left + 6 + 10 * x, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * x, e.Bounds.Bottom + 1)
+                        e.Graphics.DrawLine(myPen, e.Bounds.Left + 6 + 10 * x, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * x, e.Bounds.Bottom + 1)
                     End If
                 ElseIf x = iL Then
                     If nNode.VisibleNodesCount > 1 Then
-                        e.Graphics.DrawLine(myPen, e.Bounds.Left + 6 + 10 * x, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * x, e.Bounds.Bottom + 1)
+                        e.Graphics.DrawLine(myPen, e.Bounds.Left + 6 + 10 * x, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * x, e.Bounds.Bottom + 1)
                     End If
                 End If
                 ' Left-4+10*iL equals Left+6+10*(iL-1), so this stub joins the parent's guide to
                 ' this node's box.
                 If iL > 0 Then
-                    e.Graphics.DrawLine(myPen, e.Bounds.Left - 4 + 10 * iL, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * iL, e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(myPen, e.Bounds.Left - 4 + 10 * iL, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * iL, e.Bounds.Top + e.Bounds.Height \ 2)
                 End If
             Next
             myPen.Dispose()
@@ -438,5 +438,140 @@ Partial Public Class FrmMAIN
 
     Private Sub ToolStripMenuItem39_Click_1(sender As Object, e As EventArgs) Handles ToolStripMenuItem39.Click
         BDSH.ShowDialog()
+    End Sub
+
+    '电价、风价、水价重新计算
+    Public Sub dfsjxjg()
+        FDJK.jsdj()
+        FDJK.fsj()
+    End Sub
+
+    '定额库排序：添加定额库
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Dim ofg As New OpenFileDialog()
+        ofg.InitialDirectory = DEStpath
+        ofg.Filter = "定额库(*.xdh)|*.xdh"
+        If ofg.ShowDialog = DialogResult.OK Then Grid3.AddItem(IO.Path.GetFileNameWithoutExtension(ofg.FileName), True)
+    End Sub
+
+    '清单名称自动换行
+    Private Sub CheckBox19_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox19.CheckedChanged
+        On Error Resume Next
+        With FXMQD.GridM
+            .AutoRedraw = False
+            For i = 1 To .Rows - 1
+                If .Cell(i, 30).Tag <> "True" Then
+                    .Cell(i, 4).WrapText = CheckBox19.Checked
+                    If CheckBox19.Checked Then FXMQD.hghh(i) Else .Row(i).Height = .DefaultRowHeight
+                End If
+            Next
+            .AutoRedraw = True
+            .Refresh()
+        End With
+    End Sub
+
+    '主窗体显示列设置
+    Private Sub CheckedListBox1_SelectedValueChanged(sender As Object, e As EventArgs) Handles CheckedListBox1.SelectedValueChanged
+        On Error Resume Next
+        With FXMQD.GridM
+            .Column(7).Visible = CheckedListBox1.GetItemChecked(0)
+            .Column(16).Visible = CheckedListBox1.GetItemChecked(1)
+            .Column(18).Visible = CheckedListBox1.GetItemChecked(1)
+            .Column(19).Visible = CheckedListBox1.GetItemChecked(2)
+            .Column(20).Visible = CheckedListBox1.GetItemChecked(3)
+            .Column(21).Visible = CheckedListBox1.GetItemChecked(4)
+            .Column(23).Visible = CheckedListBox1.GetItemChecked(5)
+            .Column(24).Visible = CheckedListBox1.GetItemChecked(6)
+            .Column(42).Visible = CheckedListBox1.GetItemChecked(7)
+            .Column(43).Visible = CheckedListBox1.GetItemChecked(8)
+            .Column(44).Visible = CheckedListBox1.GetItemChecked(8)
+            .Column(45).Visible = CheckedListBox1.GetItemChecked(8) * CheckedListBox1.GetItemChecked(1)
+            .Refresh()
+        End With
+    End Sub
+
+    '工程属性树的展开与折叠
+    Private Sub Grid8_Click(ByVal Sender As Object, ByVal e As System.EventArgs) Handles Grid8.Click
+        On Error Resume Next
+        Dim p As Point, hitCell As FlexCell.Cell, rc As Rectangle
+        Dim nNode As Node, i As Integer
+        p = Grid8.PointToClient(Cursor.Position)
+        hitCell = Grid8.HitTest(p.X, p.Y)
+        If hitCell Is Nothing OrElse hitCell.Row < 2 OrElse hitCell.Col <> m8_Col Then Exit Sub
+        nNode = m8_Tree.FindNode(hitCell.Row)
+        If nNode Is Nothing Then Exit Sub
+        rc = New Rectangle(hitCell.Bounds.Left + 2 + (nNode.Level - 1) * 10, hitCell.Bounds.Top + (hitCell.Bounds.Height - 9) / 2, 8, 8)
+        If rc.Contains(p) = False Then Exit Sub
+        If nNode.Expanded Then nNode.Collapse() Else nNode.ExpandAll()
+        Grid8.AutoRedraw = False
+        For i = 1 To nNode.ChildrenCount
+            Grid8.Row(hitCell.Row + i).Visible = nNode.Expanded
+        Next
+        Grid8.AutoRedraw = True : Grid8.Refresh()
+    End Sub
+
+    '融资利息表：全角转半角后重新计算
+    Private Sub Grid9_CellChange(ByVal Sender As Object, ByVal e As FlexCell.Grid.CellChangeEventArgs) Handles Grid9.CellChange
+        If YNCX = False Then Exit Sub
+        YNCX = False
+        qjzbj(Sender, e)
+        jsrzlx()
+        YNCX = True
+    End Sub
+
+    '工作笔记：插入时间
+    Private Sub ToolStripButton5_Click(sender As Object, e As EventArgs) Handles ToolStripButton5.Click
+        TextBox1.AppendText(Now.ToString & vbCrLf)
+    End Sub
+
+    Private Sub 导入PM招标文件ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 导入PM招标文件ToolStripMenuItem.Click
+        Dim f As New PMzbjk
+        f.QDLX = 1
+        f.ShowDialog()
+    End Sub
+
+    Private Sub 导出PM组价文件ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 导出PM组价文件ToolStripMenuItem.Click
+        Dim f As New PMzbjk
+        f.QDLX = 2
+        f.ShowDialog()
+    End Sub
+
+    Private Sub 生成水利审价数据ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 生成水利审价数据ToolStripMenuItem.Click
+        Dim f As New SLSJData
+        f.ShowDialog()
+    End Sub
+
+    Private Sub 安吉投标文件检查ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 安吉投标文件检查ToolStripMenuItem.Click
+        Dim f As New ANCHECK
+        f.ShowDialog()
+    End Sub
+
+    '项目特征(第7列)写到备注(第20列)
+    Private Sub 开发项目特征到备注ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 开发项目特征到备注ToolStripMenuItem.Click
+        With FXMQD.GridM
+            For i = 1 To .Rows - 1
+                If .Cell(i, 7).Text <> "" Then .Cell(i, 20).Text = .Cell(i, 7).Text
+            Next
+        End With
+    End Sub
+
+    Private Sub 细部结构工程量ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 细部结构工程量ToolStripMenuItem.Click
+        Dim f As New XBJGGCL
+        f.ShowDialog()
+    End Sub
+
+    Private Sub 编辑换算库ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 编辑换算库ToolStripMenuItem.Click
+        Dim f As New ZDEHSK
+        f.ShowDialog()
+    End Sub
+
+    Private Sub 监理单位设施费ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 监理单位设施费ToolStripMenuItem.Click
+        Dim f As New dlf_jlssf
+        f.ShowDialog()
+    End Sub
+
+    Private Sub 监理人员经常费ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 监理人员经常费ToolStripMenuItem.Click
+        Dim f As New dlf_jlryjcf
+        f.ShowDialog()
     End Sub
 End Class

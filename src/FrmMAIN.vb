@@ -68,7 +68,7 @@ Partial Public Class FrmMAIN
     ''' while one is in progress raises NotSupportedException, so each call through this shared
     ''' field has to wait for the previous one to finish. WebClient is IDisposable.
     ''' </summary>
-    Dim wClient As WebClient
+    Dim wClient As New WebClient
     ''' <summary>
     ''' All eight of these fields are Int16. In VB.NET the trailing As clause applies to every name
     ''' in the list, so each holds only -32768 to 32767. With VB's default overflow checking,
@@ -116,7 +116,7 @@ Partial Public Class FrmMAIN
     ''' Nothing until assigned. Once loaded, the whole document is held in memory for as long as the
     ''' form keeps this reference.
     ''' </summary>
-    Dim xmldoc As XmlDocument
+    Dim xmldoc As New XmlDocument
     Dim ndx As XmlNode
     ''' <summary>
     ''' Public, so other forms can read the node it points to; while it is held, its whole owner

@@ -86,20 +86,20 @@ Public Class KFNTZ
                 End If
             ElseIf i = x - 1 Then
                 ' this draws the line starting from the parent down
-                e.Graphics.DrawLine(lp, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + (e.Bounds.Height / 2))
+                e.Graphics.DrawLine(lp, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + (e.Bounds.Height \ 2))
                 ' now draw center of sibling line
                 If n.NextNode IsNot Nothing Then
-                    e.Graphics.DrawLine(lp, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + (e.Bounds.Height / 2), e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(lp, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + (e.Bounds.Height \ 2), e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                 End If
             ElseIf i = x Then
                 ' and last we draw the vert from parent to siblings
                 If n.VisibleNodesCount > 1 Then
-                    e.Graphics.DrawLine(lp, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + (e.Bounds.Height / 2), e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(lp, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + (e.Bounds.Height \ 2), e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                 End If
             End If
             ' draw horz line from vertical line to expomdo
             If x > 0 Then
-                e.Graphics.DrawLine(lp, e.Bounds.Left - 4 + 10 * x, e.Bounds.Top + (e.Bounds.Height / 2), e.Bounds.Left + 6 + 10 * x, e.Bounds.Top + e.Bounds.Height / 2)
+                e.Graphics.DrawLine(lp, e.Bounds.Left - 4 + 10 * x, e.Bounds.Top + (e.Bounds.Height \ 2), e.Bounds.Left + 6 + 10 * x, e.Bounds.Top + e.Bounds.Height \ 2)
             End If
         Next
         lp.Dispose()

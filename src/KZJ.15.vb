@@ -58,14 +58,14 @@ Partial Public Class KZJ
                             xszjd = m_Root.FindNode(lfbh + 1)
                             '根据分部下几行数据判断编码
                             For k = lfbh To lfbh + xszjd.ChildrenCount
-                                If Left(.Cell(k, 5).Text, 9) = Grid2.Cell(1, 3).Text Then
+                                If Microsoft.VisualBasic.Left(.Cell(k, 5).Text, 9) = Grid2.Cell(1, 3).Text Then
                                     NEWCOde += 1
                                 End If
                             Next
                         Case Else
                             '根据整张表数据判断编码
                             For k = 2 To .Rows - 1
-                                If Left(.Cell(k, 5).Text, 9) = Grid2.Cell(1, 3).Text Then
+                                If Microsoft.VisualBasic.Left(.Cell(k, 5).Text, 9) = Grid2.Cell(1, 3).Text Then
                                     NEWCOde += 1
                                 End If
                             Next
@@ -144,7 +144,7 @@ Partial Public Class KZJ
                     ' Codes are counted across the whole FJCDJ grid, whatever DFA is.
                     For i = 2 To .Rows - 1
                         '整个工程查找编码
-                        If Left(.Cell(i, 5).Text, 9) = Grid2.Cell(1, 2).Text Then NEWCOde += 1
+                        If Microsoft.VisualBasic.Left(.Cell(i, 5).Text, 9) = Grid2.Cell(1, 2).Text Then NEWCOde += 1
                     Next
                     Dim curRow As Short = .ActiveCell.Row
                     If curRow > 0 Then
@@ -402,10 +402,10 @@ Partial Public Class KZJ
                         szjd = m_Root.FindNode(i + 1)
                         If szjd.Level = 2 Then
                             For k = i To i + szjd.ChildrenCount
-                                If Left(.Cell(k, 5).Text, 2) = "Ab" Or Left(.Cell(k, 5).Text, 2) = "Bb" Then
-                                    BH = Left(.Cell(k, 5).Text, 2)
+                                If Microsoft.VisualBasic.Left(.Cell(k, 5).Text, 2) = "Ab" Or Microsoft.VisualBasic.Left(.Cell(k, 5).Text, 2) = "Bb" Then
+                                    BH = Microsoft.VisualBasic.Left(.Cell(k, 5).Text, 2)
                                 ElseIf .Cell(k, 5).Text.Length = 12 Then
-                                    BH = Left(.Cell(k, 5).Text, 9)
+                                    BH = Microsoft.VisualBasic.Left(.Cell(k, 5).Text, 9)
                                 Else
                                     Continue For
                                 End If
@@ -418,16 +418,16 @@ Partial Public Class KZJ
                                 ' renumbered. For example, a row above ending in 004 makes this
                                 ' row end in 005. With no match the suffix is 001.
                                 For j = k - 1 To i Step -1
-                                    If BH.Length >= 9 And Left(.Cell(j, 5).Text, 9) = BH Then
+                                    If BH.Length >= 9 And Microsoft.VisualBasic.Left(.Cell(j, 5).Text, 9) = BH Then
 
                                         ' Text whose last three characters are not numeric raises
                                         ' an error here. On Error Resume Next skips it, so NEWCOde
                                         ' stays 0.
-                                        NEWCOde = Right(.Cell(j, 5).Text, 3)
+                                        NEWCOde = Microsoft.VisualBasic.Right(.Cell(j, 5).Text, 3)
                                         Exit For
-                                    ElseIf BH.Length < 9 And Left(.Cell(j, 5).Text, 2) = BH Then
+                                    ElseIf BH.Length < 9 And Microsoft.VisualBasic.Left(.Cell(j, 5).Text, 2) = BH Then
                                         '分部分项
-                                        NEWCOde = Right(.Cell(j, 5).Text, 3)
+                                        NEWCOde = Microsoft.VisualBasic.Right(.Cell(j, 5).Text, 3)
                                         Exit For
                                     End If
 
@@ -445,10 +445,10 @@ Partial Public Class KZJ
                 With GridM
                     For i = 1 To .Rows - 1
                         '非分部分项, 与上行相同 编码 累加
-                        If Left(.Cell(i, 5).Text, 2) = "Ab" Or Left(.Cell(i, 5).Text, 2) = "Bb" Or Left(.Cell(i, 5).Text, 2) = "AB" Or Left(.Cell(i, 5).Text, 2) = "BB" Then
-                            BH = Left(.Cell(i, 5).Text, 2)
+                        If Microsoft.VisualBasic.Left(.Cell(i, 5).Text, 2) = "Ab" Or Microsoft.VisualBasic.Left(.Cell(i, 5).Text, 2) = "Bb" Or Microsoft.VisualBasic.Left(.Cell(i, 5).Text, 2) = "AB" Or Microsoft.VisualBasic.Left(.Cell(i, 5).Text, 2) = "BB" Then
+                            BH = Microsoft.VisualBasic.Left(.Cell(i, 5).Text, 2)
                         ElseIf .Cell(i, 5).Text.Length = 12 Then
-                            BH = Left(.Cell(i, 5).Text, 9)
+                            BH = Microsoft.VisualBasic.Left(.Cell(i, 5).Text, 9)
                         Else
                             Continue For
                         End If
@@ -456,13 +456,13 @@ Partial Public Class KZJ
                         '循环查找项目中的序号
                         NEWCOde = 0
                         For j = i - 1 To 1 Step -1
-                            If BH.Length >= 9 And Left(.Cell(j, 5).Text, 9) = BH Then
+                            If BH.Length >= 9 And Microsoft.VisualBasic.Left(.Cell(j, 5).Text, 9) = BH Then
 
-                                NEWCOde = Right(.Cell(j, 5).Text, 3)
+                                NEWCOde = Microsoft.VisualBasic.Right(.Cell(j, 5).Text, 3)
                                 Exit For
-                            ElseIf BH.Length < 9 And Left(.Cell(j, 5).Text, 2) = BH Then
+                            ElseIf BH.Length < 9 And Microsoft.VisualBasic.Left(.Cell(j, 5).Text, 2) = BH Then
                                 '分部分项
-                                NEWCOde = Right(.Cell(j, 5).Text, 3)
+                                NEWCOde = Microsoft.VisualBasic.Right(.Cell(j, 5).Text, 3)
                                 Exit For
                             End If
 

@@ -29,13 +29,15 @@ Partial Public Class KZJ
         F_zbf.Text = "独立费-经济技术服务费"
         F_zbf.ShowDialog()
     End Sub
-    Private Sub ToolStripMenuItem46_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Friend WithEvents ToolStripMenuItem46 As New System.Windows.Forms.ToolStripMenuItem("[1-5-2]招标业务费")
+    Friend WithEvents ToolStripMenuItem81 As New System.Windows.Forms.ToolStripMenuItem("[1-5]工程审价费")
+    Private Sub ToolStripMenuItem46_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem46.Click
         DLFKEY = "1-5-2"
         Dim F_zbf As New dlf_gczbf
         F_zbf.Text = "独立费-招标业务费"
         F_zbf.ShowDialog()
     End Sub
-    Private Sub ToolStripMenuItem81_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem81_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem81.Click
         DLFKEY = "1-5"
         Dim F_zbf As New dlf_gczbf
         F_zbf.Text = "独立费-工程审价费"

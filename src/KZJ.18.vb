@@ -108,7 +108,8 @@ Partial Public Class KZJ
     End Sub
 
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Friend WithEvents Button2 As New System.Windows.Forms.Button With {.Text = "材料分类"}
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         MsgBox(Me.GridM.Cell(Me.GridM.ActiveCell.Row, 41).Tag)
     End Sub
 

@@ -127,7 +127,7 @@ Partial Public Class KZJ
     End Sub
     Dim xmldoc As System.Xml.XmlDocument = New System.Xml.XmlDocument
     Dim drsslx As Boolean = False
-    Dim xg As Boolean = False
+    Friend xg As Boolean = False
     Public CNN3 As Connection = New Connection
     Public CNN4 As Connection = New Connection
 

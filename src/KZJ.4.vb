@@ -43,10 +43,10 @@ Partial Public Class KZJ
 
                 ' The line stops short of the caption on both sides, e.g. a 200-wide cell with
                 ' 60-wide text gives lines from Left to Left+70 and from Left+130 to Right.
-                e.Graphics.DrawLine(dad, e.Bounds.Left, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + e.Bounds.Width / 2 - myTextSize.Width / 2, e.Bounds.Top + e.Bounds.Height / 2)
-                e.Graphics.DrawLine(dad, e.Bounds.Left + e.Bounds.Width / 2 + myTextSize.Width / 2, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Right, e.Bounds.Top + e.Bounds.Height / 2)
+                e.Graphics.DrawLine(dad, e.Bounds.Left, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + e.Bounds.Width \ 2 - myTextSize.Width / 2, e.Bounds.Top + e.Bounds.Height \ 2)
+                e.Graphics.DrawLine(dad, e.Bounds.Left + e.Bounds.Width \ 2 + myTextSize.Width / 2, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Right, e.Bounds.Top + e.Bounds.Height \ 2)
             Else
-                e.Graphics.DrawLine(dad, e.Bounds.Left, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + rtmp.Width, e.Bounds.Top + e.Bounds.Height / 2)
+                e.Graphics.DrawLine(dad, e.Bounds.Left, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + rtmp.Width, e.Bounds.Top + e.Bounds.Height \ 2)
             End If
 
         End If
@@ -84,19 +84,19 @@ Partial Public Class KZJ
                         ElseIf i = lLevel - 1 Then
                             ' Elbow into this node: from the top to the middle, carried on down
                             ' only when a sibling follows.
-                            e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2)
+                            e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2)
                             If Not n.NextNode Is Nothing Then
-                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                             End If
                         ElseIf i = lLevel Then
                             ' Starts the line down to this node's own children when it has visible
                             ' children.
                             If n.VisibleNodesCount > 1 Then
-                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                             End If
                         End If
                         If lLevel > 0 Then
-                            e.Graphics.DrawLine(linePen, e.Bounds.Left - 4 + 10 * lLevel, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * lLevel, e.Bounds.Top + e.Bounds.Height / 2)
+                            e.Graphics.DrawLine(linePen, e.Bounds.Left - 4 + 10 * lLevel, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * lLevel, e.Bounds.Top + e.Bounds.Height \ 2)
                         End If
                     Next i
                     linePen.Dispose()
@@ -217,22 +217,22 @@ Partial Public Class KZJ
                         ElseIf i = lLevel Then
                             ' Row 1 is the first data row, so no line enters it from above.
                             If e.Row > 1 Then
-                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2)
+                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2)
 
                             End If
                             If Not n.NextNode Is Nothing Then
-                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                             End If
 
 
                         ElseIf i = lLevel + 1 Then
                             If n.VisibleNodesCount > 1 Then
-                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
+                                e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * i, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * i, e.Bounds.Bottom + 1)
                             End If
                         End If
 
                         ' Horizontal connector from the node's guide to 10 pixels right of it.
-                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * lLevel, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 16 + 10 * lLevel, e.Bounds.Top + e.Bounds.Height / 2)
+                        e.Graphics.DrawLine(linePen, e.Bounds.Left + 6 + 10 * lLevel, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 16 + 10 * lLevel, e.Bounds.Top + e.Bounds.Height \ 2)
 
                     Next i
                     linePen.Dispose()

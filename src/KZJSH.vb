@@ -4,6 +4,7 @@ Public Class KZJSH
     ''' is set.
     ''' </summary>
     Dim sf As Boolean
+    Friend WithEvents ToolStripButton3 As New System.Windows.Forms.ToolStripButton("刷新数据")
 #Region "初始化"
     '窗体初始化
     Public Sub New()
@@ -12,6 +13,7 @@ Public Class KZJSH
         InitializeComponent()
 
         ' 在 InitializeComponent() 调用之后添加任何初始化。
+        ToolStrip1.Items.Add(ToolStripButton3)
         With Grid1
             '表格初始化
             .OpenFile(Application.StartupPath & "\FLEXGRID\DEAF\审核模板.flx")
@@ -116,17 +118,17 @@ Public Class KZJSH
                         e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * level, e.Bounds.Bottom + 1)
                     End If
                 ElseIf level = wid - 1 Then
-                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height \ 2)
                     If Not (nn.NextNode Is Nothing) Then
-                        e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * level, e.Bounds.Bottom + 1)
+                        e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * level, e.Bounds.Bottom + 1)
                     End If
                 ElseIf level = wid Then
                     If nn.VisibleNodesCount > 1 Then
-                        e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * level, e.Bounds.Bottom + 1)
+                        e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * level, e.Bounds.Bottom + 1)
                     End If
                 End If
                 If wid > 0 Then
-                    e.Graphics.DrawLine(pen, e.Bounds.Left - 4 + 10 * wid, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * wid, e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(pen, e.Bounds.Left - 4 + 10 * wid, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * wid, e.Bounds.Top + e.Bounds.Height \ 2)
                 End If
             Next
             pen.Dispose()
@@ -390,7 +392,7 @@ Public Class KZJSH
         sf = False
     End Sub
 
-    Private Sub ToolStripButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click
         On Error Resume Next
         With Grid1
             .AutoRedraw = False

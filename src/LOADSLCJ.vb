@@ -86,12 +86,12 @@ Public Class LOADSLCJ
                 End If
             ElseIf iLevel1 = iLevel Then
                 ' The first data row has nothing above it, so it gets no upward stub.
-                If e.Row > 1 Then e.Graphics.DrawLine(f_p1, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Top + e.Bounds.Height / 2)
-                If Not Row.NextNode Is Nothing Then e.Graphics.DrawLine(f_p1, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Bottom + 1)
+                If e.Row > 1 Then e.Graphics.DrawLine(f_p1, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Top + e.Bounds.Height \ 2)
+                If Not Row.NextNode Is Nothing Then e.Graphics.DrawLine(f_p1, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Bottom + 1)
             ElseIf iLevel1 = iLevel + 1 Then
-                If Row.VisibleNodesCount > 1 Then e.Graphics.DrawLine(f_p1, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Bottom + 1)
+                If Row.VisibleNodesCount > 1 Then e.Graphics.DrawLine(f_p1, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * iLevel1, e.Bounds.Bottom + 1)
             End If
-            e.Graphics.DrawLine(f_p1, e.Bounds.Left + 6 + 10 * iLevel, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 16 + 10 * iLevel, e.Bounds.Top + e.Bounds.Height / 2)
+            e.Graphics.DrawLine(f_p1, e.Bounds.Left + 6 + 10 * iLevel, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 16 + 10 * iLevel, e.Bounds.Top + e.Bounds.Height \ 2)
         Next
         f_p1.Dispose()
         If Row.ChildrenCount > 0 Then

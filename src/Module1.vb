@@ -8,8 +8,8 @@ Module Module1
 
     Public Const FileVersion As Integer = 241
     Public Const SoftVersion As String = "1.0.8.12"
-    Public A_Name As String
-    Public S_Name As String
+    Public A_Name As String = "擎洲水利造价"
+    Public S_Name As String = "最近文件"
     ''' <summary>
     ''' This is the number of recent-file slots (five). LSJL has six elements, and only 0 to 4 are
     ''' shown in the menu.
@@ -374,8 +374,8 @@ Module Module1
         Grid.Cell(Grid.Rows - 1, 2).Text = rs.Fields("名称").Value
         Grid.Cell(Grid.Rows - 1, 3).Text = IIf(IsDBNull(rs.Fields("规格").Value), "", rs.Fields("规格").Value)
         Grid.Cell(Grid.Rows - 1, 4).Text = rs.Fields("单位").Value
-        Grid.Cell(Grid.Rows - 1, 11).Text = IIf(IsDBNull(rs.Fields("一类费用数据").Value), "", Lglp(rs.Fields("一类费用数据").Value, "<JXKMM>"))
-        Grid.Cell(Grid.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("二类费用数据").Value), "", Lglp(rs.Fields("二类费用数据").Value, "<JXKMM>"))
+        Grid.Cell(Grid.Rows - 1, 11).Text = IIf(IsDBNull(rs.Fields("一类费用数据").Value), "", Lglp(rs.Fields("一类费用数据").Value, "<JXKMM>_"))
+        Grid.Cell(Grid.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("二类费用数据").Value), "", Lglp(rs.Fields("二类费用数据").Value, "<JXKMM>_"))
         '  按定额号处理，
         If CDbl(dsh.Replace("J", "").Replace("B", "")) < 200 Then
             ' The category is filled only when the code, with J and B removed, is below 200.
@@ -709,53 +709,53 @@ Module Module1
 
     End Function
     Public Function mGetString_DEMM() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<DEMM>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<DEMM>__")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_DEMM = Microsoft.VisualBasic.Left(str, 8)
     End Function
     Public Function mGetString_NMM() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<NMM>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<NMM>___")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_NMM = Microsoft.VisualBasic.Left(str, 8)
     End Function
     Public Function mGetString_JXKMM() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<JXKMM>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<JXKMM>_")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_JXKMM = Microsoft.VisualBasic.Left(str, 8)
     End Function
     Public Function mGetString_wldog() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<WLDOG>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<WLDOG>_")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_wldog = Microsoft.VisualBasic.Left(str, 8)
     End Function
     Public Function mGetString_SAVE() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<SAVE>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<SAVE>__")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_SAVE = Microsoft.VisualBasic.Left(str, 8)
     End Function
     Public Function mGetString_mStrsmmmm() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<MMMM>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<MMMM>__")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_mStrsmmmm = Microsoft.VisualBasic.Left(str, 8)
     End Function
     Public Function mGetString_m_zjsl() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<ZJSL>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<ZJSL>__")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_m_zjsl = Microsoft.VisualBasic.Left(str, 8)
     End Function
     Public Function mGetString_BBSL() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<BBSL>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<BBSL>__")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_BBSL = Microsoft.VisualBasic.Left(str, 8)
 
     End Function
     Public Function mGetString_BBSD() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<BBSD>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<BBSD>__")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_BBSD = Microsoft.VisualBasic.Left(str, 8)
     End Function
     Public Function mGetString_CQSL() As String
-        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<CQSL>")
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<CQSL>__")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_CQSL = Microsoft.VisualBasic.Left(str, 8)
     End Function
@@ -785,6 +785,11 @@ Module Module1
         Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("<HYAH_KEY>")
         Dim str = System.Text.Encoding.UTF8.GetString(bytes)
         mGetString_HYAH = Microsoft.VisualBasic.Left(str, 32)
+    End Function
+    Public Function mGetString_DYDC() As String
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes("未检测到加密狗，不能导出报表")
+        Dim str = System.Text.Encoding.UTF8.GetString(bytes)
+        mGetString_DYDC = str
     End Function
     ''' <summary>
     ''' DOGNUMBER is set only when Dog.f1() returns 1. Otherwise it keeps its previous value.

@@ -54,10 +54,14 @@ Module Module_qzzip
     End Structure
 
     ''' <summary>
-    ''' Declare marshals these strings as ANSI by default.
+    ''' The entry points of dsZip.dll, answered by its stand-in (stubs/Win32/dsZip.vb).
     ''' </summary>
-    Public Declare Function ZipFile Lib "dsZip.dll" (ByRef ZipOption As ZipOption_t, ByRef StepFunc As StepFunc_t) As Boolean
-    Public Declare Function UnzipFile Lib "dsZip.dll" (ByRef UnZipOption As ZipOption_t, ByRef StepFunc As StepFunc_t) As Boolean
+    Public Function ZipFile(ByRef ZipOption As ZipOption_t, ByRef StepFunc As StepFunc_t) As Boolean
+        Return dsZip.ZipFile(ZipOption, StepFunc)
+    End Function
+    Public Function UnzipFile(ByRef UnZipOption As ZipOption_t, ByRef StepFunc As StepFunc_t) As Boolean
+        Return dsZip.UnzipFile(UnZipOption, StepFunc)
+    End Function
     ''' <summary>
     ''' Delegates handed to native code must stay referenced for the whole call; a module field
     ''' keeps them from garbage collection.

@@ -158,17 +158,17 @@ Public Class PLYYDJ
             ElseIf j = level Then
                 ' The first data row has no row above it to connect to.
                 If e.Row > 1 Then
-                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height \ 2)
                 End If
                 If r.NextNode IsNot Nothing Then
-                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * j, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * j, e.Bounds.Bottom + 1)
                 End If
             ElseIf j = level + 1 Then
                 If r.VisibleNodesCount > 1 Then
-                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * j, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * j, e.Bounds.Bottom + 1)
                 End If
             End If
-            e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 16 + 10 * level, e.Bounds.Top + e.Bounds.Height / 2)
+            e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 16 + 10 * level, e.Bounds.Top + e.Bounds.Height \ 2)
         Next
         pen.Dispose()
         If r.ChildrenCount > 0 Then
@@ -275,17 +275,17 @@ Public Class PLYYDJ
                 End If
             ElseIf j = level Then
                 If e.Row > 1 Then
-                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height \ 2)
                 End If
                 If r.NextNode IsNot Nothing Then
-                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * j, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * j, e.Bounds.Bottom + 1)
                 End If
             ElseIf j = level + 1 Then
                 If r.VisibleNodesCount > 1 Then
-                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * j, e.Bounds.Bottom + 1)
+                    e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * j, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * j, e.Bounds.Bottom + 1)
                 End If
             End If
-            e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 16 + 10 * level, e.Bounds.Top + e.Bounds.Height / 2)
+            e.Graphics.DrawLine(pen, e.Bounds.Left + 6 + 10 * level, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 16 + 10 * level, e.Bounds.Top + e.Bounds.Height \ 2)
         Next
         pen.Dispose()
         If r.ChildrenCount > 0 Then

@@ -76,17 +76,17 @@ Public Class QDDRGX
                         End If
                     ElseIf n = oNode.Level - 1 Then
                         If e.Row > 1 Then
-                            e.Graphics.DrawLine(pens, e.Bounds.Left + 6 + 10 * n, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * n, e.Bounds.Top + e.Bounds.Height / 2)
+                            e.Graphics.DrawLine(pens, e.Bounds.Left + 6 + 10 * n, e.Bounds.Top - 1, e.Bounds.Left + 6 + 10 * n, e.Bounds.Top + e.Bounds.Height \ 2)
                         End If
                         If oNode.NextNode Is Nothing = False Then
-                            e.Graphics.DrawLine(pens, e.Bounds.Left + 6 + 10 * n, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * n, e.Bounds.Bottom + 1)
+                            e.Graphics.DrawLine(pens, e.Bounds.Left + 6 + 10 * n, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * n, e.Bounds.Bottom + 1)
                         End If
                     ElseIf n = oNode.Level Then
                         If oNode.VisibleNodesCount > 1 Then
-                            e.Graphics.DrawLine(pens, e.Bounds.Left + 6 + 10 * n, e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 6 + 10 * n, e.Bounds.Bottom + 1)
+                            e.Graphics.DrawLine(pens, e.Bounds.Left + 6 + 10 * n, e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 6 + 10 * n, e.Bounds.Bottom + 1)
                         End If
                     End If
-                    e.Graphics.DrawLine(pens, e.Bounds.Left + 6 + 10 * (oNode.Level - 1), e.Bounds.Top + e.Bounds.Height / 2, e.Bounds.Left + 16 + 10 * (oNode.Level - 1), e.Bounds.Top + e.Bounds.Height / 2)
+                    e.Graphics.DrawLine(pens, e.Bounds.Left + 6 + 10 * (oNode.Level - 1), e.Bounds.Top + e.Bounds.Height \ 2, e.Bounds.Left + 16 + 10 * (oNode.Level - 1), e.Bounds.Top + e.Bounds.Height \ 2)
                 Next n
                 pens.Dispose()
                 If oNode.ChildrenCount > 0 Then
@@ -183,8 +183,8 @@ Public Class QDDRGX
                         .Cell(i, 5).Text = nd.ChildNodes(i - 1).Attributes("单位").Value
                         ' Columns 6 and 7 hold the Lglp result, and that text is what later goes
                         ' into GridM columns 12 and 38.
-                        .Cell(i, 6).Text = Lglp(nd.ChildNodes(i - 1).Attributes("工程量").Value, "YOUR_LGLP_KEY")
-                        .Cell(i, 7).Text = Lglp(nd.ChildNodes(i - 1).Attributes("打印格式").Value, "YOUR_LGLP_KEY")
+                        .Cell(i, 6).Text = Lglp(nd.ChildNodes(i - 1).Attributes("工程量").Value, "YOUR_LGL")
+                        .Cell(i, 7).Text = Lglp(nd.ChildNodes(i - 1).Attributes("打印格式").Value, "YOUR_LGL")
                         .Cell(i, 8).Text = nd.ChildNodes(i - 1).Attributes("GUID").Value
                         .Cell(i, 9).Text = "新增"
                     Next

@@ -35,7 +35,7 @@ Public Class sjcl
         Dim dalta As Long
         ' Timer counts seconds since midnight, so dalta ends as the elapsed seconds shown in the
         ' status bar.
-        dalta = Timer
+        dalta = DateAndTime.Timer
         FrmMAIN.BG_SJCL.Rows = 1
 
 
@@ -79,7 +79,7 @@ Public Class sjcl
         Call QDxh()
         FrmMAIN.ToolStripProgressBar1.Value = Int(14.2857142857143 * 7)
 
-        dalta = Timer - dalta
+        dalta = DateAndTime.Timer - dalta
         FrmMAIN.ToolStripStatusLabel5.Text = "数据处理完成,耗时：" & dalta & "秒"
         FrmMAIN.ToolStripProgressBar1.Visible = False
         YNCX = True
@@ -94,6 +94,7 @@ Public Class sjcl
     Public Sub DRSJ(ByVal ksrow As Short, ByVal zd As Short)
         Dim k, x, y, z, q, yl, hj, xhl(0 To 19), rgftemp, clftemp, jxftemp, xhltemp As Double
         Dim a() As String = Nothing
+        Dim HJHL As Double
         Dim parentNode As Node
         On Error Resume Next
         FrmMAIN.BG_SJCL.AutoRedraw = False
@@ -476,7 +477,7 @@ Public Class sjcl
         FrmMAIN.BG_SJCL.AddItem("Z8")
         FrmMAIN.BG_SJCL.AddItem("")
         ' Sorting col 1 brings equal codes next to each other before px reads rows 1 to Rows - 2.
-        FrmMAIN.BG_SJCL.Column(1).Sort()
+        FrmMAIN.BG_SJCL.Column(1).Sort(FlexCell.SortEnum.Ascending)
         FrmMAIN.BG_SJCL.AutoRedraw = True
 
         FrmMAIN.BG_SJCL.Refresh()

@@ -70,7 +70,7 @@ Public Class SYDJFXB_SXSL
         Dim q1(), q2() As String, flz As Double, q1a(), q3() As String, H As Integer = FrmMAIN.DomainUpDown1.Text
         ' fxsw decimals apply to the rates derived as amount / base in modes 3 and 4.
         fxsw = 2
-        TT = Timer
+        TT = DateAndTime.Timer
         CGXT.Grid1.AutoRedraw = False
 
         If ZCMS = 0 Then
@@ -1829,7 +1829,7 @@ Public Class SYDJFXB_SXSL
 
         ' Computes the elapsed seconds for the status bar; since TT is a Long, only whole seconds
         ' are kept.
-        TT = Timer - TT
+        TT = DateAndTime.Timer - TT
 
         FrmMAIN.ToolStripStatusLabel5.Text = "成果输出完毕,耗时：" & TT & "秒"
 

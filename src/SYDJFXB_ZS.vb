@@ -56,7 +56,7 @@ Public Class SYDJFXB_ZS
         Dim y As Boolean = False
         FCGXT.Grid3.OpenFile(System.Windows.Forms.Application.StartupPath & "\FLEXGRID\" & wjm & ".flx")
         FCGXT.Grid1.OpenFile(System.Windows.Forms.Application.StartupPath & "\FLEXGRID\" & wjm & ".flx")
-        TT = Timer
+        TT = DateAndTime.Timer
         CGXT.Grid1.AutoRedraw = False
         With FCGXT.Grid1
             LSH = 0
@@ -1572,7 +1572,7 @@ Public Class SYDJFXB_ZS
         End With
         FrmMAIN.ToolStripProgressBar1.Visible = False
         ' Timer counts seconds since midnight, so the difference is the elapsed time in seconds.
-        TT = Timer - TT
+        TT = DateAndTime.Timer - TT
         FrmMAIN.ToolStripStatusLabel5.Text = "成果输出完毕,耗时：" & TT & "秒"
     End Sub
 End Class

@@ -1349,10 +1349,10 @@ Public Class ZT_EVRELINBid
                                 If Not iidsy.Split(",").GetValue(j * 2) = "" Then
 
                                     myYHCLGuid = GetTenderBasicInfo(iidsy.Split(",").GetValue(j * 2), 1)
-                                    If myYHCLGuid.Split("|").GetValue(3) = "%" And Left(myYHCLGuid.Split("|").GetValue(3), 1) = "C" Then
+                                    If myYHCLGuid.Split("|").GetValue(3) = "%" And Microsoft.VisualBasic.Left(myYHCLGuid.Split("|").GetValue(3), 1) = "C" Then
                                         myYHCLGuid.Split("|").SetValue("C0030", 1)
                                         myYHCLGuid.Split("|").SetValue("元", 3)
-                                    ElseIf myYHCLGuid.Split("|").GetValue(3) = "%" And Left(myYHCLGuid.Split("|").GetValue(3), 1) = "J" Then
+                                    ElseIf myYHCLGuid.Split("|").GetValue(3) = "%" And Microsoft.VisualBasic.Left(myYHCLGuid.Split("|").GetValue(3), 1) = "J" Then
                                         myYHCLGuid.Split("|").SetValue("J0005", 1)
                                         myYHCLGuid.Split("|").SetValue("元", 3)
                                     End If

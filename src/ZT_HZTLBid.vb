@@ -1220,7 +1220,7 @@ FlexCell.Grid) As Integer
         Dim bpsoure As Boolean
         Dim i, isrc, isons As Integer
         Dim bobjet, rgmobjet As String
-        Dim lists(), stru, clgradetemp() As String
+        Dim lists(), stru(), clgradetemp() As String
         Dim tbs(24), tbstr As String
         Dim idx As Integer
         Dim str As String
@@ -1307,7 +1307,7 @@ FlexCell.Grid) As Integer
         Dim bpsoure As Boolean
         Dim i, isrc, isons As Integer
         Dim bobjet, rgmobjet As String
-        Dim lists(), stru, clgradetemp() As String
+        Dim lists(), stru(), clgradetemp() As String
         Dim tbs(24), tbstr As String
         Dim idx As Integer
         Dim str As String

@@ -10,6 +10,7 @@ Public Class ZT_WZWCBid
     Private myDataSet As DataSet
     Private intTopRow As Integer
     Private intCurrentCol As Integer
+    Private Const NoGuid As String = ZT_RootGuid
 
     ''' <summary>
     ''' Scans from row 0 and returns the first row whose column 21 tag equals Asign, or -1 when
