@@ -22,6 +22,7 @@ Partial Public Class FrmMAIN
                 MsgBox("擎洲水利软件缺失文件，请与客服联系！")
                 Me.Close()
                 Me.Dispose()
+                Exit Sub
             End If
             mdog = NetDog.GetDogCode '获取搜索到的最后加密狗的编号
             If mdog <> "" Then
@@ -44,11 +45,13 @@ Partial Public Class FrmMAIN
                             MsgBox("加密狗没水利权限！")
                             Me.Close()
                             Me.Dispose()
+                            Exit Sub
                         End If
                     Else
                         MsgBox("加密狗不存在，或没有插好！")
                         Me.Close()
                         Me.Dispose()
+                        Exit Sub
                     End If
 
 
@@ -61,6 +64,7 @@ Partial Public Class FrmMAIN
                         MsgBox("加密狗存在，但没有水利权限，请拔出，使用网络狗！")
                         Me.Close()
                         Me.Dispose()
+                        Exit Sub
                     Else ' 查找单机狗不存在
                         ToolStripStatusLabel9.Text = "联网中..."
                         NetDog.RetCod = 1
@@ -72,16 +76,19 @@ Partial Public Class FrmMAIN
                                     MsgBox("网络账号没有水利权限！")
                                     Me.Close()
                                     Me.Dispose()
+                                    Exit Sub
                                 End If
                             Else
                                 MsgBox("链接网络狗失败！")
                                 Me.Close()
                                 Me.Dispose()
+                                Exit Sub
                             End If
                         Else
                             MsgBox("链接服务器失败！")
                             Me.Close()
                             Me.Dispose()
+                            Exit Sub
                         End If
                         If NetDog.RetCod = 1 Then
                             ToolStripStatusLabel10.Text = "网络狗登录失败"

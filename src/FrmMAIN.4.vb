@@ -627,7 +627,7 @@ Partial Public Class FrmMAIN
             yuanKEY = SoKEY
 
             If mmxg <> "" Then
-                YZMM = Lglp(mmxg, "YOUR_PASSWORD_KEY")
+                YZMM = Lglp(mmxg, mGetString_mStrsmmmm())
 
                 My.Forms.Dialogmm.ShowDialog()
 

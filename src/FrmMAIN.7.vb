@@ -325,8 +325,8 @@ Partial Public Class FrmMAIN
                     FJXK.GRID1.Cell(i, 4).Text = RST.Fields("单位").Value
                     ' Null fee data becomes an empty string; non-null data is passed through Lglp
                     ' before display.
-                    FJXK.GRID1.Cell(i, 11).Text = IIf(IsDBNull(RST.Fields("一类费用数据").Value), "", Lglp(RST.Fields("一类费用数据").Value, "REPLACE_WITH_DATA_KEY"))
-                    FJXK.GRID1.Cell(i, 12).Text = IIf(IsDBNull(RST.Fields("二类费用数据").Value), "", Lglp(RST.Fields("二类费用数据").Value, "REPLACE_WITH_DATA_KEY"))
+                    FJXK.GRID1.Cell(i, 11).Text = IIf(IsDBNull(RST.Fields("一类费用数据").Value), "", Lglp(RST.Fields("一类费用数据").Value, mGetString_JXKMM()))
+                    FJXK.GRID1.Cell(i, 12).Text = IIf(IsDBNull(RST.Fields("二类费用数据").Value), "", Lglp(RST.Fields("二类费用数据").Value, mGetString_JXKMM()))
                     RST.Close()
                 End If
             Next

@@ -269,8 +269,8 @@ Public Class JXK
 
                     ' Null cost fields become empty text, and the others pass through Lglp before
                     ' going into columns 11 and 12.
-                    FJXK.GRID1.Cell(i, 11).Text = IIf(IsDBNull(RST.Fields("一类费用数据").Value), "", Lglp(RST.Fields("一类费用数据").Value, "qMDtAAEM"))
-                    FJXK.GRID1.Cell(i, 12).Text = IIf(IsDBNull(RST.Fields("二类费用数据").Value), "", Lglp(RST.Fields("二类费用数据").Value, "qMDtAAEM"))
+                    FJXK.GRID1.Cell(i, 11).Text = IIf(IsDBNull(RST.Fields("一类费用数据").Value), "", Lglp(RST.Fields("一类费用数据").Value, mGetString_JXKMM()))
+                    FJXK.GRID1.Cell(i, 12).Text = IIf(IsDBNull(RST.Fields("二类费用数据").Value), "", Lglp(RST.Fields("二类费用数据").Value, mGetString_JXKMM()))
                     RST.Close()
                 End If
             Next

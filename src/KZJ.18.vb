@@ -138,7 +138,7 @@ Partial Public Class KZJ
             ' With an empty password SoKEY becomes key2 and no dialog is shown, so mmzqyf keeps
             ' whatever value it already had.
             If lSoffice_yf <> "" Then
-                YZMM = Lglp(lSoffice_yf, "lorretec")
+                YZMM = Lglp(lSoffice_yf, mGetString_mStrsmmmm())
                 Dialogmm.ShowDialog()
             Else
                 Module3.SoKEY = key2

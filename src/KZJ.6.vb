@@ -552,8 +552,7 @@ l0:
 
                 Dim strPath As String = Application.StartupPath + "\清单库\浙江清单\"
                 For Each item As String In My.Computer.FileSystem.GetFiles(strPath)
-                    Dim itemarray() As String = item.Split("\")
-                    Dim itemxmlfilename As String = itemarray(itemarray.Length - 1)
+                    Dim itemxmlfilename As String = IO.Path.GetFileName(item)
                     If itemxmlfilename = Microsoft.VisualBasic.Left(.Cell(ARow, 5).Text, 9) + ".xml" And Microsoft.VisualBasic.Left(.Cell(ARow, 5).Text, 9) <> TreeView4.Tag Then
 
 

@@ -60,16 +60,15 @@ Public Class ClassesTests
 
     ''' <summary>Shows Dialogmm, types mm and presses the button an; returns mmzqyf.</summary>
     Private Shared Function DaMM(ByVal mm As String, ByVal an As String) As Boolean
-        Dim f As New Dialogmm
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               t.Stop()
+        UI.Answers.Enqueue(Sub(f)
                                f.Controls.Find("TextBox1", True)(0).Text = mm
                                CType(f.Controls.Find(an, True)(0), System.Windows.Forms.Button).PerformClick()
-                           End Sub
-        t.Start()
-        f.ShowDialog()
-        f.Dispose()
+                           End Sub)
+        UI.Run(Sub()
+                   Dim f As New Dialogmm
+                   f.ShowDialog()
+                   f.Dispose()
+               End Sub)
         Return Mk("Module1").GetField("mmzqyf").GetValue(Nothing)
     End Function
 End Class

@@ -1,0 +1,94 @@
+' Test harness: the program's forms live on one UI thread with a message loop; each test runs its steps there
+' through UI.Run, and a timer on that thread answers the modal dialogs (message boxes included) that open.
+Imports System.Threading
+Imports System.Windows.Forms
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Module UI
+    Private ctx As Control
+    ''' <summary>Answers for the next modal dialogs, in order; each gets the dialog and closes it.</summary>
+    Public ReadOnly Answers As New Queue(Of Action(Of Form))
+    ''' <summary>The texts of the message boxes answered so far.</summary>
+    Public ReadOnly Messages As New List(Of String)
+
+    Private Sub Ensure()
+        If ctx IsNot Nothing Then Return
+        LinkProgramFolder()
+        Dim ready As New ManualResetEvent(False)
+        Dim th As New Thread(Sub()
+                                 ctx = New Control()
+                                 ctx.CreateControl()
+                                 Dim t As New System.Windows.Forms.Timer With {.Interval = 150}
+                                 AddHandler t.Tick, AddressOf Answer
+                                 t.Start()
+                                 ready.Set()
+                                 Application.Run()
+                             End Sub)
+        th.SetApartmentState(ApartmentState.STA)
+        th.IsBackground = True
+        th.Start()
+        ready.WaitOne()
+    End Sub
+
+    ''' <summary>
+    ''' Under dotnet test the program's Application.StartupPath is the test host's folder, not the build output:
+    ''' link the program folder's data (src/app, copied beside the tests) there, as it sits beside garvidor.exe.
+    ''' </summary>
+    Private Sub LinkProgramFolder()
+        Dim bin = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
+        Dim host = Application.StartupPath
+        If bin = host Then Return
+        Dim names = IO.Directory.GetDirectories(bin).Concat(IO.Directory.GetFiles(bin, "*.TXT")).Concat({IO.Path.Combine(bin, "qzhd.dll")})
+        For Each name In names
+            Process.Start("ln", "-sfn """ & name & """ """ & IO.Path.Combine(host, IO.Path.GetFileName(name)) & """").WaitForExit()
+        Next
+    End Sub
+
+    ''' <summary>Runs a test's steps on the UI thread and hands back what they threw.</summary>
+    Public Sub Run(ByVal steps As Action)
+        Ensure()
+        Dim fault As Exception = Nothing
+        ctx.Invoke(Sub()
+                       Try
+                           steps()
+                       Catch ex As Exception
+                           fault = ex
+                       End Try
+                   End Sub)
+        If fault IsNot Nothing Then Throw New Exception(fault.Message, fault)
+    End Sub
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            If Not f.Modal OrElse Not f.Visible Then Continue For
+            Dim text = MessageText(f)
+            If text IsNot Nothing Then Messages.Add(text)
+            If Answers.Count > 0 Then
+                Answers.Dequeue()(f)
+            Else
+                f.DialogResult = If(text IsNot Nothing, DialogResult.OK, DialogResult.Cancel)
+                f.Close()
+            End If
+            Return
+        Next
+    End Sub
+
+    ''' <summary>The text of a message box (Mono's MessageBoxForm keeps it in a field), else Nothing.</summary>
+    Public Function MessageText(ByVal f As Form) As String
+        Dim fld = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If fld Is Nothing Then Return Nothing
+        Return CStr(fld.GetValue(f))
+    End Function
+
+    ''' <summary>Starts the main window behind the dongle check once, as My.Application does, and returns it.</summary>
+    Public Function Main() As garvidor.FrmMAIN
+        Dim m As garvidor.FrmMAIN = Nothing
+        Run(Sub()
+                garvidor.qzhd.Present = True
+                m = garvidor.My.MyProject.Forms.FrmMAIN
+                If Not m.Visible Then m.Show()
+            End Sub)
+        Return m
+    End Function
+End Module
