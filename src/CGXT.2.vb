@@ -135,7 +135,7 @@ Partial Public Class CGXT
             ' Next, errors here are not reported.
             For Each fil In My.Computer.FileSystem.GetDirectories(Application.StartupPath & "\FLEXGRID\浙江清单\" & ZT_TenderMan & "\")
                 ' The last segment of the split path is the folder name shown in the tree.
-                d = fil.Split("\")
+                d = fil.Split("\"c, "/"c)
 
                 .Nodes.Add(d(d.Length - 1))
 
@@ -145,7 +145,7 @@ Partial Public Class CGXT
 
         With Node7.Nodes.Add(ZT_BidMan)
             For Each fil In My.Computer.FileSystem.GetDirectories(Application.StartupPath & "\FLEXGRID\浙江清单\" & ZT_BidMan & "\")
-                d = fil.Split("\")
+                d = fil.Split("\"c, "/"c)
 
                 .Nodes.Add(d(d.Length - 1))
 
@@ -155,7 +155,7 @@ Partial Public Class CGXT
 
         With Node7.Nodes.Add(ZT_KZJ)
             For Each fil In My.Computer.FileSystem.GetDirectories(Application.StartupPath & "\FLEXGRID\浙江清单\" & ZT_KZJ & "\")
-                d = fil.Split("\")
+                d = fil.Split("\"c, "/"c)
                 .Nodes.Add(d(d.Length - 1))
             Next
         End With

@@ -108,7 +108,7 @@ Partial Public Class CGXT
         ComboBox1.Items.Clear()
         Dim WJ As String
         For Each WJ In My.Computer.FileSystem.GetFiles(Application.StartupPath & "\FLEXGRID\" & Label5.Text & "\")
-            WJM = WJ.Split("\")
+            WJM = WJ.Split("\"c, "/"c)
             ' Only the last character is tested, so any file name ending in "x" is listed, not
             ' just .flx files.
             If Strings.Right(WJM(WJM.Length - 1), 1) = "x" Then

@@ -349,9 +349,9 @@ Public Class CLK
                 With GRID1
                     For i = 1 To .Rows - 1
                         ' Only rows with a non-empty Tag are restored; the other rows keep their
-                        ' current price.
+                        ' current price. The Tag holds the 含税价 that 统一单价浮动 scaled.
                         If .Cell(i, 8).Tag <> "" Then
-                            .Cell(i, 8).Text = .Cell(i, 8).Tag
+                            .Cell(i, GRID_COL("含税价")).Text = .Cell(i, 8).Tag
                         End If
                     Next
                 End With

@@ -46,7 +46,9 @@ Public Class CLLDJXG
                 Next
             Next
         End With
-        ' Closes only after every match is written back.
+        ' Closes only after every match is written back; Close ends the dialog before it is
+        ' disposed, so the windows behind it are enabled again.
+        Me.Close()
         Me.Dispose()
 
     End Sub

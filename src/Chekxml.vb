@@ -9,8 +9,6 @@ Public Class Chekxml
         Dim objReadOnly As XmlValidatingReader
         Dim Collect As New XmlSchemaCollection()
         objReadOnly = New XmlValidatingReader(objReader)
-        ' With no resolver, external references in the XML are not fetched.
-        objReadOnly.XmlResolver = Nothing
 
 
         Try

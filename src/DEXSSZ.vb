@@ -230,6 +230,8 @@ Public Class DEXSSZ
             Next
         End With
 
+        ' Close ends the dialog before it is disposed, so the windows behind it are enabled again.
+        Me.Close()
         Me.Dispose()
     End Sub
 

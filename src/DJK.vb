@@ -32,7 +32,9 @@ Public Class DJK
     Private Sub DJK_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If RunOnVista Then BG_DJJS.FixedRowColStyle = FlexCell.FixedRowColStyleEnum.UseXP
     End Sub
-    Private Sub ComboBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.TextChanged
+    ' A drop-down list under Mono raises no TextChanged when its choice changes, so the choice is
+    ' handled on SelectedIndexChanged too.
+    Private Sub ComboBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.TextChanged, ComboBox1.SelectedIndexChanged
         On Error Resume Next
         Select Case ComboBox1.Text
             Case "按照机械台班计算"
@@ -68,7 +70,7 @@ Public Class DJK
     Private Sub ComboBox2_DropDownClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox2.DropDownClosed
         fsj()
     End Sub
-    Private Sub ComboBox2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox2.TextChanged
+    Private Sub ComboBox2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox2.TextChanged, ComboBox2.SelectedIndexChanged
         On Error Resume Next
         Select Case ComboBox2.Text
             Case "按照机械台班计算"
@@ -167,17 +169,17 @@ Public Class DJK
                         m = (.Cell(12, 3).DoubleValue * .Cell(14, 3).DoubleValue * .Cell(15, 3).DoubleValue * (1 - .Cell(16, 3).DoubleValue / 100) * (1 - .Cell(17, 3).DoubleValue / 100))
                         .Cell(8, 3).Text = FormatNumber(t / m + .Cell(11, 3).DoubleValue + .Cell(18, 3).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
                         ' When both parts of the division are 0, the result is NaN, which formats
-                        ' as this text. It is reset to 0 so that row 31 still sums all three
-                        ' sources.
-                        If .Cell(8, 3).Text = "非数字" Then .Cell(8, 3).Text = 0
+                        ' as the culture's NaN text ("非数字" on Chinese Windows). It is reset to 0
+                        ' so that row 31 still sums all three sources.
+                        If .Cell(8, 3).Text = Double.NaN.ToString() Then .Cell(8, 3).Text = 0
                         t1 = .Cell(22, 3).DoubleValue
                         m1 = (.Cell(24, 3).DoubleValue * .Cell(26, 3).DoubleValue * .Cell(27, 3).DoubleValue * (1 - .Cell(28, 3).DoubleValue / 100) * (1 - .Cell(29, 3).DoubleValue / 100))
                         .Cell(20, 3).Text = FormatNumber(t1 / m1 + .Cell(23, 3).DoubleValue + .Cell(30, 3).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
-                        If .Cell(20, 3).Text = "非数字" Then .Cell(20, 3).Text = 0
+                        If .Cell(20, 3).Text = Double.NaN.ToString() Then .Cell(20, 3).Text = 0
                 End Select
                 ' Mode 1 has no NaN reset. In that case a NaN generator price drops both generator
                 ' shares and keeps only the grid share.
-                If .Cell(8, 3).Text <> "非数字" And .Cell(20, 3).Text <> "非数字" Then
+                If .Cell(8, 3).Text <> Double.NaN.ToString() And .Cell(20, 3).Text <> Double.NaN.ToString() Then
                     ' Column 4 holds each source's share in percent, so this is a weighted blend.
                     ' Example: 0.59 * 90/100 + 2.00 * 10/100 = 0.73. If XTGZMS is outside 1 to 5,
                     ' rows 8 and 20 keep their old values.

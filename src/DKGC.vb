@@ -148,8 +148,8 @@ Public Class DKGC
             Dim yesup As Boolean = False
             bbh = xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("软件版本").InnerText
             ' This only sets a flag. MSBEL refuses the file after this returns.
-            If bbh > 241 Then bbver = True
-            Dim pp() As String = Stpath.Split("\")
+            bbver = bbh > 241
+            Dim pp() As String = Stpath.Split("\"c, "/"c)
             Dim myFileName As String = pp(pp.Length - 1)
             ' The backup is the same file name under 备份 in the program folder. CopyFile with True
             ' overwrites an earlier backup of that name.
@@ -219,6 +219,7 @@ Public Class DKGC
                 XMLupdate.lj = Stpath
                 XMLupdate.A239to240()
                 XMLupdate.A240to241()
+                yesup = True
             ElseIf bbh <= 240 Then
                 XMLupdate.lj = Stpath
                 My.Computer.FileSystem.CopyFile(Stpath, su, True)

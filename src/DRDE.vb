@@ -396,8 +396,10 @@ Public Class DRDE
                                             ' skipped, and the first row at the same or a higher
                                             ' level ends the item. Example: bill level 2 with
                                             ' source levels 3, 4, 3, 2 copies the first and third
-                                            ' rows.
-                                            If CDbl(BG_DRWBDJ.Cell(l + p + m, 5).Tag) = Val(.Cell(k, 5).Tag) + 1 Then
+                                            ' rows. Past the last source row the Level is empty,
+                                            ' which Val reads as 0, so the end of the file ends the
+                                            ' item too.
+                                            If Val(BG_DRWBDJ.Cell(l + p + m, 5).Tag) = Val(.Cell(k, 5).Tag) + 1 Then
                                                 cljd(1, 0)
                                                 DQNode = m_Root.FindNode(k + 1)
                                                 .Cell(DQNode.FindLastVisibleChildNode.AbsIndex - 1, 6).SetFocus()
@@ -407,7 +409,7 @@ Public Class DRDE
                                                 Next
                                                 .Cell(ROT, 38).Text = BG_DRWBDJ.Cell(l + p + m, 38).Text
                                                 .Cell(k, 6).SetFocus()
-                                            ElseIf CDbl(BG_DRWBDJ.Cell(l + p + m, 5).Tag) <= Val(.Cell(k, 5).Tag) Then
+                                            ElseIf Val(BG_DRWBDJ.Cell(l + p + m, 5).Tag) <= Val(.Cell(k, 5).Tag) Then
                                                 GoTo NEXTCELL
                                             End If
                                         Next

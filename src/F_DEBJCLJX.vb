@@ -77,7 +77,7 @@ Public Class F_DEBJCLJX
             .AutoRedraw = True
         End With
         For Each JK In My.Computer.FileSystem.GetFiles(Application.StartupPath & "\定额库\")
-            ss = JK.Split("\")
+            ss = JK.Split("\"c, "/"c)
             ' Only files whose names end in "h" are listed, and ".xdh" is stripped so that the
             ' combo text plus ".xdh" rebuilds the file name when a library is opened.
             If Microsoft.VisualBasic.Right(ss(ss.Length - 1), 1) = "h" Then

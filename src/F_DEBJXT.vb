@@ -67,7 +67,7 @@ Public Class F_DEBJXT
         Dim filesname() As String, driter As String
 
         For Each driter In My.Computer.FileSystem.GetFiles(Application.StartupPath & "\定额库\")
-            filesname = driter.Split("\")
+            filesname = driter.Split("\"c, "/"c)
             If Microsoft.VisualBasic.Right(filesname(filesname.Length - 1), 1) = "h" Then
                 Me.ComboBox1.Items.Add(Replace(filesname(filesname.Length - 1), ".xdh", ""))
             End If

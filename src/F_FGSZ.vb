@@ -21,7 +21,7 @@ Public Class F_FGSZ
         ComboBox1.Items.Clear()
         Dim StrArr() As String
         For Each FFF As String In My.Computer.FileSystem.GetFiles(Application.StartupPath & "\SETTING\SYSTEM\配色方案\方案列表\")
-            StrArr = FFF.Split("\"c)
+            StrArr = FFF.Split("\"c, "/"c)
             ' The check is case-sensitive on the last three characters, so ".XML" files are
             ' skipped. The extension is stripped so each item is the bare scheme name.
             If Microsoft.VisualBasic.Right(StrArr(StrArr.Length - 1), 3) = "xml" Then
@@ -36,7 +36,7 @@ Public Class F_FGSZ
 
     Private Sub Grid1_ButtonClick(ByVal Sender As Object, ByVal e As FlexCell.Grid.ButtonClickEventArgs) Handles Grid1.ButtonClick
         On Error Resume Next
-        ColorDialog1.ShowDialog()
+        If ColorDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
         Dim YSID As Integer
         Dim ysm As String
         ysm = ColorDialog1.Color.ToString

@@ -359,12 +359,12 @@ Public Class F_HNTZJ
             GL = Split(RST.Fields("工料机").Value, ",")
             With Grid1
                 .Rows = 2
-                ' 工料机 holds code,quantity pairs separated by commas. "A,0.3,B,0.5" gives four
-                ' items and fills rows 1 and 2. Each pass appends an empty row, so the grid ends
-                ' with one blank row after the last material.
-                For k = 0 To (GL.Length / 2 - 1)
-                    .Cell(k + 1, 1).Text = GL(k * 2)
-                    .Cell(k + 1, 3).Text = Val(GL(k * 2 + 1))
+                ' 工料机 holds code,quantity,coefficient triples separated by commas, as ZJHNT reads
+                ' them. "A,0.3,1,B,0.5,1" fills rows 1 and 2. Each pass appends an empty row, so the
+                ' grid ends with one blank row after the last material.
+                For k = 0 To (GL.Length / 3 - 1)
+                    .Cell(k + 1, 1).Text = GL(k * 3)
+                    .Cell(k + 1, 3).Text = Val(GL(k * 3 + 1))
                     ' Every loaded row starts with coefficient 1, and xstz then overrides rows 1
                     ' to 4.
                     .Cell(k + 1, 6).Text = 1
@@ -812,8 +812,8 @@ Public Class F_HNTZJ
             Sv1 = ""
             For x = 1 To Grid1.Rows - 1
                 If Len(Grid1.Cell(x, 1).Text) = 0 Then Exit For
-                ' Saved as code,quantity,coefficient triples, unlike the pairs read from 混凝土库. The
-                ' loop stops at the first row without a code.
+                ' Saved as code,quantity,coefficient triples, as read from 混凝土库. The loop stops at
+                ' the first row without a code.
                 Sv1 = Sv1 & "," & Grid1.Cell(x, 1).Text & "," & Grid1.Cell(x, 3).Text & "," & Grid1.Cell(x, 6).Text
             Next x
             ' Drops the leading comma, so ",A,0.3,1.06" becomes "A,0.3,1.06". With no material

@@ -95,9 +95,9 @@ Public Class F_JXSJBJXT
 
 
                 With Me.Grid1
-                    ' Rows 1 to 14 are cleared first so a record with fewer pairs leaves none of
+                    ' Rows 1 to 15 are cleared first so a record with fewer pairs leaves none of
                     ' the previous machine's values.
-                    .Range(1, 2, 14, 3).ClearText()
+                    .Range(1, 2, 15, 3).ClearText()
                     .Cell(1, 3).Text = RST.Fields("名称").Value
                     .Cell(2, 3).Text = RST.Fields("规格").Value
                     .Cell(3, 3).Text = RST.Fields("单位").Value

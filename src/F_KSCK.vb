@@ -11,7 +11,7 @@ Public Class F_KSCK
         dirname = System.IO.Directory.GetDirectories(Application.StartupPath & "\SYSTEM\")
         For i = 0 To dirname.Length - 1
             Dim pname() As String
-            pname = dirname(i).Split("\")
+            pname = dirname(i).Split("\"c, "/"c)
             TreeView1.Nodes.Add(pname(pname.Length - 1))
             TreeView2.Nodes.Add(pname(pname.Length - 1))
         Next
@@ -229,7 +229,7 @@ Public Class F_KSCK
         If Dir(Application.StartupPath & "\SYSTEM\" & e.Node.Text & "\新建工程\") <> "" Then
             Dim FL() As String
             For Each foundFile As String In My.Computer.FileSystem.GetFiles(Application.StartupPath & "\SYSTEM\" & e.Node.Text & "\新建工程\")
-                FL = foundFile.Split("\")
+                FL = foundFile.Split("\"c, "/"c)
                 ' Only names whose last character is "p" are listed, as in "*.qzp".
                 If Microsoft.VisualBasic.Right(FL(FL.Length - 1), 1) = "p" Then
                     Grid1.AddItem(FL(FL.Length - 1), True)
@@ -242,7 +242,7 @@ Public Class F_KSCK
         If Dir(Application.StartupPath & "\SYSTEM\" & e.Node.Text & "\示例工程\") <> "" Then
             Dim FL() As String
             For Each foundFile As String In My.Computer.FileSystem.GetFiles(Application.StartupPath & "\SYSTEM\" & e.Node.Text & "\示例工程\")
-                FL = foundFile.Split("\")
+                FL = foundFile.Split("\"c, "/"c)
                 If Microsoft.VisualBasic.Right(FL(FL.Length - 1), 1) = "p" Then
                     Grid3.AddItem(FL(FL.Length - 1), True)
                 End If

@@ -473,7 +473,7 @@ Partial Public Class FrmMAIN
         Dim ThreeSplits() As String
         Dim ThreeName As String
         For Each dir In My.Computer.FileSystem.GetFiles(Application.StartupPath & "\TEMP\")
-            ThreeSplits = dir.Split("\"c) '获取文件名
+            ThreeSplits = dir.Split("\"c, "/"c) '获取文件名
             ThreeName = ThreeSplits(ThreeSplits.Length - 1)
             If Strings.Right(ThreeName, 3) = "qzp" Then
 

@@ -303,16 +303,16 @@ Partial Public Class FrmMAIN
     Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
         On Error Resume Next
         Me.TabControl3.SelectTab(3)
-        ' The search resumes at CZ, the row after the previous hit. Reaching the last row without
-        ' a hit resets CZ to 1, so the next click wraps around. An empty search text matches the
-        ' first row searched.
+        ' The search resumes at CZ, the row after the previous hit. Reaching the last row, with
+        ' or without a hit there, sets CZ back to 1, so the next click wraps around. An empty
+        ' search text matches the first row searched.
         For i = CZ To FXMQD.GridM.Rows - 1
 
             If InStr(1, FXMQD.GridM.Cell(i, 6).Text, Me.ToolStripTextBox1.Text) <> 0 Then
 
                 FXMQD.GridM.Cell(i, 6).SetFocus()
 
-                CZ = i + 1
+                CZ = i Mod (FXMQD.GridM.Rows - 1) + 1
 
                 Exit For
             End If

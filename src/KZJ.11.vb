@@ -233,9 +233,10 @@ Partial Public Class KZJ
                 Exit Sub
         End Select
         Grid1.ActiveCell.Text = ToDBC(Grid1.ActiveCell.Text)
-        ' A save happens only when both xg and xsbd are True.
+        ' A save happens only when both xg and xsbd are True. save reprices before baocun writes
+        ' the row, as the other panels' handlers do.
         If xg = True And xsbd = True Then
-            baocun(Grid1.TopRow, Grid1.ActiveCell.Row, Grid1.ActiveCell.Col)
+            save(Grid1.TopRow, Grid1.ActiveCell.Row, Grid1.ActiveCell.Col)
         End If
     End Sub
     '-----------材料价格修改---------------------

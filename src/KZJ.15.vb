@@ -141,19 +141,20 @@ Partial Public Class KZJ
             Case 4
 
                 With FJCDJ.GridM
-                    ' Codes are counted across the whole FJCDJ grid, whatever DFA is.
+                    ' Codes are counted across the whole FJCDJ grid, whatever DFA is. Grid2's values
+                    ' are in column 3, as in the case above; column 2 holds the 选用 ticks.
                     For i = 2 To .Rows - 1
                         '整个工程查找编码
-                        If Microsoft.VisualBasic.Left(.Cell(i, 5).Text, 9) = Grid2.Cell(1, 2).Text Then NEWCOde += 1
+                        If Microsoft.VisualBasic.Left(.Cell(i, 5).Text, 9) = Grid2.Cell(1, 3).Text Then NEWCOde += 1
                     Next
                     Dim curRow As Short = .ActiveCell.Row
                     If curRow > 0 Then
                         YNCX = False
-                        .Cell(curRow, 5).Text = Grid2.Cell(1, 2).Text & Format(NEWCOde + 1, "000")
+                        .Cell(curRow, 5).Text = Grid2.Cell(1, 3).Text & Format(NEWCOde + 1, "000")
 
-                        .Cell(curRow, 6).Text = Grid2.Cell(2, 2).Text & Chr(10) & Grid2.Cell(4, 2).Text
+                        .Cell(curRow, 6).Text = Grid2.Cell(2, 3).Text & Chr(10) & Grid2.Cell(4, 3).Text
                         .Cell(curRow, 6).WrapText = True '单元格换行
-                        .Cell(curRow, 10).Text = Grid2.Cell(3, 2).Text
+                        .Cell(curRow, 10).Text = Grid2.Cell(3, 3).Text
                         YNCX = True
                         ffcx()
 

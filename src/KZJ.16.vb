@@ -539,10 +539,11 @@ Partial Public Class KZJ
         YNCX = False
         With Me.GridM
             ' Only rows marked 引用单价 are reset. Column 15 is unlocked, and ffcx runs after YNCX is
-            ' back on.
+            ' back on. The mark goes first, so the recalculation that clearing column 15 starts no
+            ' longer copies the source price back.
             If .Cell(.ActiveCell.Row, 23).Text = "引用单价" Then
-                .Cell(.ActiveCell.Row, 15).Text = ""
                 .Cell(.ActiveCell.Row, 23).Text = ""
+                .Cell(.ActiveCell.Row, 15).Text = ""
                 .Cell(.ActiveCell.Row, 35).Text = ""
                 .Cell(.ActiveCell.Row, 31).Text = ""
                 .Cell(.ActiveCell.Row, 15).Locked = False

@@ -3,11 +3,14 @@ Partial Public Class KZJ
     Inherits System.Windows.Forms.Form
 
     Private Sub ToolStripMenuItem20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem20.Click
-        dlf_kbf.ShowDialog()
+        ' A new dialog each time, so that it loads the active row (a closed dialog is only hidden).
+        Dim F_kbf As New dlf_kbf
+        F_kbf.ShowDialog()
     End Sub
     Private Sub ToolStripMenuItem41_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem41.Click
         '人员经常费
-        dlf_ryjcf.ShowDialog()
+        Dim F_ryjcf As New dlf_ryjcf
+        F_ryjcf.ShowDialog()
     End Sub
     Private Sub ToolStripMenuItem43_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem43.Click
         ' DLFKEY is set before the dialog is created and shown, so anything that reads it while

@@ -797,7 +797,8 @@ Module Module1
     Public Sub DOGN()
         Dim dogObj As New Dog
         If Dog.f1() = 1 Then
-            DOGNUMBER = Dog.f26(4, dogObj.dogCode)
+            Dog.f26(4, dogObj.dogCode)
+            DOGNUMBER = dogObj.dogCode
         End If
         dogObj = Nothing
     End Sub

@@ -262,6 +262,7 @@ Public Class QDDRGX
                 .Refresh()
             End With
             MsgBox("导入完成！", MsgBoxStyle.Information)
+            Me.Close()
             Me.Dispose()
         Catch ex As Exception
             MsgBox(ex.ToString)
@@ -362,8 +363,10 @@ Public Class QDDRGX
                 .Refresh()
             End With
             MsgBox("操作完毕，共导入" & qj & "条清单，更新" & qi & "条清单", MsgBoxStyle.Information)
-            ' The form is disposed only after a successful run. After an error it stays open with
-            ' the message shown.
+            ' The form is closed and disposed only after a successful run. After an error it stays
+            ' open with the message shown. Closing it first lets the modal loop end as usual, so the
+            ' main window is enabled again.
+            Me.Close()
             Me.Dispose()
         Catch ex As Exception
             MsgBox(ex.ToString)

@@ -1985,6 +1985,9 @@ Public Class sjcl
                     FYTJ_CSF = 0
                     FYTJ_JJF = 0
                     FYTJ_LRF = 0
+                    FYTJ_CLBC = 0
+                    FYTJ_RGBC = 0
+                    FYTJ_SJF = 0
                     For i = 1 To .Rows - 1
                         If .Cell(i, 39).Text <> "" Then
                             strtemp1 = .Cell(i, 39).Text.Split(",")

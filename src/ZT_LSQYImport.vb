@@ -40,15 +40,15 @@ Public Class ZT_LSQYImport
         Dim sbguid = GetGuidByAtype(1)
         ' A missing manage node for one speciality clears mysuccess but does not stop the other
         ' imports. It only skips the locking and closing at the end.
-        If sbguid <> "" Then ImportBudgetNode(sbguid, 1) Else : MsgBox("建设工程管理节点不存在！") : mysuccess = False
+        If sbguid <> "" Then ImportBudgetNode(sbguid, 1) Else MsgBox("建设工程管理节点不存在！") : mysuccess = False
         My.Forms.Tenderfrm.Label2.Text = "正在导入永久工程量清单表-机电设备及安装工程..."
         My.Forms.Tenderfrm.ProgressBar1.Value = 30
         sbguid = GetGuidByAtype(2)
-        If sbguid <> "" Then ImportBudgetNode(sbguid, 2) Else : MsgBox("机电设备及安装工程管理节点不存在！") : mysuccess = False
+        If sbguid <> "" Then ImportBudgetNode(sbguid, 2) Else MsgBox("机电设备及安装工程管理节点不存在！") : mysuccess = False
         My.Forms.Tenderfrm.Label2.Text = "正在导入永久工程量清单表-金属结构设备及安装工程..."
         My.Forms.Tenderfrm.ProgressBar1.Value = 40
         sbguid = GetGuidByAtype(11)
-        If sbguid <> "" Then ImportBudgetNode(sbguid, 11) Else : MsgBox("金属结构设备及安装工程管理节点不存在！") : mysuccess = False
+        If sbguid <> "" Then ImportBudgetNode(sbguid, 11) Else MsgBox("金属结构设备及安装工程管理节点不存在！") : mysuccess = False
         My.Forms.Tenderfrm.Label2.Text = "正在导入施工临时工程清单表..."
         My.Forms.Tenderfrm.ProgressBar1.Value = 50
         ImportMeasuresNode()

@@ -172,9 +172,9 @@ Public Class ZT_ZJTender
 
         SQLstr = SQLstr & "'" & ZT_PGuid & "'," & ZT_AreaID & ",2"
 
-        SQLstr = SQLstr & ",'" & SqlStr(ConsUnit) & "','" & SqlStr(ConsDate) & "','" & SqlStr(ConsWriteUnit) & "'"
+        SQLstr = SQLstr & ",'" & Me.SqlStr(ConsUnit) & "','" & Me.SqlStr(ConsDate) & "','" & Me.SqlStr(ConsWriteUnit) & "'"
 
-        SQLstr = SQLstr & ",'" & SqlStr(ConsArea) & "','" & SqlStr(ConsNum) & "','" & SqlStr(ConsPer) & "')"
+        SQLstr = SQLstr & ",'" & Me.SqlStr(ConsArea) & "','" & Me.SqlStr(ConsNum) & "','" & Me.SqlStr(ConsPer) & "')"
         CNN.Execute(SQLstr)
 
         Return True
@@ -245,7 +245,7 @@ Public Class ZT_ZJTender
 
                     ' The sign tag becomes mano_SpecType and is written as a number without
                     ' quotes.
-                    SQLstr = SQLstr & ",'" & SqlStr(.Cell(i, 6).Text) & "',2,0," & .Cell(i, 21).Tag & ",1,0,0," & FXMQD.GridM.Cell(i, 17).DoubleValue() + FXMQD.GridM.Cell(i, 18).DoubleValue() & ")"
+                    SQLstr = SQLstr & ",'" & Me.SqlStr(.Cell(i, 6).Text) & "',2,0," & .Cell(i, 21).Tag & ",1,0,0," & FXMQD.GridM.Cell(i, 17).DoubleValue() + FXMQD.GridM.Cell(i, 18).DoubleValue() & ")"
                     CNN.Execute(SQLstr)
                     j += 1
                 End If
@@ -292,9 +292,9 @@ Public Class ZT_ZJTender
             SQLstr = SQLstr & "buno_Unit,buno_Amount,buno_Type,buno_BidPriceHyder,buno_BidTenderTotal,buno_EquPriceHyder,buno_EquTenderTotal,buno_Memo,buno_JobIdentity,buno_Code,buno_JobContent) values "
             ' The section row becomes a root budget node with the zero GUID, placed under its own
             ' management node.
-            SQLstr = SQLstr & "('" & ZT_PGuid & "','" & tempStr & "','00000000-0000-0000-0000-000000000000','','001','" & SqlStr(.Cell(AIndex, 3).Text) & "','" & SqlStr(.Cell(AIndex, 6).Text)
-            SQLstr = SQLstr & "','" & SqlStr(.Cell(AIndex, 10).Text) & "',1,0," & .Cell(AIndex, 15).DoubleValue & "," & .Cell(AIndex, 17).DoubleValue & "," & .Cell(AIndex, 16).DoubleValue & "," & .Cell(AIndex, 18).DoubleValue
-            SQLstr = SQLstr & ",'" & SqlStr(.Cell(AIndex, 20).Text) & "','" & SqlStr(.Cell(AIndex, 7).Text) & "','" & SqlStr(.Cell(AIndex, 5).Text) & "','" & SqlStr(.Cell(AIndex, 19).Text) & "')"
+            SQLstr = SQLstr & "('" & ZT_PGuid & "','" & tempStr & "','00000000-0000-0000-0000-000000000000','','001','" & Me.SqlStr(.Cell(AIndex, 3).Text) & "','" & Me.SqlStr(.Cell(AIndex, 6).Text)
+            SQLstr = SQLstr & "','" & Me.SqlStr(.Cell(AIndex, 10).Text) & "',1,0," & .Cell(AIndex, 15).DoubleValue & "," & .Cell(AIndex, 17).DoubleValue & "," & .Cell(AIndex, 16).DoubleValue & "," & .Cell(AIndex, 18).DoubleValue
+            SQLstr = SQLstr & ",'" & Me.SqlStr(.Cell(AIndex, 20).Text) & "','" & Me.SqlStr(.Cell(AIndex, 7).Text) & "','" & Me.SqlStr(.Cell(AIndex, 5).Text) & "','" & Me.SqlStr(.Cell(AIndex, 19).Text) & "')"
 
             CNN.Execute(SQLstr)
 
@@ -361,11 +361,11 @@ Public Class ZT_ZJTender
                     SQLstr = "INSERT INTO td_BudgetNode (buno_ProjectID,buno_ManageNodeID,buno_BudgetNodeID,buno_ParentID,buno_IdxCode,buno_Idx,buno_Name,"
                     SQLstr = SQLstr & "buno_Unit,buno_Amount,buno_Type,buno_BidPriceHyder,buno_BidTenderTotal,buno_EquPriceHyder,buno_EquTenderTotal,buno_Memo,buno_BudgetType,buno_JobIdentity,buno_Code,buno_JobContent) values "
                     SQLstr = SQLstr & "('" & ZT_PGuid & "','" & tempStr & "','" & .Cell(i + AIndex, 1).Tag & "','" & IDX(tempj - 1)
-                    SQLstr = SQLstr & "','" & B(tempj) & "','" & SqlStr(.Cell(i + AIndex, 3).Text) & "','" & SqlStr(.Cell(i + AIndex, 6).Text)
+                    SQLstr = SQLstr & "','" & B(tempj) & "','" & Me.SqlStr(.Cell(i + AIndex, 3).Text) & "','" & Me.SqlStr(.Cell(i + AIndex, 6).Text)
                     ' The amount is written as text, inside quotes.
-                    SQLstr = SQLstr & "','" & SqlStr(.Cell(i + AIndex, 10).Text) & "','" & amount & "'," & pr & "," & .Cell(i + AIndex, 15).DoubleValue & "," & .Cell(i + AIndex, 17).DoubleValue & "," & .Cell(i + AIndex, 16).DoubleValue & "," & .Cell(i + AIndex, 18).DoubleValue
-                    SQLstr = SQLstr & ",'" & SqlStr(.Cell(i + AIndex, 20).Text) & "'," & ty
-                    SQLstr = SQLstr & ",'" & SqlStr(.Cell(AIndex + i, 7).Text) & "','" & SqlStr(.Cell(AIndex + i, 5).Text) & "','" & SqlStr(.Cell(AIndex + i, 19).Text) & "')"
+                    SQLstr = SQLstr & "','" & Me.SqlStr(.Cell(i + AIndex, 10).Text) & "','" & amount & "'," & pr & "," & .Cell(i + AIndex, 15).DoubleValue & "," & .Cell(i + AIndex, 17).DoubleValue & "," & .Cell(i + AIndex, 16).DoubleValue & "," & .Cell(i + AIndex, 18).DoubleValue
+                    SQLstr = SQLstr & ",'" & Me.SqlStr(.Cell(i + AIndex, 20).Text) & "'," & ty
+                    SQLstr = SQLstr & ",'" & Me.SqlStr(.Cell(AIndex + i, 7).Text) & "','" & Me.SqlStr(.Cell(AIndex + i, 5).Text) & "','" & Me.SqlStr(.Cell(AIndex + i, 19).Text) & "')"
 
                     CNN.Execute(SQLstr)
                 End If
@@ -396,10 +396,10 @@ Public Class ZT_ZJTender
         With FXMQD.GridM
             SQLstr = "INSERT INTO td_MeasuresNode (meno_ProjectID,meno_ManageNodeID,meno_MeasuresNodeID,meno_ParentID,meno_IdxCode,meno_Idx,meno_Name,"
             SQLstr = SQLstr & "meno_Unit,meno_Amount,meno_Type,meno_Memo,meno_BidPriceHyder,meno_BidTenderTotal,meno_JobIdentity,meno_Code,meno_JobContent) values "
-            SQLstr = SQLstr & "('" & ZT_PGuid & "','" & BudgetNode & "','00000000-0000-0000-0000-000000000000','','001','" & SqlStr(.Cell(AIndex, 3).Text) & "','" & SqlStr(.Cell(AIndex, 6).Text) & "'"
-            SQLstr = SQLstr & ",'" & SqlStr(.Cell(AIndex, 10).Text) & "',1,0,'" & SqlStr(.Cell(AIndex, 20).Text) & "'"
+            SQLstr = SQLstr & "('" & ZT_PGuid & "','" & BudgetNode & "','00000000-0000-0000-0000-000000000000','','001','" & Me.SqlStr(.Cell(AIndex, 3).Text) & "','" & Me.SqlStr(.Cell(AIndex, 6).Text) & "'"
+            SQLstr = SQLstr & ",'" & Me.SqlStr(.Cell(AIndex, 10).Text) & "',1,0,'" & Me.SqlStr(.Cell(AIndex, 20).Text) & "'"
             SQLstr = SQLstr & "," & .Cell(AIndex, 15).DoubleValue & "," & .Cell(AIndex, 17).DoubleValue
-            SQLstr = SQLstr & ",'" & SqlStr(.Cell(AIndex, 7).Text) & "','" & SqlStr(.Cell(AIndex, 5).Text) & "','" & SqlStr(.Cell(AIndex, 19).Text) & "')"
+            SQLstr = SQLstr & ",'" & Me.SqlStr(.Cell(AIndex, 7).Text) & "','" & Me.SqlStr(.Cell(AIndex, 5).Text) & "','" & Me.SqlStr(.Cell(AIndex, 19).Text) & "')"
 
             CNN.Execute(SQLstr)
             k = Int(.Cell(AIndex, 5).Tag)
@@ -445,10 +445,10 @@ Public Class ZT_ZJTender
                     SQLstr = "INSERT INTO td_MeasuresNode (meno_ProjectID,meno_ManageNodeID,meno_MeasuresNodeID,meno_ParentID,meno_IdxCode,meno_Idx,meno_Name,"
                     SQLstr = SQLstr & "meno_Unit,meno_Amount,meno_Type,meno_Memo,meno_BidPriceHyder,meno_BidTenderTotal,meno_JobIdentity,meno_Code,meno_JobContent) values "
                     SQLstr = SQLstr & "('" & ZT_PGuid & "','" & BudgetNode & "','" & .Cell(i + AIndex, 1).Tag & "','" & IDX(k - 1)
-                    SQLstr = SQLstr & "','" & B(k) & "','" & SqlStr(.Cell(i + AIndex, 3).Text) & "','" & SqlStr(.Cell(i + AIndex, 6).Text)
-                    SQLstr = SQLstr & "','" & SqlStr(.Cell(i + AIndex, 10).Text) & "','" & amount & "'," & pr & ",'" & SqlStr(.Cell(i + AIndex, 20).Text) & "'"
+                    SQLstr = SQLstr & "','" & B(k) & "','" & Me.SqlStr(.Cell(i + AIndex, 3).Text) & "','" & Me.SqlStr(.Cell(i + AIndex, 6).Text)
+                    SQLstr = SQLstr & "','" & Me.SqlStr(.Cell(i + AIndex, 10).Text) & "','" & amount & "'," & pr & ",'" & Me.SqlStr(.Cell(i + AIndex, 20).Text) & "'"
                     SQLstr = SQLstr & "," & .Cell(i + AIndex, 15).DoubleValue & "," & .Cell(i + AIndex, 17).DoubleValue
-                    SQLstr = SQLstr & ",'" & SqlStr(.Cell(AIndex + i, 7).Text) & "','" & SqlStr(.Cell(AIndex + i, 5).Text) & "','" & SqlStr(.Cell(AIndex + i, 19).Text) & "')"
+                    SQLstr = SQLstr & ",'" & Me.SqlStr(.Cell(AIndex + i, 7).Text) & "','" & Me.SqlStr(.Cell(AIndex + i, 5).Text) & "','" & Me.SqlStr(.Cell(AIndex + i, 19).Text) & "')"
 
                     CNN.Execute(SQLstr)
                 End If
@@ -481,9 +481,9 @@ Public Class ZT_ZJTender
         With FXMQD.GridM
             SQLstr = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             SQLstr = SQLstr & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type) values "
-            SQLstr = SQLstr & "('" & ZT_PGuid & "','" & BudgetNode & "','00000000-0000-0000-0000-000000000000','','001','" & SqlStr(.Cell(AIndex, 3).Text) & "','" & SqlStr(.Cell(AIndex, 6).Text)
-            SQLstr = SQLstr & "','" & SqlStr(.Cell(AIndex, 10).Text) & "','1'," & .Cell(AIndex, 17).DoubleValue
-            SQLstr = SQLstr & "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlStr(.Cell(AIndex, 20).Text) & "',0)"
+            SQLstr = SQLstr & "('" & ZT_PGuid & "','" & BudgetNode & "','00000000-0000-0000-0000-000000000000','','001','" & Me.SqlStr(.Cell(AIndex, 3).Text) & "','" & Me.SqlStr(.Cell(AIndex, 6).Text)
+            SQLstr = SQLstr & "','" & Me.SqlStr(.Cell(AIndex, 10).Text) & "','1'," & .Cell(AIndex, 17).DoubleValue
+            SQLstr = SQLstr & "," & .Cell(AIndex, 17).DoubleValue & ",'" & Me.SqlStr(.Cell(AIndex, 20).Text) & "',0)"
 
             CNN.Execute(SQLstr)
 
@@ -529,9 +529,9 @@ Public Class ZT_ZJTender
                     SQLstr = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
                     SQLstr = SQLstr & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type) values "
                     SQLstr = SQLstr & "('" & ZT_PGuid & "','" & BudgetNode & "','" & .Cell(i + AIndex, 1).Tag & "','" & IDX(k - 1)
-                    SQLstr = SQLstr & "','" & B(k) & "','" & SqlStr(.Cell(i + AIndex, 3).Text) & "','" & SqlStr(.Cell(i + AIndex, 6).Text)
-                    SQLstr = SQLstr & "','" & SqlStr(.Cell(i + AIndex, 10).Text) & "','" & SqlStr(h) & "'," & p
-                    SQLstr = SQLstr & "," & .Cell(i + AIndex, 17).DoubleValue & ",'" & SqlStr(.Cell(i + AIndex, 20).Text) & "',0)"
+                    SQLstr = SQLstr & "','" & B(k) & "','" & Me.SqlStr(.Cell(i + AIndex, 3).Text) & "','" & Me.SqlStr(.Cell(i + AIndex, 6).Text)
+                    SQLstr = SQLstr & "','" & Me.SqlStr(.Cell(i + AIndex, 10).Text) & "','" & Me.SqlStr(h) & "'," & p
+                    SQLstr = SQLstr & "," & .Cell(i + AIndex, 17).DoubleValue & ",'" & Me.SqlStr(.Cell(i + AIndex, 20).Text) & "',0)"
 
                     CNN.Execute(SQLstr)
                 End If
@@ -622,7 +622,7 @@ Public Class ZT_ZJTender
 
     ''' <summary>
     ''' Doubles each single quote so text stays inside its quoted SQL value. Example: a'b becomes
-    ''' a''b.
+    ''' a''b. Names ignore case, so where a local SQLstr is declared it is called as Me.SqlStr.
     ''' </summary>
     Private Function SqlStr(ByVal s As String) As String
         '单引号转义

@@ -341,8 +341,9 @@ Public Class loadexcel
             .AutoRedraw = True
             .Refresh()
         End With
-        ' The form closes itself once the import has finished.
-        Me.Dispose()
+        ' The form closes itself once the import has finished; FormClosed disposes it. Closing it
+        ' first lets the modal loop end as usual, so the main window is enabled again.
+        Me.Close()
     End Sub
     Private Sub ToolStripComboBox1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.TextChanged
         On Error Resume Next
@@ -352,9 +353,9 @@ Public Class loadexcel
         Grid0.DataSource = ad.Tables(0)
         Grid0.AutoRedraw = True
         Grid1.AutoRedraw = False
-        ' Grid1 takes one row fewer than Grid0 and copies rows 0 to Rows-2, leaving out column 0.
-        ' With 11 rows in Grid0, Grid1 gets rows 0 to 9.
-        Grid1.Rows = Grid0.Rows - 1
+        ' Grid1 takes every row of Grid0, leaving out column 0. With 11 rows in Grid0, Grid1 gets
+        ' rows 0 to 10, so the sheet's last row is imported too.
+        Grid1.Rows = Grid0.Rows
         Grid1.Cols = Grid0.Cols
         For i = 0 To Grid1.Rows - 1
             For j = 1 To Grid1.Cols - 1
@@ -387,7 +388,7 @@ Public Class loadexcel
             Grid0.DataSource = ad.Tables(0)
             Grid0.AutoRedraw = True
             Grid1.AutoRedraw = False
-            Grid1.Rows = Grid0.Rows - 1
+            Grid1.Rows = Grid0.Rows
             Grid1.Cols = Grid0.Cols
             For i = 0 To Grid1.Rows - 1
                 For j = 1 To Grid1.Cols - 1

@@ -48,14 +48,20 @@ Public Module UI
     ''' <summary>Runs a test's steps on the UI thread and hands back what they threw.</summary>
     Public Sub Run(ByVal steps As Action)
         Ensure()
+        If Not ctx.InvokeRequired Then
+            steps()
+            Return
+        End If
         Dim fault As Exception = Nothing
-        ctx.Invoke(Sub()
-                       Try
-                           steps()
-                       Catch ex As Exception
-                           fault = ex
-                       End Try
-                   End Sub)
+        Dim done = ctx.BeginInvoke(New Action(Sub()
+                                                  Try
+                                                      steps()
+                                                  Catch ex As Exception
+                                                      fault = ex
+                                                  End Try
+                                              End Sub))
+        ' A step that never returns fails its test instead of holding up the whole run.
+        If Not done.AsyncWaitHandle.WaitOne(120000) Then Throw New TimeoutException("The UI thread did not return in 120 s.")
         If fault IsNot Nothing Then Throw New Exception(fault.Message, fault)
     End Sub
 
@@ -90,5 +96,21 @@ Public Module UI
                 If Not m.Visible Then m.Show()
             End Sub)
         Return m
+    End Function
+
+    ''' <summary>
+    ''' Starts the main window, copies the shipped sample project (SYSTEM\[01]浙江水利\示例工程\示例工程.qzp) to a
+    ''' fresh temp path and opens it as 打开工程 does (Stpath, then dk.h → DKGC.MSBEL); returns that path.
+    ''' </summary>
+    Public Function OpenSample() As String
+        Main()
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-" & Guid.NewGuid().ToString("N") & ".qzp")
+        IO.File.Copy(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "示例工程", "示例工程.qzp"), path)
+        Run(Sub()
+                garvidor.Stpath = path
+                garvidor.dk.h()
+                If Not garvidor.XMQDmovel Then Throw New Exception("示例工程 did not open: " & String.Join(" / ", Messages))
+            End Sub)
+        Return path
     End Function
 End Module

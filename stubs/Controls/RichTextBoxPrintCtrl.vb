@@ -23,5 +23,39 @@ Namespace Global.RichTextBoxPrintCtrl.RichTextBoxPrintCtrl
             End Using
             Return charFrom + zs
         End Function
+
+        ''' <summary>
+        ''' As RichTextBox.SaveFile; RTF is written with each character above 255 as \uN? (Mono's writer puts it as
+        ''' \'XXXX, four hex digits, which no reader takes back).
+        ''' </summary>
+        Public Shadows Sub SaveFile(ByVal path As String, ByVal fileType As System.Windows.Forms.RichTextBoxStreamType)
+            If fileType <> System.Windows.Forms.RichTextBoxStreamType.RichText Then MyBase.SaveFile(path, fileType) : Return
+            Dim rtf As String = MyBase.Rtf
+            Dim sb As New System.Text.StringBuilder
+            ' The escapes follow the text's characters above 127 in order, after the font table.
+            Dim p As Integer = rtf.IndexOf("{\fonttbl", StringComparison.Ordinal)
+            If p >= 0 Then
+                Dim depth As Integer = 0
+                Do
+                    If rtf(p) = "{"c Then depth += 1
+                    If rtf(p) = "}"c Then depth -= 1
+                    p += 1
+                Loop While depth > 0 AndAlso p < rtf.Length
+            Else
+                p = 0
+            End If
+            sb.Append(rtf, 0, p)
+            For Each ch As Char In Text
+                If AscW(ch) < 128 Then Continue For
+                Dim esc As String = "\'" & AscW(ch).ToString("X2")
+                Dim q As Integer = rtf.IndexOf(esc, p, StringComparison.Ordinal)
+                If q < 0 Then Continue For
+                sb.Append(rtf, p, q - p)
+                sb.Append(If(AscW(ch) > 255, "\u" & CShort(AscW(ch) - If(AscW(ch) > 32767, 65536, 0)).ToString() & "?", esc))
+                p = q + esc.Length
+            Next
+            sb.Append(rtf, p, rtf.Length - p)
+            System.IO.File.WriteAllText(path, sb.ToString(), System.Text.Encoding.ASCII)
+        End Sub
     End Class
 End Namespace

@@ -364,6 +364,8 @@ Namespace Global.FlexCell
         End Sub
 
         Public Sub SelectCells()
+            ' A range in the fixed column alone (the row headers) selects its whole rows, as a click on them does.
+            If c2 < mGrid.FixedCols AndAlso mGrid.Cols > mGrid.FixedCols Then mGrid.SetSel(r1, mGrid.FixedCols, r2, mGrid.Cols - 1, r1, mGrid.FixedCols) : mGrid.EnsureVisible(r1, mGrid.FixedCols) : Return
             mGrid.SetSel(r1, c1, r2, c2, r1, c1)
             mGrid.EnsureVisible(r1, c1)
         End Sub

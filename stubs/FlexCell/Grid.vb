@@ -1330,6 +1330,7 @@ Namespace Global.FlexCell
 
         Protected Overrides Sub OnDoubleClick(ByVal e As EventArgs)
             MyBase.OnDoubleClick(e)
+            If IsDisposed Then Return
             Dim p As Point = PointToClient(Cursor.Position)
             Dim r, c As Integer
             If HitRC(p.X, p.Y, r, c) AndAlso r >= mFixedRows AndAlso c >= mFixedCols AndAlso Not mEditing Then

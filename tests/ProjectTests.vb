@@ -1,0 +1,355 @@
+' J2 新建工程 (F_KSCK), J3 打开工程 (DKGC, XMLupdate), J4 保存工程/另存/另存为模板/关闭时保存 (BCGC.baocun),
+' J5 工程加密 (MMCT), 工程解锁 (UNLOCKED), 绑定加密狗号 (BDSH).
+Imports System.Windows.Forms
+
+Public Class ProjectTests
+    Private Shared ReadOnly Module01 As String = IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利")
+
+    <Fact>
+    Public Sub NewProject_CopiesTheTemplateAndOpensIt()
+        Dim m = UI.Main()
+        Dim path = NewPath()
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim k = DirectCast(f, F_KSCK)
+                                                    k.Grid1.Cell(1, 1).SetFocus()
+                                                    UI.Answers.Enqueue(FileAnswer(path))
+                                                    k.Button2.PerformClick()
+                                                End Sub))
+        UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
+        UI.Run(Sub()
+                   Assert.Equal(path, garvidor.Stpath)
+                   Assert.Equal(2, garvidor.FXMQD.GridM.Rows)
+                   Assert.Equal("分类分项工程", garvidor.FXMQD.GridM.Cell(1, 6).Text)
+                   Assert.Equal("garvidor-" & path, m.Text)
+               End Sub)
+        ' The new file is the template with its own 项目ID.
+        Assert.NotEqual("", Node(path, "文件保存说明/项目ID").InnerText)
+        Assert.Equal("", Node(IO.Path.Combine(Module01, "新建工程", "新建工程.qzp"), "文件保存说明/项目ID").InnerText)
+    End Sub
+
+    <Fact>
+    Public Sub Sample_OpensFromTheSampleTab()
+        Dim m = UI.Main()
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim k = DirectCast(f, F_KSCK)
+                                                    k.TabControl1.SelectedTab = k.TabPage5
+                                                    k.Grid3.Cell(1, 1).SetFocus()
+                                                    k.Button6.PerformClick()
+                                                End Sub))
+        UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
+        UI.Run(Sub()
+                   Assert.EndsWith("\示例工程\示例工程.qzp", garvidor.Stpath)
+                   Assert.Equal(6, garvidor.FXMQD.GridM.Rows)
+                   Assert.Equal("普通混凝土", garvidor.FXMQD.GridM.Cell(5, 6).Text)
+               End Sub)
+        ' Leave no later save pointed at the shipped sample.
+        UI.OpenSample()
+    End Sub
+
+    <Fact>
+    Public Sub Open_ReadsTheChosenFileAndListsItFirst()
+        Dim m = UI.Main()
+        UI.OpenSample()
+        Dim path = NewPath()
+        IO.File.Copy(IO.Path.Combine(Module01, "新建工程", "新建工程.qzp"), path)
+        UI.Messages.Clear()
+        UI.Answers.Enqueue(AddressOf No)
+        UI.Answers.Enqueue(FileAnswer(path))
+        UI.Run(Sub() m.打开工程ToolStripMenuItem.PerformClick())
+        UI.Run(Sub()
+                   Assert.Equal(path, garvidor.Stpath)
+                   Assert.Equal(2, garvidor.FXMQD.GridM.Rows)
+                   Assert.Equal(path, m.ToolStripMenuItem6.Text)
+               End Sub)
+        ' The first recent file opens it again.
+        UI.OpenSample()
+        UI.Answers.Enqueue(AddressOf No)
+        UI.Run(Sub()
+                   m.ToolStripMenuItem6.PerformClick()
+                   Assert.Equal(path, garvidor.Stpath)
+                   Assert.Equal(2, garvidor.FXMQD.GridM.Rows)
+               End Sub)
+        Assert.Equal({"当前有工程文件,需要保存吗?", "当前有工程文件,需要保存吗?"}, UI.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub Open_UpgradesOlderFilesAndRefusesANewerOne()
+        Dim m = UI.Main()
+        Dim v240 = SampleCopy(AddressOf Version240)
+        Dim v239 = SampleCopy(Sub(d)
+                                  Version240(d)
+                                  d.SelectSingleNode("文件保存说明/软件版本").InnerText = "239"
+                              End Sub)
+        Dim v242 = SampleCopy(Sub(d) d.SelectSingleNode("文件保存说明/软件版本").InnerText = "242")
+        UI.Messages.Clear()
+        UI.Run(Sub()
+                   garvidor.Stpath = v240
+                   garvidor.dk.h()
+                   Assert.True(garvidor.XMQDmovel)
+                   garvidor.Stpath = v242
+                   garvidor.dk.h()
+                   Assert.False(garvidor.XMQDmovel)
+                   ' The upgraded file is what gets loaded (A240to241 gives it 营业税), and a refused file blocks no other.
+                   m.ComboBox2.Text = "增值税"
+                   garvidor.Stpath = v239
+                   garvidor.dk.h()
+                   Assert.True(garvidor.XMQDmovel)
+                   Assert.Equal("营业税", m.ComboBox2.Text)
+                   Assert.Equal(6, garvidor.FXMQD.GridM.Rows)
+               End Sub)
+        Assert.Equal({"当前打开的工程文件版本太高，请升级擎洲水利造价软件后再打开。"}, UI.Messages)
+        Assert.Equal("241", Node(v240, "文件保存说明/软件版本").InnerText)
+        Assert.Equal("241", Node(v239, "文件保存说明/软件版本").InnerText)
+        Assert.Equal("240", Node(IO.Path.Combine(Application.StartupPath, "备份", IO.Path.GetFileName(v240)), "文件保存说明/软件版本").InnerText)
+    End Sub
+
+    ''' <summary>A 240 file: no 计税规则 yet.</summary>
+    Private Shared Sub Version240(ByVal d As Xml.XmlElement)
+        d.SelectSingleNode("文件保存说明/软件版本").InnerText = "240"
+        Dim gc = d.SelectSingleNode("一般模式/工程设置")
+        gc.RemoveChild(gc.SelectSingleNode("计税规则"))
+    End Sub
+
+    <Fact>
+    Public Sub Save_ReopensUnchanged()
+        Dim m = UI.Main()
+        Dim path = UI.OpenSample()
+        Dim before As String = Nothing
+        UI.Run(Sub()
+                   garvidor.FXMQD.GridM.Cell(4, 12).Text = "1234"
+                   m.TextBox1.Text = "工作笔记"
+                   before = Bill()
+                   m.保存工程ToolStripMenuItem.PerformClick()
+                   garvidor.FXMQD.GridM.Rows = 1
+                   garvidor.dk.h()
+                   Assert.Equal(before, Bill())
+                   Assert.Equal("1234", garvidor.FXMQD.GridM.Cell(4, 12).Text)
+                   Assert.Equal("工作笔记", m.TextBox1.Text)
+               End Sub)
+        Assert.True(IO.File.Exists(path & ".擎洲水利备份"))
+    End Sub
+
+    <Fact>
+    Public Sub SaveAs_TakesTheEditsAndSaveAsTemplateTakesTheSavedFile()
+        Dim m = UI.Main()
+        Dim path = UI.OpenSample()
+        Dim copy = NewPath()
+        Dim template = NewPath()
+        UI.Run(Sub() garvidor.FXMQD.GridM.Cell(4, 12).Text = "777")
+        UI.Answers.Enqueue(FileAnswer(copy))
+        UI.Run(Sub() m.另存工程ToolStripMenuItem.PerformClick())
+        UI.Run(Sub() garvidor.FXMQD.GridM.Cell(4, 12).Text = "888")
+        UI.Answers.Enqueue(FileAnswer(template))
+        UI.Run(Sub() m.ToolStripMenuItem47.PerformClick())
+        UI.Run(Sub()
+                   Assert.Equal(copy, garvidor.Stpath)
+                   garvidor.Stpath = path
+                   garvidor.dk.h()
+                   Assert.Equal("1000", garvidor.FXMQD.GridM.Cell(4, 12).Text)
+                   garvidor.Stpath = copy
+                   garvidor.dk.h()
+                   Assert.Equal("777", garvidor.FXMQD.GridM.Cell(4, 12).Text)
+               End Sub)
+        Assert.Equal(IO.File.ReadAllText(copy), IO.File.ReadAllText(template))
+    End Sub
+
+    <Fact>
+    Public Sub Close_SavesOnlyWhenAsked()
+        Dim m = UI.Main()
+        Dim path = UI.OpenSample()
+        Dim keepOpen As FormClosingEventHandler = Sub(s, e) e.Cancel = True
+        AddHandler m.FormClosing, keepOpen
+        Try
+            UI.Run(Sub() garvidor.FXMQD.GridM.Cell(4, 12).Text = "555")
+            ' 取消 leaves the file as it was; 保存 saves it before closing.
+            UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub() DirectCast(f, F_GBDHK).Button1.PerformClick()))
+            UI.Run(Sub() m.退出系统ToolStripMenuItem.PerformClick())
+            UI.Run(Sub()
+                       garvidor.dk.h()
+                       Assert.Equal("1000", garvidor.FXMQD.GridM.Cell(4, 12).Text)
+                       garvidor.FXMQD.GridM.Cell(4, 12).Text = "555"
+                   End Sub)
+            UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub() DirectCast(f, F_GBDHK).GBBBC.PerformClick()))
+            UI.Run(Sub() m.退出系统ToolStripMenuItem.PerformClick())
+            UI.Run(Sub()
+                       garvidor.FXMQD.GridM.Rows = 1
+                       garvidor.dk.h()
+                       Assert.Equal("555", garvidor.FXMQD.GridM.Cell(4, 12).Text)
+                   End Sub)
+        Finally
+            RemoveHandler m.FormClosing, keepOpen
+            garvidor.GBLX = 0
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Lock_AsksForThePasswordAndUnlockClearsIt()
+        Dim m = UI.Main()
+        Dim path = UI.OpenSample()
+        UI.Messages.Clear()
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim d = DirectCast(f, MMCT)
+                                                    d.TextBox1.Text = "abcd1234"
+                                                    d.TextBox2.Text = "abcd1234"
+                                                    d.Button1.PerformClick()
+                                                End Sub))
+        UI.Run(Sub()
+                   m.ToolStripMenuItem58.PerformClick()
+                   m.保存工程ToolStripMenuItem.PerformClick()
+               End Sub)
+        Assert.NotEqual("", Node(path, "文件保存说明/密码").InnerText)
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim d = DirectCast(f, Dialogmm)
+                                                    d.TextBox1.Text = "abcd1234"
+                                                    d.OK_Button.PerformClick()
+                                                End Sub))
+        UI.Run(Sub()
+                   garvidor.FXMQD.GridM.Rows = 1
+                   garvidor.dk.h()
+                   Assert.Equal("普通混凝土", garvidor.FXMQD.GridM.Cell(5, 6).Text)
+               End Sub)
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim d = DirectCast(f, UNLOCKED)
+                                                    d.TextBox1.Text = "abcd1234"
+                                                    d.Button1.PerformClick()
+                                                End Sub))
+        UI.Run(Sub() m.ToolStripMenuItem68.PerformClick())
+        Assert.Equal("", Node(path, "文件保存说明/密码").InnerText)
+        UI.Run(Sub()
+                   garvidor.FXMQD.GridM.Rows = 1
+                   garvidor.dk.h()
+                   Assert.Equal("普通混凝土", garvidor.FXMQD.GridM.Cell(5, 6).Text)
+               End Sub)
+        Assert.Equal({"工程已经解锁。"}, UI.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub Password_ShortMismatchedOrWrongIsRefused()
+        Dim m = UI.Main()
+        Dim path = UI.OpenSample()
+        Dim refused As String = Nothing
+        UI.Messages.Clear()
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim d = DirectCast(f, MMCT)
+                                                    d.TextBox1.Text = "abc"
+                                                    d.TextBox2.Text = "abc"
+                                                    UI.Answers.Enqueue(AddressOf Ok)
+                                                    d.Button1.PerformClick()
+                                                    d.TextBox1.Text = "abcd1234"
+                                                    d.TextBox2.Text = "abcd9999"
+                                                    UI.Answers.Enqueue(AddressOf Ok)
+                                                    d.Button1.PerformClick()
+                                                    refused = m.RJCSGRID.Cell(8, 2).Text
+                                                    d.TextBox2.Text = "abcd1234"
+                                                    d.Button1.PerformClick()
+                                                End Sub))
+        UI.Run(Sub()
+                   m.ToolStripMenuItem58.PerformClick()
+                   m.保存工程ToolStripMenuItem.PerformClick()
+               End Sub)
+        Assert.Equal("", refused)
+        ' A wrong password is refused and the dialog stays; 取消 then leaves the file unopened.
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim d = DirectCast(f, Dialogmm)
+                                                    d.TextBox1.Text = "abcd0000"
+                                                    UI.Answers.Enqueue(AddressOf Ok)
+                                                    d.OK_Button.PerformClick()
+                                                    d.Cancel_Button.PerformClick()
+                                                End Sub))
+        UI.Run(Sub()
+                   garvidor.FXMQD.GridM.Rows = 1
+                   garvidor.dk.h()
+                   Assert.False(garvidor.XMQDmovel)
+                   Assert.Equal(1, garvidor.FXMQD.GridM.Rows)
+               End Sub)
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim d = DirectCast(f, UNLOCKED)
+                                                    d.TextBox1.Text = "abcd0000"
+                                                    d.Button1.PerformClick()
+                                                End Sub))
+        UI.Run(Sub() m.ToolStripMenuItem68.PerformClick())
+        Assert.NotEqual("", Node(path, "文件保存说明/密码").InnerText)
+        Assert.Equal({"对不起，密码需要8位", "您输入的2次密码不对。请重新输入。", "密码不对，请重新输入。", "密码不对，不能解锁。"}, UI.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub BindDongle_WritesTheDongleNumberItReads()
+        Dim m = UI.Main()
+        Dim setting = IO.Path.Combine(Application.StartupPath, "SETTING", "SYSTEM", "设置.xml")
+        Dim before = IO.File.ReadAllText(setting)
+        Dim shown As String = Nothing, read As String = Nothing
+        Try
+            UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                        Dim d = DirectCast(f, BDSH)
+                                                        shown = d.TextBox1.Text
+                                                        d.Button2.PerformClick()
+                                                        read = d.TextBox1.Text
+                                                        d.Button1.PerformClick()
+                                                    End Sub))
+            UI.Run(Sub() m.ToolStripMenuItem39.PerformClick())
+            ' The stand-in dongle has no number: nothing was bound, and nothing is read.
+            Assert.Equal("", shown)
+            Assert.Equal("", read)
+            Assert.Equal("", Node(setting, "锁号").InnerText)
+        Finally
+            IO.File.WriteAllText(setting, before)
+        End Try
+    End Sub
+
+    Private Shared Function Bill() As String
+        Dim g = garvidor.FXMQD.GridM
+        Dim sb As New Text.StringBuilder
+        For r = 1 To g.Rows - 1
+            For c = 1 To g.Cols - 1
+                sb.Append(g.Cell(r, c).Text).Append("|")
+            Next
+            sb.Append(g.Cell(r, 5).Tag).Append(vbLf)
+        Next
+        Return sb.ToString()
+    End Function
+
+    Private Shared Function SampleCopy(ByVal change As Action(Of Xml.XmlElement)) As String
+        Dim path = NewPath()
+        Dim doc As New Xml.XmlDocument
+        doc.Load(IO.Path.Combine(Module01, "示例工程", "示例工程.qzp"))
+        change(doc.DocumentElement)
+        doc.Save(path)
+        Return path
+    End Function
+
+    Private Shared Function NewPath() As String
+        Return IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-" & Guid.NewGuid().ToString("N") & ".qzp")
+    End Function
+
+    Private Shared Function Node(ByVal path As String, ByVal xpath As String) As Xml.XmlNode
+        Dim doc As New Xml.XmlDocument
+        doc.Load(path)
+        Return doc.DocumentElement.SelectSingleNode(xpath)
+    End Function
+
+    ''' <summary>Answers the message box shown over another dialog with OK and records its text.</summary>
+    Private Shared Sub Ok(ByVal outer As Form)
+        Dim f = Application.OpenForms.Cast(Of Form)().Last(Function(x) x.Modal AndAlso x.Visible)
+        UI.Messages.Add(UI.MessageText(f))
+        f.DialogResult = DialogResult.OK
+        f.Close()
+    End Sub
+
+    Private Shared Sub No(ByVal f As Form)
+        f.DialogResult = DialogResult.No
+        f.Close()
+    End Sub
+
+    ''' <summary>Answers the open or save file dialog (shown alone or over another dialog): types the path and clicks its OK button.</summary>
+    Private Shared Function FileAnswer(ByVal path As String) As Action(Of Form)
+        Return Sub(outer)
+                   Dim f = Application.OpenForms.Cast(Of Form)().Last(Function(x) x.Modal AndAlso x.Visible)
+                   Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                   Dim d = DirectCast(f.GetType().GetField("owner", flags).GetValue(f), FileDialog)
+                   f.BeginInvoke(Sub()
+                                     DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(d), ComboBox).Text = path
+                                     DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(d), Button).PerformClick()
+                                 End Sub)
+               End Sub
+    End Function
+End Class

@@ -1,0 +1,248 @@
+' J8 套定额 (quota library, F_TQDE and its pickers, the unit-price analysis) and J9 工程量与引用.
+Imports System.Windows.Forms
+Imports garvidor
+
+Public Class QuotaTests
+    ''' <summary>Double-clicks a tree node as the mouse does: the TreeView raises NodeMouseDoubleClick.</summary>
+    Private Shared Sub DoubleClick(ByVal tv As TreeView, ByVal n As TreeNode)
+        GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(tv, {New TreeNodeMouseClickEventArgs(n, MouseButtons.Left, 2, 0, 0)})
+    End Sub
+
+    ''' <summary>Types a unit price into the material library pane, as the user does in 材料库.</summary>
+    Private Shared Sub PriceMaterial(ByVal code As String, ByVal price As String)
+        With FCLK.GRID1
+            For r = 1 To .Rows - 1
+                If .Cell(r, 1).Text = code Then .Cell(r, 8).Text = price
+            Next
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Answers a dialog that opens while an answer is still running (the harness timer does not tick again until its
+    ''' answer returns): a timer of its own waits for the first visible modal form that matches, then acts on it.
+    ''' </summary>
+    Private Shared Sub WhenOpen(ByVal match As Func(Of Form, Boolean), ByVal act As Action(Of Form))
+        Dim tm As New Timer With {.Interval = 100}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Modal AndAlso x.Visible AndAlso match(x))
+                                If f Is Nothing Then Return
+                                tm.Stop()
+                                tm.Dispose()
+                                act(f)
+                            End Sub
+        tm.Start()
+    End Sub
+
+    <Fact>
+    Public Sub J8_ApplyQuotaFromLibrarySearch_AnalysisEditUpdatesRow()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   With FXMQD
+                       .GridM.Cell(4, 6).SetFocus()                 ' 一般土方开挖
+                       .TextBox6.Text = "土方"
+                       .Button1.PerformClick()                      ' 查询
+                       Assert.Equal({"10001→人工挖一般土方 Ⅰ～Ⅱ类土", "10002→人工挖一般土方 Ⅲ类土"}, .TreeView2.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                       .CheckBox1.Checked = True                    ' 静默模式: applies without the dialog
+                       DoubleClick(.TreeView2, .TreeView2.Nodes(0))
+                       Assert.Equal("一般土方开挖", .GridM.Cell(4, 6).Text)
+                       Assert.Equal("10001", .GridM.Cell(5, 5).Text)
+                       Assert.Equal("100m3", .GridM.Cell(5, 10).Text)
+                       Assert.Equal("浙江水利建筑", .GridM.Cell(5, 23).Text)
+                       Assert.Equal("普通混凝土", .GridM.Cell(6, 6).Text)
+                       Assert.Equal("C0001", .Grid1.Cell(1, 1).Text)
+                       Assert.Equal("16.8", .Grid1.Cell(1, 6).Text)
+
+                       PriceMaterial("C0001", "85")
+                       .Grid1.Cell(1, 6).Text = "20"                ' 人工 16.8 → 20 工日 in the analysis
+                       Assert.Equal("1700.00", .Grid3.Cell(1, 6).Text)
+                       Assert.StartsWith("1700,", .GridM.Cell(5, 27).Text)
+                       Assert.StartsWith("C0001,16.8,20,", .GridM.Cell(5, 31).Text)
+                       .Grid1.Cell(1, 6).Text = "16.8"
+                       Assert.StartsWith("1428,", .GridM.Cell(5, 27).Text)
+                   End With
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J9_QuantityFormulaReferencesAnotherRow()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   With FXMQD.GridM
+                       .Cell(5, 12).SetFocus()                      ' 普通混凝土, 200 m3
+                       FXMQD.HSJSMI.PerformClick()                  ' 计算式
+                       Dim sx = garvidor.My.MyProject.Forms.F_SXBDS
+                       sx.TextBox1.Text = "<行4,工程量>*0.2+10"
+                       Assert.Equal("210", sx.Label4.Text)
+                       sx.Button1.PerformClick()                    ' 确定
+                       Assert.Equal(210.0, .Cell(5, 12).DoubleValue)
+                       Assert.StartsWith("<" & .Cell(4, 2).Tag & ",12>*0.2+10┆2┊", .Cell(5, 38).Text)
+                   End With
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J8_ConcretePickerBuildsMixFromLibraryTriples()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   Dim before = FHNTK.BG_HNT.Rows
+                   UI.Answers.Enqueue(Sub(f)
+                                          Dim d = CType(f, F_HNTSJXZ)
+                                          d.TabControl1.SelectedIndex = 1     ' 数据库内
+                                          d.TreeView1.SelectedNode = d.TreeView1.Nodes(0).Nodes(0)
+                                          d.Button2.PerformClick()            ' 确定: mix from 混凝土库 through F_HNTZJ
+                                      End Sub)
+                   garvidor.My.MyProject.Forms.F_HNTSJXZ.LX = "混凝土"       ' as DEJZCLXZ.dejzcl opens it
+                   garvidor.My.MyProject.Forms.F_HNTSJXZ.ShowDialog()
+                   With FHNTK.BG_HNT
+                       Assert.Equal(before + 1, .Rows)
+                       Assert.Equal({"纯混凝土", "C20", "42.5", "二级配"}, {.Cell(.Rows - 1, 3).Text, .Cell(.Rows - 1, 4).Text, .Cell(.Rows - 1, 5).Text, .Cell(.Rows - 1, 6).Text})
+                       Dim mix = .Cell(.Rows - 1, 12).Text.Split(","c)
+                       Assert.Equal(12, mix.Length)                        ' code, quantity, coefficient × 4
+                       Assert.Equal({"C0130", "0.289", "C0131", "0.49", "C0120", "0.15"}, {mix(0), mix(1), mix(3), mix(4), mix(9), mix(10)})
+                   End With
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J8_InterpolatedQuotaThroughTheQuotaDialog()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        Dim seen As New List(Of String)
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   FXMQD.GridM.Cell(5, 6).SetFocus()                ' 普通混凝土, no quota yet
+                   UI.Answers.Enqueue(Sub(f)
+                                          Dim tq = CType(f, F_TQDE)
+                                          WhenOpen(Function(x) TypeOf x Is F_DEXZ, Sub(x) PickTwoForInterpolation(CType(x, F_DEXZ), seen))
+                                          tq.Button2.PerformClick()                ' 选择定额
+                                          seen.Add(tq.TextBox1.Text)
+                                          tq.Button9.PerformClick()                ' 确定
+                                      End Sub)
+                   m.ToolStripButton22.PerformButtonClick()          ' 套取定额
+                   Assert.Equal({"请查看abc值输入是否正确", "C0001=21.1", "C0010=5", "10001调"}, seen)
+                   With FXMQD.GridM
+                       Assert.Equal("普通混凝土", .Cell(5, 6).Text)
+                       Assert.Equal("10001", .Cell(6, 5).Text)
+                       Assert.StartsWith("C0001,,21.1,1,1,C0010,,5,1,1", .Cell(6, 31).Text)
+                   End With
+               End Sub)
+    End Sub
+
+    ''' <summary>In 选择定额: finds 土方, takes both quotas, 内插 between them (b = 1, c = 2, a = 1.5), 确定.</summary>
+    Private Shared Sub PickTwoForInterpolation(ByVal dx As F_DEXZ, ByVal seen As List(Of String))
+        dx.TextBox1.Text = "土方"
+        dx.Button1.PerformClick()                                  ' 查询
+        For Each n As TreeNode In dx.TreeView1.Nodes(0).Nodes
+            DoubleClick(dx.TreeView1, n)
+        Next
+        WhenOpen(Function(y) TypeOf y Is F_DENC, Sub(y)
+                                                     Dim nc = CType(y, F_DENC)
+                                                     WhenOpen(Function(z) UI.MessageText(z) IsNot Nothing, Sub(z)
+                                                                                                               seen.Add(UI.MessageText(z))
+                                                                                                               z.Close()
+                                                                                                           End Sub)
+                                                     nc.Button2.PerformClick()      ' 计算 before a, b, c are given
+                                                     nc.TextBox1.Text = "1.5" : nc.TextBox2.Text = "1" : nc.TextBox3.Text = "2"
+                                                     nc.Button2.PerformClick()
+                                                     For r = 1 To nc.Grid1.Rows - 1
+                                                         If nc.Grid1.Cell(r, 0).Text <> "" Then seen.Add(nc.Grid1.Cell(r, 0).Text & "=" & nc.Grid1.Cell(r, 5).Text)
+                                                     Next
+                                                     nc.Button1.PerformClick()      ' 确定
+                                                 End Sub)
+        dx.Button3.PerformClick()                                  ' 内插
+    End Sub
+
+    <Fact>
+    Public Sub J9_ReferencedUnitPrice_BlocksQuotaUntilCancelled()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   With FXMQD.GridM
+                       .Cell(3, 15).Text = "12.5"                    ' 场地平整 单价
+                       .Cell(5, 6).SetFocus()
+                       FXMQD.ToolStripMenuItemyy.PerformClick()      ' 引用单价
+                       Dim yy = garvidor.My.MyProject.Forms.YYDJCT
+                       Dim src = Enumerable.Range(1, yy.Grid1.Rows - 1).First(Function(r) yy.Grid1.Cell(r, 0).Text = "3")
+                       Assert.Equal("12.5", yy.Grid1.Cell(src, 5).Text)
+                       yy.Grid1.Cell(src, 2).SetFocus()
+                       yy.Button1.PerformClick()                     ' 引用
+                       Assert.Equal({"引用单价", "12.5", .Cell(3, 2).Tag}, {.Cell(5, 23).Text, .Cell(5, 15).Text, .Cell(5, 15).Tag})
+
+                       UI.Messages.Clear()
+                       m.ToolStripButton22.PerformButtonClick()       ' 套取定额 is refused on it
+                       .Cell(2, 6).SetFocus()
+                       FXMQD.ToolStripMenuItemyy.PerformClick()      ' a row with children may not reference
+                       Assert.Equal({"当前行引用了单价，不能套定额。请取消引用后再套取。", "当前清单包含子节点，不允许引用单价"}, UI.Messages)
+                       Assert.Equal(6, .Rows)
+
+                       .Cell(5, 6).SetFocus()
+                       FXMQD.ToolStripMenuItemqxyy.PerformClick()    ' 取消引用
+                       Assert.Equal({"", ""}, {.Cell(5, 23).Text, .Cell(5, 15).Text})
+                   End With
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J9_PumpHeightAndDepthFactorsReachTheQuota()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   With FXMQD
+                       .GridM.Cell(4, 6).SetFocus()
+                       .TextBox6.Text = "土方"
+                       .Button1.PerformClick()
+                       .CheckBox1.Checked = True
+                       DoubleClick(.TreeView2, .TreeView2.Nodes(0))   ' 10001 under 一般土方开挖
+                       Assert.Equal("10001", .GridM.Cell(5, 5).Text)
+                       UI.Answers.Enqueue(Sub(f)
+                                              Dim pg = CType(f, FPGWS)
+                                              pg.Grid1.Cell(1, 2).Text = "10" : pg.Grid1.Cell(1, 3).Text = "1.02" : pg.Grid1.Cell(2, 2).Text = "15"
+                                              pg.Grid2.Cell(1, 2).Text = "5" : pg.Grid2.Cell(1, 3).Text = "0.01" : pg.Grid2.Cell(2, 2).Text = "7"
+                                              pg.Button1.PerformClick()           ' 1.02^5 + 0.01 × 2
+                                          End Sub)
+                       .ToolStripButton12.PerformClick()              ' 排高挖深
+                       Assert.Equal("1.124", .Grid4.Cell(3, 2).Text)
+                       Assert.EndsWith("─10,1.02,15─5,0.01,7", .GridM.Cell(5, 34).Text)
+                       Assert.StartsWith("1,1.124,1.124,1.124,", .GridM.Cell(5, 26).Text)
+                   End With
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J8_QuotaFactorChosenOnApplyScalesLabour()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   With FXMQD
+                       .GridM.Cell(4, 6).SetFocus()
+                       .TextBox6.Text = "土方"
+                       .Button1.PerformClick()
+                       .CheckBox1.Checked = True
+                       UI.Answers.Enqueue(Sub(f)
+                                              Dim xs = CType(f, DEXSSZ)                   ' 定额系数, from the library's DEH10002/A
+                                              Assert.Equal({"含水率大于25%", "RG,*,1.1"}, {xs.Grid1.Cell(1, 4).Text, xs.Grid1.Cell(1, 3).Text})
+                                              xs.Grid1.Cell(1, 1).Text = "1"
+                                              xs.Button1.PerformClick()
+                                          End Sub)
+                       DoubleClick(.TreeView2, .TreeView2.Nodes(1))   ' 10002
+                       Assert.Equal("10002", .GridM.Cell(5, 5).Text)
+                       Assert.StartsWith("1,1.1,1,1,", .GridM.Cell(5, 26).Text)
+                       Assert.StartsWith("1│含水率大于25%│RG,*,1.1─", .GridM.Cell(5, 34).Text)
+                       Assert.Equal("1.1", .Grid4.Cell(3, 2).Text)    ' 人工系数 in the analysis
+                       PriceMaterial("C0001", "85")
+                       .Grid1.Cell(1, 6).Text = "20"
+                       Assert.StartsWith("1870,", .GridM.Cell(5, 27).Text)   ' 85 × 20 × 1.1
+                   End With
+               End Sub)
+    End Sub
+End Class

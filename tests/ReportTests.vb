@@ -1,0 +1,424 @@
+' J18 重新计算, J19 报表, J20 附表, J21 插件.
+Imports System.Windows.Forms
+
+Public Class ReportTests
+    ''' <summary>Clicks a control as the user does (its Click event).</summary>
+    Private Shared Sub Click(ByVal c As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Picks a report in one of CGXT's report trees (Grid2 成果报表 / Grid5 招投标报表): its row made active, then clicked.</summary>
+    Private Shared Sub PickReport(ByVal tree As garvidor.Node, ByVal g As FlexCell.Grid, ByVal text As String, Optional ByVal parent As String = Nothing)
+        For r = 1 To g.Rows - 1
+            Dim nd = tree.FindNode(r + 1)
+            If nd IsNot Nothing AndAlso nd.Text = text AndAlso (parent Is Nothing OrElse nd.Parent.Text = parent) Then
+                g.Row(r).Visible = True
+                g.Cell(r, 1).SetFocus()
+                Click(g)
+                Return
+            End If
+        Next
+        Throw New Exception("no report " & text)
+    End Sub
+
+    ''' <summary>Answers the file dialog now open with the path lj (types it and clicks its OK button).</summary>
+    Private Shared Function Pick(ByVal lj As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim g = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
+                   Dim fd = g.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(g)
+                   If fd Is Nothing Then UI.Answers.Enqueue(Pick(lj)) : Return
+                   Dim t = GetType(FileDialog)
+                   CType(t.GetField("fileNameComboBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fd), ComboBox).Text = lj
+                   CType(t.GetField("openSaveButton", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fd), Button).PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>The report's rows as the user sees them, cells joined by "|".</summary>
+    Private Shared Function Sheet(ByVal g As FlexCell.Grid) As List(Of String)
+        Dim l As New List(Of String)
+        For r = 1 To g.Rows - 1
+            Dim s As New List(Of String)
+            For c = 1 To g.Cols - 1
+                s.Add(g.Cell(r, c).Text)
+            Next
+            l.Add(String.Join("|", s))
+        Next
+        Return l
+    End Function
+
+    ''' <summary>Opens the sample project and the 报表 tab, as the user does before picking a report.</summary>
+    Private Shared Function ReportsOfSample() As garvidor.FrmMAIN
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub() m.TabControl3.SelectTab(8))
+        Return m
+    End Function
+
+    ' J19: pick 投标人\03-投标报价汇总表, generate it, format it, page break, preview, print (no printer), save as .flx/.pdf/.xls.
+    <Fact>
+    Public Sub Report_GenerateFormatPreviewPrintAndSave()
+        Dim m = ReportsOfSample()
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-report-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Dim previews As New List(Of String)
+        UI.Run(Sub()
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(0)
+                   PickReport(c.m_BZTree, c.Grid5, "03-投标报价汇总表", "投标人")
+                   Assert.Equal("投标报价汇总表", c.ComboBox1.Text)
+                   c.Button2.PerformClick()
+                   Dim rows = Sheet(c.Grid1)
+                   Console.WriteLine(String.Join(vbLf, rows))
+                   Assert.Contains(rows, Function(r) r.StartsWith("一|建筑工程|"))
+                   Assert.DoesNotContain(rows, Function(r) r.Contains("{"))
+                   ' 格式: bold the 工程名称 line; 分页: a break before the 投标总价 row.
+                   c.Grid1.Cell(2, 1).SetFocus()
+                   c.ToolStripButton4.PerformClick()
+                   Assert.True(c.Grid1.Cell(2, 1).FontBold)
+                   c.Grid1.Cell(rows.FindIndex(Function(r) r.StartsWith("|投标总价|")) + 1, 1).SetFocus()
+                   c.插入分页符ToolStripMenuItem.PerformClick()
+                   Assert.Equal(2, c.Grid1.TotalPages)
+                   ' 打印预览 shows the pages; 打印 with no printer is passed over by the handler.
+                   UI.Answers.Enqueue(Sub(f)
+                                          previews.Add(f.Text)
+                                          f.Close()
+                                      End Sub)
+                   c.ToolStripButton2.PerformClick()
+                   c.ToolStripButton1.PerformClick()
+                   UI.Answers.Enqueue(Pick(IO.Path.Combine(dir, "汇总.flx")))
+                   c.ToolStripButton24.PerformClick()
+                   UI.Answers.Enqueue(Pick(IO.Path.Combine(dir, "汇总.pdf")))
+                   c.ToolStripButton21.PerformClick()
+                   UI.Answers.Enqueue(Pick(IO.Path.Combine(dir, "汇总.xls")))
+                   c.ToolStripMenuItem333.PerformClick()
+                   Dim g As New FlexCell.Grid
+                   g.OpenFile(IO.Path.Combine(dir, "汇总.flx"))
+                   Assert.Equal(Sheet(c.Grid1), Sheet(g))
+               End Sub)
+        Assert.Equal({"打印预览"}, previews)
+        Assert.StartsWith("%PDF", IO.File.ReadAllText(IO.Path.Combine(dir, "汇总.pdf")))
+        Assert.True(New IO.FileInfo(IO.Path.Combine(dir, "汇总.xls")).Length > 0)
+    End Sub
+
+    ' J20: the 附表 tab — 编制说明, 甲供材料, 计日工 typed in, saved with the project, read back on opening, and 12.5-甲供材料 reported from it.
+    <Fact>
+    Public Sub AttachedTables_SavedReopenedAndReported()
+        Dim path = UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(5)
+                   m.TabStripButton8.PerformClick()
+                   garvidor.FBZSM.RichTextBoxPrintCtrl1.Text = "本工程按浙江省水利工程计价依据编制。"
+                   m.TabStripButton11.PerformClick()
+                   With garvidor.FJGCL.Grid1
+                       .Cell(1, 1).SetFocus()
+                       m.ToolStripButton11.PerformButtonClick()
+                       .Cell(1, 1).Text = "1" : .Cell(1, 2).Text = "水泥" : .Cell(1, 3).Text = "P.O42.5" : .Cell(1, 4).Text = "t" : .Cell(1, 5).Text = "420"
+                   End With
+                   m.TabStripButton13.PerformClick()
+                   With garvidor.FJRG.Grid1
+                       .Cell(1, 1).SetFocus()
+                       m.ToolStripButton11.PerformButtonClick()
+                       .Cell(1, 1).Text = "1" : .Cell(1, 2).Text = "普工" : .Cell(1, 4).Text = "工日" : .Cell(1, 5).Text = "150"
+                   End With
+                   m.保存工程ToolStripMenuItem.PerformClick()
+                   garvidor.FJGCL.Grid1.Rows = 1 : garvidor.FJRG.Grid1.Rows = 1 : garvidor.FBZSM.RichTextBoxPrintCtrl1.Text = ""
+                   garvidor.Stpath = path
+                   garvidor.dk.h()
+                   Assert.Equal("本工程按浙江省水利工程计价依据编制。", garvidor.FBZSM.RichTextBoxPrintCtrl1.Text.TrimEnd())
+                   Assert.Equal("1|水泥|P.O42.5|t|420", String.Join("|", Enumerable.Range(1, 5).Select(Function(k) garvidor.FJGCL.Grid1.Cell(1, k).Text)))
+                   Assert.Equal("1|普工||工日|150", String.Join("|", Enumerable.Range(1, 5).Select(Function(k) garvidor.FJRG.Grid1.Cell(1, k).Text)))
+                   m.TabControl3.SelectTab(8)
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(1)
+                   PickReport(c.m_Tree, c.Grid2, "12.5-甲供材料")
+                   c.Button2.PerformClick()
+                   Dim rows = Sheet(c.Grid1)
+                   Assert.Contains("工程名称：示例工程", rows(1))
+                   Assert.Contains("1|水泥|P.O42.5|t|420|||", rows)
+               End Sub)
+    End Sub
+
+    ' J21: the 辅助工具 plug-ins — 费用计算 (勘察设计费), 表格算量 (a formula naming another row), 造价审核 (读取 the bill), 档案存档 (生成数据 on the cover).
+    <Fact>
+    Public Sub PlugIns_ComputeAndFill()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(6)
+                   m.TabStripButton15.PerformClick()
+                   With garvidor.KFYJS
+                       Assert.True(.Visible)
+                       .ToolStripTextBox1.Text = "1500"
+                       .ToolStripComboBox1.Text = "风力发电、其他水利工程"
+                       .ToolStripComboBox2.Text = "Ⅱ级"
+                       .ToolStripButton1.PerformClick()
+                       ' 1000→38.8 and 3000→103.8 interpolate to 55.05 at 1500.
+                       Assert.EndsWith("本工程勘察设计费=55.05×0.8×1×1=44.04万元", .RichTextBoxPrintCtrl1.Text)
+                   End With
+                   m.TabStripButton10.PerformClick()
+                   With garvidor.FSL.Grid1
+                       .Rows = 3
+                       .Cell(1, 3).Text = "底板长" : .Cell(1, 6).Text = "12.5" : .Cell(1, 8).Text = "L"
+                       .Cell(2, 3).Text = "底板面积" : .Cell(2, 6).Text = "<L>*4{宽4m}"
+                       .Cell(1, 6).SetFocus() : .Cell(1, 7).SetFocus()
+                       .Cell(2, 6).SetFocus() : .Cell(2, 7).SetFocus()
+                       Assert.Equal("12.50", .Cell(1, 7).Text)
+                       Assert.Equal("50.00", .Cell(2, 7).Text)
+                   End With
+                   m.TabStripButton16.PerformClick()
+                   garvidor.My.MyProject.Forms.KZJSH.ToolStripButton1.PerformClick()
+                   Assert.Equal("场地平整", garvidor.My.MyProject.Forms.KZJSH.Grid1.Cell(5, 3).Text)
+                   m.TabStripButton17.PerformClick()
+                   With garvidor.FSJZX
+                       .TabControl1.SelectTab(0)
+                       UI.Answers.Enqueue(Pick(Application.StartupPath & "/FLEXGRID/公共报表/存档资料/标的文件/档案封面.flx"))
+                       .打开OToolStripButton.PerformClick()
+                       .ToolStripButton2.PerformClick()
+                       Assert.Equal("示例工程", .Grid1.Cell(2, 2).Text)
+                   End With
+               End Sub)
+    End Sub
+
+    ''' <summary>The lists 重新计算 leaves open (材料反查定额), closed once read: title → "row|name|…" lines.</summary>
+    Private Shared Function TakeLists() As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For Each f In Application.OpenForms.OfType(Of garvidor.材料反查定额)().ToArray()
+            Dim l As New List(Of String)
+            For r = 1 To f.Grid1.Rows - 1
+                l.Add(String.Join("|", Enumerable.Range(1, f.Grid1.Cols - 1).Select(Function(k) f.Grid1.Cell(r, k).Text)))
+            Next
+            d(f.Text) = String.Join(";", l)
+            f.Close()
+        Next
+        Return d
+    End Function
+
+    ''' <summary>Types a value into 工程属性 (FrmMAIN.Grid8) by its code.</summary>
+    Private Shared Sub SetProperty(ByVal m As garvidor.FrmMAIN, ByVal code As String, ByVal value As String)
+        For r = 1 To m.Grid8.Rows - 1
+            If m.Grid8.Cell(r, 3).Text = code Then m.Grid8.Cell(r, 2).Text = value
+        Next
+    End Sub
+
+    ''' <summary>The sample with quota 10001 (人工 C0001 16.8 工日/100m3, 不计费) applied under 一般土方开挖 (row 4 → quota row 5).</summary>
+    Private Shared Function SampleWithQuota() As garvidor.FrmMAIN
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   SetProperty(m, "GCSJ", "9")
+                   SetProperty(m, "YLFYXS", "1")
+                   m.TabControl3.SelectTab(3)
+                   With garvidor.FXMQD
+                       .GridM.Cell(4, 6).SetFocus()
+                       .TextBox6.Text = "土方"
+                       .Button1.PerformClick()
+                       .CheckBox1.Checked = True
+                       GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0), MouseButtons.Left, 2, 0, 0)})
+                       .GridM.Cell(5, 24).Text = "不计费"
+                   End With
+                   TakeLists()
+               End Sub)
+        Return m
+    End Function
+
+    ' J18: 重新计算 lists the rows whose quotas hold a zero-priced resource; once priced, it prices the bill, lists the
+    ' row over its 限价, and 统计分析 shows the labour total.
+    <Fact>
+    Public Sub Recalculate_ZeroPriceAndOverLimitListsAndStatistics()
+        Dim m = SampleWithQuota()
+        UI.Run(Sub()
+                   UI.Messages.Clear()
+                   m.ToolStripButton12.PerformClick()
+                   Dim lists = TakeLists()
+                   Assert.Equal({"下列行内含有单价为0的材料"}, lists.Keys)
+                   Assert.Equal("5|人工挖一般土方 Ⅰ~Ⅱ类土|3", lists("下列行内含有单价为0的材料"))
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   garvidor.FXMQD.GridM.Cell(4, 6).SetFocus()
+                   Click(garvidor.FXMQD.GridM)
+                   garvidor.FXMQD.Grid8.Cell(1, 2).Text = "10"      ' 最高限价 of 一般土方开挖
+                   m.ToolStripButton12.PerformClick()
+                   lists = TakeLists()
+                   Assert.Equal({"下列行单价超过限价"}, lists.Keys)
+                   Assert.Equal("4|一般土方开挖|3|高", lists("下列行单价超过限价"))
+                   With garvidor.FXMQD.GridM
+                       ' 16.8 工日 × 85 = 1428 per 100m3: 14.28 per m3, 1000 m3.
+                       Assert.Equal("14.28", .Cell(4, 15).Text)
+                       Assert.Equal("14280.00", .Cell(4, 17).Text)
+                       Assert.Equal("14280.00", .Cell(2, 17).Text)
+                   End With
+                   Assert.StartsWith("重新计算完成", m.ToolStripStatusLabel5.Text)
+                   UI.Messages.Clear()
+                   m.统计分析ToolStripMenuItem.PerformClick()
+                   Assert.StartsWith("建筑/机电/金结工程各项费用统计人工费=14280" & vbLf & "材料费=0", UI.Messages.Single())
+               End Sub)
+    End Sub
+
+    ' J19 unit-price analysis (SYDJFXB_ZS.ZDY): 投标人\17-工程单价分析表 gives one sheet per quota, each from the
+    ' template, a page break before the second; 导出Excel carries the break into the workbook.
+    <Fact>
+    Public Sub UnitPriceAnalysis_OneSheetPerQuotaWithPageBreaksExportedToExcel()
+        Dim m = SampleWithQuota()
+        Dim xls = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-djfx-" & Guid.NewGuid().ToString("N") & ".xls")
+        Dim brk As Integer
+        UI.Run(Sub()
+                   With garvidor.FXMQD
+                       .GridM.Cell(4, 6).SetFocus()
+                       GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(1), MouseButtons.Left, 2, 0, 0)})
+                       .GridM.Cell(6, 24).Text = "不计费"
+                   End With
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   m.ToolStripButton12.PerformClick()
+                   TakeLists()
+                   m.TabControl3.SelectTab(8)
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(0)
+                   PickReport(c.m_BZTree, c.Grid5, "17-工程单价分析表", "投标人")
+                   c.ComboBox5.Text = "项目清单-按定额生成"
+                   c.Button2.PerformClick()
+                   Dim rows = Sheet(c.Grid1)
+                   Assert.Equal({"定额编号|10001|定额单位|100m3||", "定额编号|10002|定额单位|100m3||"}, rows.Where(Function(r) r.StartsWith("定额编号|")))
+                   Assert.Equal({"单价编号|2@1|项目名称|一般土方开挖||", "单价编号|2@2|项目名称|一般土方开挖||"}, rows.Where(Function(r) r.StartsWith("单价编号|")))
+                   Assert.Equal({"C0001|人工|工日|16.8|85|1428.00", "C0001|人工|工日|25.4|85|2159.00"}, rows.Where(Function(r) r.StartsWith("C0001|")))
+                   Assert.DoesNotContain(rows, Function(r) r.Contains("{"))
+                   Assert.Equal(1, c.Grid1.HPageBreaks.Count)
+                   Assert.Equal(2, c.Grid1.TotalPages)
+                   brk = rows.FindLastIndex(Function(r) r.StartsWith("建筑安装工程单价分析表")) + 1
+                   UI.Messages.Clear()
+                   UI.Answers.Enqueue(Sub(f) f.Close())                   ' 分页显示 options
+                   UI.Answers.Enqueue(Pick(xls))
+                   c.ToolStripButton3.PerformButtonClick()
+                   Assert.Equal({"导出EXCEL完成！请仔细核对。"}, UI.Messages)
+               End Sub)
+        Dim x As New Excel.Application
+        Dim sh = x.Workbooks.Open(xls).Worksheets(1)
+        Assert.Equal(-4135, sh.Rows(brk).PageBreak)
+        Assert.Equal(-4142, sh.Rows(brk - 1).PageBreak)
+    End Sub
+
+    ' 招标代理费 is charged band by band at the rate of the chosen kind (工程/服务/货物); up to 100万 only the first band.
+    <Fact>
+    Public Sub AgencyFee_ChargedBandByBandAtTheKindsRate()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(6)
+                   m.TabStripButton15.PerformClick()
+                   With garvidor.KFYJS
+                       Dim fee = Function(kind As String, base As String) As String
+                                     .RichTextBoxPrintCtrl2.Text = ""
+                                     .ToolStripComboBox4.Text = kind
+                                     .ToolStripTextBox2.Text = base
+                                     .ToolStripButton4.PerformClick()
+                                     Return .RichTextBoxPrintCtrl2.Text.Split({vbCr}, StringSplitOptions.None).Single(Function(l) l.StartsWith("本工程标准招标代理费为：")).Trim()
+                                 End Function
+                       Assert.Equal("本工程标准招标代理费为：  5.15", fee("服务", "600"))   ' 100×1.5% + 400×0.8% + 100×0.45%
+                       Assert.Equal("本工程标准招标代理费为：  6.7", fee("货物", "600"))    ' 100×1.5% + 400×1.1% + 100×0.8%
+                       Assert.Equal("本工程标准招标代理费为：  0.8", fee("工程", "80"))
+                       .ToolStripComboBox5.Text = "编标的"
+                       .ToolStripTextBox3.Text = "100"
+                       Assert.Equal("本工程标准招标代理费为：  4.35", fee("工程", "600"))    ' 100×1% + 400×0.7% + 100×0.55%
+                       Assert.EndsWith("=1.305", .RichTextBoxPrintCtrl2.Text.TrimEnd())  ' × 30% (编标的) × 100%
+                   End With
+               End Sub)
+    End Sub
+
+    ' 生成报表 builds nothing without the dongle: its own message, the sheet left as it was.
+    <Fact>
+    Public Sub Report_WithoutDongle_BuildsNothing()
+        Dim m = ReportsOfSample()
+        UI.Run(Sub()
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(0)
+                   PickReport(c.m_BZTree, c.Grid5, "01-封面", "投标人")
+                   Dim before = Sheet(c.Grid1)
+                   Assert.Contains("投标总价（小写）：|{TBZBJ}|", before)
+                   UI.Messages.Clear()
+                   garvidor.qzhd.Present = False
+                   Try
+                       c.Button2.PerformClick()
+                   Finally
+                       garvidor.qzhd.Present = True
+                   End Try
+                   Assert.Equal({"当前没有检测到加密狗，请插入加密狗"}, UI.Messages)
+                   Assert.Equal(before, Sheet(c.Grid1))
+                   c.Button2.PerformClick()
+                   Assert.Contains("投标总价（小写）：|0|", Sheet(c.Grid1))
+                   Assert.Contains("（大写）：|零元整|", Sheet(c.Grid1))
+               End Sub)
+    End Sub
+
+    ' 限价: a price under the lowest limit is listed 低, a limit of 0 is never checked; 统计分析 gives the same totals
+    ' however often the figures are gathered again (entering 报表 gathers them).
+    <Fact>
+    Public Sub PriceLimitsAndStatistics_LowUnsetAndRepeated()
+        Dim m = SampleWithQuota()
+        UI.Run(Sub()
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   garvidor.FXMQD.GridM.Cell(4, 6).SetFocus()
+                   Click(garvidor.FXMQD.GridM)
+                   garvidor.FXMQD.Grid8.Cell(1, 2).Text = "0"        ' 最高限价 unset
+                   garvidor.FXMQD.Grid8.Cell(2, 2).Text = "20"       ' 最低限价 above 14.28
+                   m.ToolStripButton12.PerformClick()
+                   Assert.Equal("4|一般土方开挖|3|低", TakeLists()("下列行单价超过限价"))
+                   garvidor.FXMQD.GridM.Cell(4, 6).SetFocus()
+                   Click(garvidor.FXMQD.GridM)
+                   garvidor.FXMQD.Grid8.Cell(2, 2).Text = "0"
+                   m.ToolStripButton12.PerformClick()
+                   Assert.False(TakeLists().ContainsKey("下列行单价超过限价"))
+                   UI.Messages.Clear()
+                   m.统计分析ToolStripMenuItem.PerformClick()
+                   m.TabControl3.SelectTab(8)
+                   m.TabControl3.SelectTab(3)
+                   m.TabControl3.SelectTab(8)
+                   m.统计分析ToolStripMenuItem.PerformClick()
+                   Assert.Equal(2, UI.Messages.Count)
+                   Assert.Equal(UI.Messages(0), UI.Messages(1))
+                   Assert.Contains("人工费=14280" & vbLf, UI.Messages(1))
+               End Sub)
+    End Sub
+
+    ' 分年投资: 读取项目 takes the bill down to the chosen level, 计算年度投资 splits each row by its yearly ratios and
+    ' a parent's year is the sum of its children's.
+    <Fact>
+    Public Sub AnnualInvestment_SplitsByRatioAndRollsUp()
+        Dim m = SampleWithQuota()
+        UI.Run(Sub()
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   m.ToolStripButton12.PerformClick()
+                   TakeLists()
+                   m.TabControl3.SelectTab(5)
+                   m.TabStripButton14.PerformClick()
+                   With garvidor.FFNTZ
+                       .ToolStripComboBox3.Text = "元"
+                       .ToolStripComboBox1.Text = "2"
+                       .ToolStripButton1.PerformClick()
+                       Dim row = Function(name As String) Enumerable.Range(1, .Grid1.Rows - 1).Single(Function(r) .Grid1.Cell(r, 2).Text = name)
+                       Assert.Equal("14280", .Grid1.Cell(row("一般土方开挖"), 3).Text)
+                       .Grid1.Cell(row("一般土方开挖"), 6).Text = "0.6"
+                       .Grid1.Cell(row("一般土方开挖"), 8).Text = "0.4"
+                       .Grid1.Cell(row("场地平整"), 6).Text = "1"
+                       .ToolStripButton3.PerformClick()
+                       Assert.Equal("8568|5712", .Grid1.Cell(row("一般土方开挖"), 7).Text & "|" & .Grid1.Cell(row("一般土方开挖"), 9).Text)
+                       Assert.Equal("0", .Grid1.Cell(row("场地平整"), 7).Text)
+                       Assert.Equal("8568|5712", .Grid1.Cell(row("建筑工程"), 7).Text & "|" & .Grid1.Cell(row("建筑工程"), 9).Text)
+                       Assert.Equal("8568|5712", .Grid1.Cell(row("汇总"), 7).Text & "|" & .Grid1.Cell(row("汇总"), 9).Text)
+                   End With
+               End Sub)
+    End Sub
+End Class

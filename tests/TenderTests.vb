@@ -1,0 +1,616 @@
+' J22–J28 Electronic tender and bid files: Check, Tenderfrm/UpdateTenderfrm and ModuleZTcontrol.LoadPlugform, the 安吉
+' XML files with ANCHECK, and the other exchanges (DATA_OUT, DZBS_OUT_PM, DZBS_OUT_QZ, PMzbjk, SLSJData).
+Imports System.Windows.Forms
+
+Public Class TenderTests
+    Private Shared ReadOnly Dqlj As String = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-招投标")
+    ''' <summary>What an answer threw (answers run outside UI.Run).</summary>
+    Private Shared ReadOnly Faults As New List(Of Exception)
+
+    ''' <summary>The topmost modal window: a dialog opened from another dialog comes after it.</summary>
+    Private Shared Function Top() As Form
+        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).LastOrDefault()
+    End Function
+
+    ''' <summary>Queues answers for the next modal windows, each given the topmost one; a message box's text is kept.</summary>
+    Private Shared Sub Reply(ByVal ParamArray acts() As Action(Of Form))
+        For Each a In acts
+            Dim b = a
+            UI.Answers.Enqueue(Sub(f)
+                                   Dim t = Top()
+                                   Dim s = UI.MessageText(t)
+                                   If s IsNot Nothing AndAlso Not Object.ReferenceEquals(t, f) Then UI.Messages.Add(s)
+                                   ' The harness's timer ticks again only after this returns: what opens another
+                                   ' dialog runs after it.
+                                   t.BeginInvoke(Sub()
+                                                     Try
+                                                         b(t)
+                                                     Catch ex As Exception
+                                                         Faults.Add(ex)
+                                                     End Try
+                                                 End Sub)
+                               End Sub)
+        Next
+    End Sub
+
+    ''' <summary>The result box of each Tenderfrm that Ok closed.</summary>
+    Private Shared ReadOnly Kept As New List(Of String)
+    ''' <summary>What Ok does with ANCHECK when it opens (else it closes it).</summary>
+    Private Shared AnCheck As Action(Of garvidor.ANCHECK)
+
+    ''' <summary>
+    ''' OK to a message box; in 单位工程选择 (DWGCXZ) ticks the first unit and confirms; keeps Tenderfrm's result box and
+    ''' closes it when it stays open after its work; hands ANCHECK to AnCheck.
+    ''' </summary>
+    Private Shared ReadOnly Ok As Action(Of Form) = Sub(f)
+                                                        If TypeOf f Is garvidor.DWGCXZ Then
+                                                            CType(f, garvidor.DWGCXZ).Grid1.Cell(1, 3).Text = "1"
+                                                            Click(f, "Button1")
+                                                        ElseIf TypeOf f Is garvidor.Tenderfrm Then
+                                                            Kept.Add(CType(f, garvidor.Tenderfrm).TextBox2.Text)
+                                                            f.Close()
+                                                        ElseIf TypeOf f Is garvidor.ANCHECK AndAlso AnCheck IsNot Nothing Then
+                                                            AnCheck(CType(f, garvidor.ANCHECK))
+                                                        Else
+                                                            f.DialogResult = DialogResult.OK
+                                                            f.Close()
+                                                        End If
+                                                    End Sub
+
+    Private Shared Sub Click(ByVal f As Form, ByVal name As String)
+        CType(f.Controls.Find(name, True)(0), Button).PerformClick()
+    End Sub
+
+    Private Shared Sub Type(ByVal f As Form, ByVal name As String, ByVal text As String)
+        f.Controls.Find(name, True)(0).Text = text
+    End Sub
+
+    ''' <summary>Answers a file dialog: types the path into it and clicks its open/save button.</summary>
+    Private Shared Function Pick(ByVal lj As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim bf = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                   Dim fd = f.GetType().GetField("owner", bf).GetValue(f)
+                   CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd), ComboBox).Text = lj
+                   CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(fd), Button).PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>Runs the steps on the UI thread with fresh answers and messages; returns the messages shown.</summary>
+    Private Shared Function Doing(ByVal steps As Action) As List(Of String)
+        UI.Answers.Clear()
+        UI.Messages.Clear()
+        Faults.Clear()
+        Kept.Clear()
+        AnCheck = Nothing
+        Try
+            UI.Run(steps)
+        Finally
+            UI.Answers.Clear()
+        End Try
+        If Faults.Count > 0 Then Throw New Exception(Faults(0).Message, Faults(0))
+        Return UI.Messages.ToList()
+    End Function
+
+    ''' <summary>A new file path under the test folder (the name given, kept apart per call).</summary>
+    Private Shared Function Wj(ByVal name As String) As String
+        Dim ml = Dqlj & "/" & Guid.NewGuid().ToString("N")
+        IO.Directory.CreateDirectory(ml)
+        Return ml & "/" & name
+    End Function
+
+    ''' <summary>
+    ''' Opens a copy of the sample project made a project of the given type (2 招标, 3 投标) and area, as a region's
+    ''' template carries them in 软件版本, the way 打开工程 opens it (Stpath, dk.h); returns its path.
+    ''' </summary>
+    Private Shared Function OpenAs(ByVal ptype As Integer, ByVal area As String) As String
+        UI.Main()
+        Dim path = Wj("工程.qzp")
+        Dim x As New Xml.XmlDocument
+        x.Load(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "示例工程", "示例工程.qzp"))
+        Dim bb = x.DocumentElement.SelectSingleNode("文件保存说明/软件版本")
+        bb.Attributes("PType").Value = ptype
+        bb.Attributes("AreaID").Value = area
+        x.Save(path)
+        UI.Run(Sub()
+                   garvidor.Stpath = path
+                   garvidor.dk.h()
+                   If Not garvidor.XMQDmovel Then Throw New Exception("project did not open: " & String.Join(" / ", UI.Messages))
+               End Sub)
+        Return path
+    End Function
+
+    ''' <summary>
+    ''' A tender bill as the user builds it on a region's template: its sections (专业 tags 1, 2, 11 (安吉 3), 4, 5) with
+    ''' numbered bill items, 暂列金额 (tag 53) under 其他项目; and the 编制时间 and 招标人 of 工程属性.
+    ''' </summary>
+    Private Shared Sub TenderBill(Optional ByVal jj As String = "11")
+        Dim rows = {"1|||分类分项工程||||", "2|1|一||建筑工程|||", "3||1|500101001001|场地平整|m2|5000|", "3||2|500101002001|一般土方开挖|m3|1000|",
+                    "2|2|二||机电设备及安装工程|||", "2|" & jj & "|三||金属结构设备及安装工程|||", "2|4|四||施工临时工程|||", "3||1|500201001001|施工导流|项|1|",
+                    "2|5|五||其他项目|||", "3|53|1||暂列金额|项||50000"}
+        With garvidor.FXMQD.GridM
+            .Rows = 1
+            For i = 0 To rows.Length - 1
+                Dim a = rows(i).Split("|"c)
+                .AddItem("", False)
+                .Cell(i + 1, 2).Tag = CStr(i + 1)
+                .Cell(i + 1, 5).Tag = a(0)
+                .Cell(i + 1, 21).Tag = a(1)
+                .Cell(i + 1, 3).Text = a(2)
+                .Cell(i + 1, 5).Text = a(3)
+                .Cell(i + 1, 6).Text = a(4)
+                .Cell(i + 1, 10).Text = a(5)
+                .Cell(i + 1, 12).Text = a(6)
+                .Cell(i + 1, 17).Text = a(7)
+            Next
+            garvidor.XMQDJLS()
+        End With
+        SetInfo("BZSJ", "2024-05-01")
+        SetInfo("ZBRMC", "某水利局")
+    End Sub
+
+    Private Shared Sub SetInfo(ByVal code As String, ByVal value As String)
+        garvidor.My.MyProject.Forms.FrmMAIN.Grid8.Cell(garvidor.GetPRowbyCode(code), 2).Text = value
+    End Sub
+
+    ''' <summary>导出招标清单: 检查 (its message about 序号 answered), then 生成招标清单 and Tenderfrm's 开始导出 to the path.</summary>
+    Private Shared Sub ExportTender(ByVal lj As String)
+        Reply(Sub(f)
+                  Click(f, "Button2")
+                  Click(f, "Button1")
+              End Sub, Ok,
+              Sub(f)
+                  Type(f, "TextBox1", lj)
+                  Click(f, "Button2")
+              End Sub, Ok, Ok, Ok)
+        garvidor.My.MyProject.Forms.FrmMAIN.OutZBMenuItem.PerformClick()
+        UI.Answers.Clear()
+    End Sub
+
+    ''' <summary>导入招标文件: Tenderfrm's path and 开始导入; its messages answered.</summary>
+    Private Shared Sub ImportTender(ByVal lj As String)
+        Reply(Sub(f)
+                  Type(f, "TextBox1", lj)
+                  Click(f, "Button2")
+              End Sub, Ok, Ok, Ok, Ok, Ok)
+        garvidor.My.MyProject.Forms.FrmMAIN.ImportZBMenuItem.PerformClick()
+        UI.Answers.Clear()
+    End Sub
+
+    ''' <summary>A tender file of the area exported from a new tender project, as the 招标人 sends it.</summary>
+    Private Shared Function TenderFile(ByVal area As String, ByVal name As String) As String
+        OpenAs(2, area)
+        Dim lj = Wj(name)
+        Doing(Sub()
+                  TenderBill()
+                  ExportTender(lj)
+              End Sub)
+        Assert.True(IO.File.Exists(lj))
+        Return lj
+    End Function
+
+    ''' <summary>The rows of a query on a tender or bid file, fields joined by "|".</summary>
+    Private Shared Function Rows(ByVal lj As String, ByVal sql As String) As List(Of String)
+        Dim l As New List(Of String)
+        Dim c As New ADODB.Connection
+        c.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & lj)
+        Dim r As New ADODB.Recordset
+        r.Open(sql, c, 3, 1)
+        Do While Not r.EOF
+            Dim v As New List(Of String)
+            For i = 0 To r.Fields.Count - 1
+                v.Add(r.Fields(i).Value.ToString())
+            Next
+            l.Add(String.Join("|", v))
+            r.MoveNext()
+        Loop
+        r.Close()
+        c.Close()
+        Return l
+    End Function
+
+    ''' <summary>The bill as the user sees it: 序号, 名称 and 工程量 of each row.</summary>
+    Private Shared Function Shown() As List(Of String)
+        Dim l As New List(Of String)
+        With garvidor.FXMQD.GridM
+            For i = 1 To .Rows - 1
+                l.Add(.Cell(i, 3).Text & ":" & .Cell(i, 6).Text & ":" & .Cell(i, 12).Text)
+            Next
+        End With
+        Return l
+    End Function
+
+    ' J22: 检查 lists what keeps the tender bill from export; 生成招标清单 is offered only once nothing blocks it.
+    <Fact>
+    Public Sub Check_ListsASectionWithoutNumberAndOffersExportWhenClean()
+        OpenAs(2, "33")
+        Dim listed As New List(Of String)
+        Dim offered As New List(Of Boolean)
+        Dim ms = Doing(Sub()
+                           TenderBill()
+                           garvidor.FXMQD.GridM.Cell(5, 3).Text = ""
+                           Reply(Sub(f)
+                                     Dim g = CType(f.Controls.Find("Grid1", True)(0), FlexCell.Grid)
+                                     Dim b1 = f.Controls.Find("Button1", True)(0)
+                                     Click(f, "Button2")
+                                     For i = 1 To g.Rows - 1
+                                         listed.Add(g.Cell(i, 2).Text & ":" & g.Cell(i, 4).Text)
+                                     Next
+                                     offered.Add(b1.Visible)
+                                     ' The results tab is shown now: back to the options tab to check again.
+                                     garvidor.FXMQD.GridM.Cell(5, 3).Text = "二"
+                                     CType(f, garvidor.Check).TabControl1.SelectTab(1)
+                                     Click(f, "Button2")
+                                     offered.Add(b1.Visible)
+                                     listed.Add(b1.Text)
+                                     f.Close()
+                                 End Sub, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.OutZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("招标清单必须在分部和清单前面填写序号，否则清单将不导出。可以填写第一个序号然后使用右键：填充序号。", ms)
+        Assert.Contains(":分部没有填写序号", listed)
+        Assert.Contains("5:机电设备及安装工程", listed)
+        Assert.Equal({False, True}, offered)
+        Assert.Equal("生成招标清单", listed.Last())
+    End Sub
+
+    ' J23: 生成招标清单 (绍兴诸暨, ZT_ZJTender) writes the project, the sections and the bill into a copy of DZJK\SXZJTender.mdb.
+    <Fact>
+    Public Sub ExportTender_WritesTheBillIntoTheTenderFile()
+        OpenAs(2, "33")
+        Dim lj = Wj("诸暨.招标清单")
+        Dim ms = Doing(Sub()
+                           TenderBill()
+                           garvidor.FXMQD.GridM.Cell(4, 6).Text = "一般土方开挖(含'弃土')"
+                           ExportTender(lj)
+                       End Sub)
+        Assert.Contains("导出成功！", ms)
+        Assert.Equal({"示例工程|2024-05-01|某水利局"}, Rows(lj, "select proj_Name,proj_WriteDate,proj_Investor from td_Project"))
+        Assert.Equal({"33"}, Rows(lj, "select vein_AreaID from td_VerInfo"))
+        Assert.Equal({"建筑工程|1", "机电设备及安装工程|2", "金属结构设备及安装工程|11"}, Rows(lj, "select mano_Name,mano_SpecType from td_ManageNode where mano_Type=2 order by mano_IdxCode"))
+        Assert.Equal({"001|一|建筑工程|1", "001001|1|场地平整|5000", "001002|2|一般土方开挖(含'弃土')|1000"},
+                     Rows(lj, "select buno_IdxCode,buno_Idx,buno_Name,buno_Amount from td_BudgetNode b join td_ManageNode m on b.buno_ManageNodeID=m.mano_ManageNodeID where m.mano_SpecType=1 order by buno_IdxCode"))
+        Assert.Equal({"施工临时工程", "施工导流"}, Rows(lj, "select meno_Name from td_MeasuresNode order by meno_IdxCode"))
+        Assert.Contains("暂列金额|50000", Rows(lj, "select otno_Name,otno_Total from td_OtherNode"))
+    End Sub
+
+    ' J24: 导入招标文件 fills the bid project's bill from the tender file, locks what came from it and marks the file imported.
+    <Fact>
+    Public Sub ImportTender_FillsTheBidBillAndLocksIt()
+        Dim zb = TenderFile("33", "诸暨.招标清单")
+        OpenAs(3, "33")
+        Dim m = UI.Main()
+        Assert.True(m.ImportZBMenuItem.Enabled)
+        Dim ms = Doing(Sub() ImportTender(zb))
+        Assert.Contains("导入成功！", ms)
+        UI.Run(Sub()
+                   Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:5000", "2:一般土方开挖:1000", "二:机电设备及安装工程:", "三:金属结构设备及安装工程:",
+                                 "四:施工临时工程:", "1:施工导流:1", "五:其他项目:", "1:暂列金额:1"}, Shown())
+                   With garvidor.FXMQD.GridM
+                       Assert.Equal("500101001001", .Cell(3, 5).Text)
+                       Assert.True(.Cell(3, 12).Locked)
+                       Assert.True(.Cell(3, 6).Locked)
+                       Assert.Equal("50000", .Cell(10, 15).Text)
+                   End With
+                   Assert.Equal("1.0", garvidor.ZT_ZBVersion)
+                   Assert.False(m.ImportZBMenuItem.Enabled)
+                   Assert.Equal("某水利局", m.Grid8.Cell(garvidor.GetPRowbyCode("ZBRMC"), 2).Text)
+               End Sub)
+    End Sub
+
+    ' J25: 招标文件更新 saves the bid under a new name, takes the new tender file's quantities and keeps the rows the bidder added.
+    <Fact>
+    Public Sub UpdateTender_TakesTheNewQuantitiesAndKeepsTheBiddersRows()
+        OpenAs(2, "33")
+        Dim zb = Wj("诸暨.招标清单")
+        Dim zb2 = Wj("诸暨(更新).招标清单")
+        Doing(Sub()
+                  TenderBill()
+                  ExportTender(zb)
+                  garvidor.FXMQD.GridM.Cell(3, 12).Text = "6000"
+                  ExportTender(zb2)
+              End Sub)
+        Dim bid = OpenAs(3, "33")
+        Dim xin = Wj("投标(更新).qzp")
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           With garvidor.FXMQD.GridM
+                               .InsertRow(4, 1)
+                               .Cell(4, 5).Tag = 4
+                               .Cell(4, 5).Text = "10001"
+                               .Cell(4, 6).Text = "人工场地平整"
+                               .Cell(4, 12).Text = "5000"
+                               garvidor.XMQDJLS()
+                           End With
+                           UI.Messages.Clear()
+                           Reply(Sub(f)
+                                     Type(f, "TextBox1", zb2)
+                                     Type(f, "TextBox2", xin)
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Equal({"更新成功！"}, ms)
+        UI.Run(Sub()
+                   Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:6000", ":人工场地平整:5000", "2:一般土方开挖:1000"}, Shown().Take(5))
+                   Assert.Equal(xin, garvidor.Stpath)
+               End Sub)
+        Assert.True(IO.File.Exists(xin))
+        Assert.True(IO.File.Exists(bid))
+    End Sub
+
+    ' J26: 导出组价文件: 检查 in the bid project offers 生成组价文件, which writes the priced bill and the bidder into DZJK\SXZJBid.mdb's copy.
+    <Fact>
+    Public Sub ExportBid_WritesTheBillAndTheBidderIntoTheBidFile()
+        Dim zb = TenderFile("33", "诸暨.招标清单")
+        OpenAs(3, "33")
+        Dim tb = Wj("诸暨.组价文件")
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           SetInfo("BZSJ", "2024-06-01")
+                           SetInfo("TBRMC", "某建设公司")
+                           UI.Messages.Clear()
+                           Reply(Sub(f)
+                                     Click(f, "Button2")
+                                     Assert.True(f.Controls.Find("Button1", True)(0).Visible)
+                                     Click(f, "Button1")
+                                 End Sub,
+                                 Sub(f)
+                                     Type(f, "TextBox1", tb)
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.OutZJMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("导出成功！", ms)
+        Assert.Equal({"某建设公司|2024-06-01|50000"}, Rows(tb, "select biin_Name,biin_WriteDate,biin_Total from td_BidInfo"))
+        Assert.Equal({"场地平整|5000|500101001001", "一般土方开挖|1000|500101002001"}, Rows(tb, "select buno_Name,buno_Amount,buno_Code from td_BudgetNode_Bid where buno_Type=2 order by buno_IdxCode"))
+        Assert.Contains("暂列金额|50000", Rows(tb, "select otno_Name,otno_Total from td_OtherNode_Bid"))
+    End Sub
+
+    ' J27: 安吉 XML: the tender file and its 控制价 file pass DZJK\hzaj.xsd, the bid project imports the tender file,
+    ' and the bid file it writes opens ANCHECK, which finds it matches the tender file.
+    <Fact>
+    Public Sub Anji_XmlFilesPassTheSchemaImportAndMatchInANCHECK()
+        OpenAs(2, "71")
+        Dim zb = Wj("安吉.ajzb")
+        Dim ms = Doing(Sub()
+                           TenderBill("3")
+                           Reply(Sub(f)
+                                     Click(f, "Button2")
+                                     Click(f, "Button1")
+                                 End Sub, Ok,
+                                 Sub(f)
+                                     Type(f, "TextBox1", zb)
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok, Ok, Ok, Ok, Ok, Ok, Ok, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.OutZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("招标XML生成完成", ms)
+        Assert.Contains("投标XML生成完成,请进入招标清单检查！", ms)
+        Assert.True(IO.File.Exists(zb.Replace(".ajzb", "(控制价).ajtb")))
+        Assert.True(Kept.Count = 1, String.Join(",", ms))
+        Assert.Equal(2, Split(Kept.Single(), "***检测通过！***").Length - 1)
+
+        OpenAs(3, "71")
+        Dim tb = Wj("安吉.ajtb")
+        Dim compared As Integer
+        ms = Doing(Sub()
+                       ImportTender(zb)
+                       Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:5000", "2:一般土方开挖:1000"}, Shown().Take(4))
+                       SetInfo("TBRMC", "某建设公司")
+                       AnCheck = Sub(f)
+                                     UI.Answers.Clear()
+                                     Reply(Pick(zb), Pick(tb), Ok, Ok, Ok)
+                                     f.ToolStripButton1.PerformClick()
+                                     f.ToolStripButton2.PerformClick()
+                                     f.ToolStripButton3.PerformClick()
+                                     compared = f.Grid2.Rows
+                                     f.Close()
+                                 End Sub
+                       Reply(Sub(f)
+                                 Click(f, "Button2")
+                                 Click(f, "Button1")
+                             End Sub,
+                             Sub(f)
+                                 Type(f, "TextBox1", tb)
+                                 Click(f, "Button2")
+                             End Sub, Ok, Ok, Ok, Ok, Ok, Ok)
+                       garvidor.My.MyProject.Forms.FrmMAIN.OutZJMenuItem.PerformClick()
+                   End Sub)
+        Assert.Contains("导入成功！", ms)
+        Assert.Contains("投标XML生成完成,请进入招标清单检查！", ms)
+        Assert.Contains("完成清单对比，发现0处和招标有差异！", ms)
+        Assert.True(compared > 1)
+        Assert.Contains("***检测通过！***", Kept.Single())
+    End Sub
+
+    ' J28: the other exchanges write the bill of the open bid project: 杭州 XML (DATA_OUT), PM 组价文件 (PMzbjk) and 水利审价数据
+    ' (SLSJData); DATA_OUT's 数据导入 reads the 杭州 XML back into the bill.
+    <Fact>
+    Public Sub Exchanges_WriteTheBillAndDataOutReadsItBack()
+        Dim zb = TenderFile("33", "诸暨.招标清单")
+        OpenAs(3, "33")
+        Dim m = UI.Main()
+        Dim hz = Wj("杭州.xml")
+        Dim pm = Wj("PM.组价文件")
+        Dim sj = Wj("审价.xml")
+        Dim Hangzhou As Action(Of Form) = Sub(f)
+                                              CType(f.Controls.Find("ComboBox1", True)(0), ComboBox).Text = "浙江"
+                                              CType(f.Controls.Find("ComboBox2", True)(0), ComboBox).Text = "杭州"
+                                              CType(f.Controls.Find("RadioButton1", True)(0), RadioButton).Checked = True
+                                              Click(f, "Button1")
+                                          End Sub
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           Reply(Hangzhou, Pick(hz), Ok)
+                           m.ToolStripMenuItem80.PerformClick()
+                           UI.Answers.Clear()
+                           Reply(Sub(f) Click(f, "Button1"), Pick(pm), Sub(f) Click(f, "Button2"), Ok)
+                           m.导出PM组价文件ToolStripMenuItem.PerformClick()
+                           UI.Answers.Clear()
+                           Reply(Sub(f) Click(f, "Button1"), Pick(sj), Sub(f) Click(f, "Button2"), Ok)
+                           m.生成水利审价数据ToolStripMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("OK", ms)
+        Assert.Contains("导出完成！", ms)
+        Dim Items = Function(lj As String, xpath As String) As List(Of String)
+                        Dim x As New Xml.XmlDocument
+                        x.Load(lj)
+                        Return x.SelectNodes(xpath).Cast(Of Xml.XmlElement)().Select(Function(e) e.GetAttribute("Name") & ":" & e.GetAttribute("Quantity")).ToList()
+                    End Function
+        Assert.Equal({"场地平整:5000", "一般土方开挖:1000", "施工导流:1", "暂列金额:1"}, Items(hz, "//BQItem"))
+        Assert.Contains("场地平整:", Items(pm, "//ConstrucTitle"))
+        Assert.Contains("暂列金额:", Items(pm, "//OtherProjectsItem"))
+        Assert.Equal({"场地平整:5000", "一般土方开挖:1000"}, Items(sj, "//ConstructBill"))
+
+        ' 数据导入 replaces the bill by the file's sections and items.
+        Doing(Sub()
+                  garvidor.FXMQD.GridM.Rows = 2
+                  Reply(Hangzhou, Pick(hz), Ok)
+                  m.ToolStripMenuItem81.PerformClick()
+              End Sub)
+        UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", ":场地平整:5000", ":一般土方开挖:1000", "二:机电设备及安装工程:"}, Shown().Take(5)))
+    End Sub
+
+    ' 导入 checks the tender file's area against the project's: a file of another area is refused, 导入招标文件 stays offered.
+    <Fact>
+    Public Sub ImportTender_RefusesAFileOfAnotherArea()
+        Dim zb = TenderFile("33", "诸暨.招标清单")
+        OpenAs(3, "49")
+        Dim ms = Doing(Sub() ImportTender(zb))
+        Assert.Contains("模板与招标文件地区不一致！（模板地区ID:49;招标文件地区ID:33）", ms)
+        Assert.DoesNotContain("导入成功！", ms)
+        UI.Run(Sub() Assert.True(garvidor.My.MyProject.Forms.FrmMAIN.ImportZBMenuItem.Enabled))
+    End Sub
+
+    ' 更新 takes only a tender file of the same tender (project GUID): another one is refused and the bid bill is kept.
+    <Fact>
+    Public Sub UpdateTender_RefusesAFileOfAnotherTender()
+        Dim zb = TenderFile("33", "诸暨.招标清单")
+        Dim other = TenderFile("33", "另一标.招标清单")
+        OpenAs(3, "33")
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           UI.Messages.Clear()
+                           Reply(Sub(f)
+                                     Type(f, "TextBox1", other)
+                                     Type(f, "TextBox2", Wj("更新.qzp"))
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Equal({"标底文件并非出自同一标底，请重新导入组价！"}, ms)
+        UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:5000"}, Shown().Take(3)))
+    End Sub
+
+    ' The 招投标 menus follow the project type and whether a tender file has been imported (UpdateZTMenuItem).
+    <Fact>
+    Public Sub Menus_FollowTheProjectTypeAndTheImport()
+        Dim State = Function() As String
+                        Dim m = UI.Main()
+                        Dim s = ""
+                        UI.Run(Sub() s = String.Join(",", New Boolean() {m.OutZBMenuItem.Enabled, m.ImportZBMenuItem.Enabled, m.UpdateZBMenuItem.Enabled, m.OutZJMenuItem.Enabled}.Select(Function(b) b.ToString())))
+                        Return s
+                    End Function
+        Dim zb = TenderFile("33", "诸暨.招标清单")
+        Assert.Equal("True,False,False,False", State())
+        OpenAs(3, "33")
+        Assert.Equal("False,True,False,False", State())
+        Doing(Sub() ImportTender(zb))
+        Assert.Equal("False,False,True,True", State())
+        OpenAs(1, "")
+        Assert.Equal("False,False,False,False", State())
+    End Sub
+
+    ' 台州玉环 (55) packs its tender file as a zip of the database; its import unpacks it and refuses a file that is not one.
+    <Fact>
+    Public Sub ZippedTenderFile_ImportsAndAPlainFileIsRefused()
+        Dim zb = TenderFile("55", "玉环.招标清单")
+        Dim plain = TenderFile("33", "诸暨.招标清单")
+        Assert.Equal("PK", IO.File.ReadAllText(zb).Substring(0, 2))
+        OpenAs(3, "55")
+        Dim ms = Doing(Sub() ImportTender(plain))
+        Assert.Contains("解压失败！", ms)
+        Assert.Equal("", garvidor.ZT_ZBVersion)
+        ms = Doing(Sub() ImportTender(zb))
+        Assert.Contains("导入成功！", ms)
+        UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:5000"}, Shown().Take(3)))
+    End Sub
+
+    ' 丽水庆元 (96) reports a missing section node only when the tender file lacks it.
+    <Fact>
+    Public Sub LSQYImport_ReportsOnlyTheSectionsTheFileLacks()
+        Dim zb = TenderFile("96", "庆元.招标清单")
+        OpenAs(2, "96")
+        Dim zb2 = Wj("庆元(无金结).招标清单")
+        Doing(Sub()
+                  TenderBill()
+                  garvidor.FXMQD.GridM.Cell(6, 21).Tag = ""
+                  ExportTender(zb2)
+              End Sub)
+        OpenAs(3, "96")
+        Dim ms = Doing(Sub() ImportTender(zb))
+        Assert.Contains("导入成功！", ms)
+        Assert.DoesNotContain(ms, Function(t) t.Contains("管理节点不存在"))
+        OpenAs(3, "96")
+        ms = Doing(Sub() ImportTender(zb2))
+        Assert.Equal({"金属结构设备及安装工程管理节点不存在！", "导入失败！"}, ms.Where(Function(t) t.Contains("节点") OrElse t.StartsWith("导入")))
+    End Sub
+
+    ' 杭州建德 (86) asks which 单位工程 of the tender file to import (DWGCXZ) and imports its bill.
+    <Fact>
+    Public Sub HZJDImport_AsksForTheUnitProject()
+        Dim zb = TenderFile("86", "建德.招标清单")
+        OpenAs(3, "86")
+        Dim units As New List(Of String)
+        Dim ms = Doing(Sub()
+                           Reply(Sub(f)
+                                     Type(f, "TextBox1", zb)
+                                     Click(f, "Button2")
+                                 End Sub,
+                                 Sub(f)
+                                     Dim g = CType(f, garvidor.DWGCXZ).Grid1
+                                     For i = 1 To g.Rows - 1
+                                         units.Add(g.Cell(i, 1).Text)
+                                     Next
+                                     Ok(f)
+                                 End Sub, Ok, Ok, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.ImportZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Equal({"单位工程"}, units)
+        Assert.Contains("导入成功！", ms)
+        UI.Run(Sub() Assert.Equal({"一:建筑工程:", "1:场地平整:5000"}, Shown().Skip(1).Take(2)))
+    End Sub
+
+    ' Tenderfrm's XML 检查 (安吉) checks the named file against DZJK\hzaj.xsd and says when there is no file.
+    <Fact>
+    Public Sub XmlCheck_ReportsNoFileAndChecksAgainstTheSchema()
+        OpenAs(2, "71")
+        Dim good = Wj("好.ajzb")
+        Dim bad = Wj("坏.ajzb")
+        IO.File.WriteAllText(good, "<?xml version=""1.0"" encoding=""utf-8""?><JingJiBiao Gcmc=""x""><ZhaoBiaoXx Zbr=""y""/></JingJiBiao>")
+        IO.File.WriteAllText(bad, "<?xml version=""1.0"" encoding=""utf-8""?><JingJiBiao><Foo/></JingJiBiao>")
+        Dim boxes As New List(Of String)
+        Dim ms = Doing(Sub()
+                           TenderBill("3")
+                           Reply(Sub(f)
+                                     Click(f, "Button2")
+                                     Click(f, "Button1")
+                                 End Sub, Ok,
+                                 Sub(f)
+                                     Dim t As garvidor.Tenderfrm = f
+                                     For Each lj In {"", good & ".无", bad, good}
+                                         t.TextBox1.Text = lj
+                                         t.TextBox2.Text = ""
+                                         t.Button3.PerformClick()
+                                         boxes.Add(t.TextBox2.Text)
+                                     Next
+                                     f.Close()
+                                 End Sub, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.OutZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("文件还未生成！", ms)
+        Assert.Contains("文件不存在！", ms)
+        Assert.Contains("***检测错误***", boxes(2))
+        Assert.Contains("***检测通过！***", boxes(3))
+    End Sub
+End Class
