@@ -4,6 +4,24 @@ Imports System.Threading
 Imports System.Windows.Forms
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: TestCollectionOrderer("garvidor.Tests.ByName", "garvidor.Tests")>
+<Assembly: TestCaseOrderer("garvidor.Tests.ByName", "garvidor.Tests")>
+
+''' <summary>
+''' The tests share the program's forms, one after another; xunit's own order follows a hash of the folder the
+''' tests are built in, so they run by name instead, the same on every machine.
+''' </summary>
+Public Class ByName
+    Implements ITestCollectionOrderer, Sdk.ITestCaseOrderer
+
+    Public Function OrderTestCollections(ByVal collections As IEnumerable(Of Abstractions.ITestCollection)) As IEnumerable(Of Abstractions.ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
+        Return collections.OrderBy(Function(c) c.DisplayName, StringComparer.Ordinal)
+    End Function
+
+    Public Function OrderTestCases(Of T As Abstractions.ITestCase)(ByVal cases As IEnumerable(Of T)) As IEnumerable(Of T) Implements Sdk.ITestCaseOrderer.OrderTestCases
+        Return cases.OrderBy(Function(c) c.TestMethod.Method.Name, StringComparer.Ordinal)
+    End Function
+End Class
 
 Public Module UI
     Private ctx As Control

@@ -96,6 +96,8 @@ Namespace Global.ADODB
 
     Public Class Connection
         Friend Cn As SqliteConnection
+        ' 在此连接上打开着的记录集：关闭连接时一并关闭（ADO 如此）。
+        Friend JLJ As New List(Of Recordset)
         Public Property ConnectionString As String = ""
 
         Public ReadOnly Property State As Integer
@@ -112,6 +114,9 @@ Namespace Global.ADODB
 
         Public Sub Close()
             If Cn Is Nothing Then Throw New InvalidOperationException("对象关闭时，不允许操作。")
+            For Each rs In JLJ.ToArray()
+                rs.Close()
+            Next
             Cn.Close()
             Cn = Nothing
         End Sub
@@ -133,6 +138,7 @@ Namespace Global.ADODB
         Friend HS As New List(Of Object())
         Friend WZ As Integer
         Private kq As Boolean
+        Private lj As Connection
         Private yb As CursorTypeEnum
         Public ReadOnly Property Fields As Fields
 
@@ -195,6 +201,8 @@ Namespace Global.ADODB
                 End Using
             End Using
             kq = True
+            Me.lj = lj
+            lj.JLJ.Add(Me)
             Return -1
         End Function
 
@@ -205,6 +213,8 @@ Namespace Global.ADODB
         Public Sub Close()
             JC()
             kq = False
+            If lj IsNot Nothing Then lj.JLJ.Remove(Me)
+            lj = Nothing
             LM.Clear()
             HS.Clear()
         End Sub
