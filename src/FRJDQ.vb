@@ -2,6 +2,7 @@ Public Class FRJDQ
 
     Private Sub FRJDQ_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If GSYS = 1 Then
+            SplitContainer1.Panel1Collapsed = False
             SplitContainer1.Panel2Collapsed = True
             If RJDQ = "通用" Then
                 RadioButton1.Checked = True
@@ -9,6 +10,7 @@ Public Class FRJDQ
                 RadioButton2.Checked = True
             End If
         Else
+            SplitContainer1.Panel2Collapsed = False
             SplitContainer1.Panel1Collapsed = True
         End If
 

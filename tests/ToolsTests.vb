@@ -294,6 +294,27 @@ Public Class ToolsTests
         End Try
     End Sub
 
+    ''' <summary>J30: 软件地区 shown again after a showing in a GSYS = 0 project shows its region choices (one panel each time).</summary>
+    <Fact>
+    Public Sub Settings_RegionShownAgainAfterAGsys0Project()
+        Dim m = UI.Main()
+        Dim gsys = garvidor.GSYS
+        Dim seen As New List(Of String)
+        Try
+            For Each g As Short In {0, 1}
+                garvidor.GSYS = g
+                Dlg(Of FRJDQ)(Sub() m.ToolStripMenuItem41.PerformClick(),
+                              Sub(q)
+                                  seen.Add(q.SplitContainer1.Panel1Collapsed & "|" & q.SplitContainer1.Panel2Collapsed)
+                                  q.Button1.PerformClick()
+                              End Sub)
+            Next
+        Finally
+            garvidor.GSYS = gsys
+        End Try
+        Assert.Equal({"True|False", "False|True"}, seen)
+    End Sub
+
     ''' <summary>J30: 风格: a level's colour chosen in the colour dialog is saved to the scheme, which becomes the default.</summary>
     <Fact>
     Public Sub FGSZ_SavesTheChosenColourToTheScheme()
