@@ -55,7 +55,7 @@ Public Class F_SLCJYY
         End With
         If FrmMAIN.TabControl3.SelectedIndex = 3 Then
             With Grid1
-                m = Split(FXMQD.GridM.Cell(FXMQD.GridM.ActiveCell.Row, 36).Text, ",")
+                m = Split(FXMQD.GridM.Cell(FXMQD.GridM.ActiveCell.Row, 34).Tag, ",")
                 ' Starts at 1 because the stored list begins with a comma: ",A,B" splits to "",
                 ' "A", "B". Each code ticks only its first matching row.
                 For j = 1 To m.Length - 1
@@ -69,7 +69,7 @@ Public Class F_SLCJYY
             End With
         ElseIf FrmMAIN.TabControl3.SelectedIndex = 4 Then
             With Grid1
-                m = Split(FJCDJ.GridM.Cell(FJCDJ.GridM.ActiveCell.Row, 36).Text, ",")
+                m = Split(FJCDJ.GridM.Cell(FJCDJ.GridM.ActiveCell.Row, 34).Tag, ",")
                 For j = 1 To m.Length - 1
                     For i = 1 To .Rows - 1
                         If .Cell(i, 5).Text = m(j) Then

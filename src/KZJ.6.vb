@@ -646,8 +646,8 @@ l0:
 
                 Else
 
-                    ' Column 36 non-empty opens a new reference dialog on each double-click.
-                    If .Cell(.ActiveCell.Row, 36).Text <> "" Then
+                    ' A takeoff link (column 34's tag) opens a new reference dialog on each double-click.
+                    If .Cell(.ActiveCell.Row, 34).Tag <> "" Then
                         Dim FXMREF As New F_SLCJYY
                         FXMREF.jz()
                         FXMREF.ShowDialog()

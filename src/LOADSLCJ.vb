@@ -192,6 +192,8 @@ Public Class LOADSLCJ
             .AutoRedraw = True
             .Refresh()
         End With
+        ' Closed first, as F_SLCJYY does: disposing the open dialog alone leaves the main window disabled.
+        Close()
         Call Dispose()
     End Sub
 

@@ -190,6 +190,56 @@ Public Class QuotaTests
                End Sub)
     End Sub
 
+    ''' <summary>
+    ''' J9 takeoff links: a quantity made in 表格算量 is linked into a bill row (从算量插件引用工程量) and shows ticked when
+    ''' that quantity is double-clicked; 从算量插件导入 brings it in under 建筑工程 as a row with its name.
+    ''' </summary>
+    <Fact>
+    Public Sub J9_TakeoffQuantityLinksIntoTheBill()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        Dim ticked = ""
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(6)
+                   m.TabStripButton10.PerformClick()              ' 表格算量
+                   m.ToolStripButton9.PerformClick()              ' 添加行
+                   Dim g = FSL.Grid1
+                   Dim col = Function(h As String) Enumerable.Range(1, g.Cols - 1).First(Function(c) g.Cell(0, c).Text = h)
+                   g.Cell(1, col("名称")).Text = "基坑开挖" : g.Cell(1, col("单位")).Text = "m3" : g.Cell(1, col("计算式")).Text = "10*5*2"
+                   g.Cell(1, col("计算式")).SetFocus() : g.Cell(1, col("结果")).SetFocus()
+                   m.TabControl3.SelectTab(3)
+                   FXMQD.GridM.Cell(4, 12).SetFocus()              ' 一般土方开挖
+               End Sub)
+        UI.Answers.Enqueue(Sub(f)
+                               CType(f, F_SLCJYY).Grid1.Cell(1, 6).Text = "1"
+                               CType(f, F_SLCJYY).Button1.PerformClick()
+                           End Sub)
+        UI.Run(Sub() FXMQD.从算量插件引用工程量ToolStripMenuItem.PerformClick())
+        UI.Answers.Enqueue(Sub(f)
+                               CType(f, LOADSLCJ).Grid1.Cell(1, 1).Text = "1"
+                               CType(f, LOADSLCJ).Button1.PerformClick()
+                           End Sub)
+        UI.Run(Sub()
+                   FXMQD.GridM.Cell(2, 6).SetFocus()               ' 建筑工程
+                   FXMQD.ToolStripMenuItem5.PerformClick()        ' 从算量插件导入
+               End Sub)
+        UI.Answers.Enqueue(Sub(f)
+                               If TypeOf f Is F_SLCJYY Then ticked = CType(f, F_SLCJYY).Grid1.Cell(1, 2).Text & ":" & CType(f, F_SLCJYY).Grid1.Cell(1, 6).Text
+                               f.Close()
+                           End Sub)
+        UI.Run(Sub()
+                   FXMQD.GridM.Cell(4, 12).SetFocus()
+                   GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FXMQD.GridM, {EventArgs.Empty})
+               End Sub)
+        UI.Answers.Clear()
+        Assert.True(m.Enabled)
+        With FXMQD.GridM
+            Assert.Equal({"100", ",1"}, {.Cell(4, 12).Text, .Cell(4, 34).Tag})
+            Assert.Equal("基坑开挖:1", ticked)
+            Assert.Equal({"3", "基坑开挖", "m3", "100.00", ",1"}, {.Cell(6, 5).Tag, .Cell(6, 6).Text, .Cell(6, 10).Text, .Cell(6, 12).Text, .Cell(6, 34).Tag})
+        End With
+    End Sub
+
     <Fact>
     Public Sub J9_PumpHeightAndDepthFactorsReachTheQuota()
         UI.OpenSample()
