@@ -104,6 +104,26 @@ Public Class BillTests
                End Sub)
     End Sub
 
+    ''' <summary>J7: each library the 清单库 combo offers shows its headings and items; a shipped item's bill row suggests its quotas.</summary>
+    <Fact>
+    Public Sub J7_EachLibraryShowsItsItems()
+        Dim m = OpenBill()
+        UI.Run(Sub()
+                   Dim k = garvidor.FXMQD
+                   Dim seen As New List(Of String)
+                   For Each qdk As String In k.ComboBox3.Items.Cast(Of String).ToArray()
+                       k.ComboBox3.SelectedItem = qdk
+                       seen.Add(qdk & ":" & String.Join(",", k.TreeView1.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text & "[" & String.Join("/", n.Nodes.Cast(Of TreeNode).Select(Function(c) c.Text)) & "]")))
+                   Next
+                   Assert.Equal({"浙江水利建筑:土方开挖工程[场地平整/一般土方开挖],混凝土工程[普通混凝土]",
+                                 "浙江水利安装:机电设备安装工程[水轮机设备安装],金属结构设备安装工程[闸门设备安装]",
+                                 "部颁水利建筑:土方开挖工程[沟槽土方开挖],混凝土工程[普通混凝土]",
+                                 "部颁水利安装:机电设备安装工程[发电机设备安装],金属结构设备安装工程[卷扬式启闭机设备安装]"}, seen)
+                   Focus(5) : Raise(k.GridM, "OnClick", EventArgs.Empty)   ' 普通混凝土 500109001001
+                   Assert.Equal({"40001→C20混凝土 墙"}, k.TreeView4.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+               End Sub)
+    End Sub
+
     ''' <summary>查找 goes from hit to hit and starts again at the top after the last row, also when the last row was a hit.</summary>
     <Fact>
     Public Sub Find_WrapsAroundAfterAHitOnTheLastRow()
