@@ -49,24 +49,24 @@ Module DZBS_OUT_PM
                         xmlw.WriteStartElement("清单")
                         xmlw.WriteAttributeString("类别", "分部工程")
                         xmlw.WriteAttributeString("唯一编码", "{" & Guid.NewGuid().ToString.ToUpper & "}")
-                        xmlw.WriteAttributeString("项目名称", .Cell(i, 4).Text)
-                        xmlw.WriteAttributeString("单位", .Cell(i, 5).Text)
-                        xmlw.WriteAttributeString("工程量", .Cell(i, 6).Text)
-                        xmlw.WriteAttributeString("建安单价", .Cell(i, 7).Text)
-                        xmlw.WriteAttributeString("设备单价", .Cell(i, 8).Text)
-                        xmlw.WriteAttributeString("建安合价", .Cell(i, 9).Text)
-                        xmlw.WriteAttributeString("设备合价", .Cell(i, 10).Text)
-                        xmlw.WriteAttributeString("技术条款编码", .Cell(i, 11).Text)
-                        xmlw.WriteAttributeString("备注", .Cell(i, 12).Text)
+                        xmlw.WriteAttributeString("项目名称", .Cell(i, 6).Text)
+                        xmlw.WriteAttributeString("单位", .Cell(i, 10).Text)
+                        xmlw.WriteAttributeString("工程量", .Cell(i, 12).Text)
+                        xmlw.WriteAttributeString("建安单价", .Cell(i, 15).Text)
+                        xmlw.WriteAttributeString("设备单价", .Cell(i, 16).Text)
+                        xmlw.WriteAttributeString("建安合价", .Cell(i, 17).Text)
+                        xmlw.WriteAttributeString("设备合价", .Cell(i, 18).Text)
+                        xmlw.WriteAttributeString("技术条款编码", .Cell(i, 19).Text)
+                        xmlw.WriteAttributeString("备注", .Cell(i, 20).Text)
                         ' Only rows passing DEMC get a 定额 child; other rows are written as bare 清单
                         ' elements.
-                        If Module1.DEMC(.Cell(i, 15).Text) = True Then
+                        If Module1.DEMC(.Cell(i, 23).Text) = True Then
                             xmlw.WriteStartElement("定额")
                             xmlw.WriteAttributeString("类别", "定额")
-                            cell18 = Split(.Cell(i, 18).Text, ",")
-                            jbdw = .Cell(i, 20).DoubleValue
-                            xtflsj = Split(.Cell(i, 19).Text, ",")
-                            Dim LEFTZ() As String = .Cell(i, 23).Text.Split(",")
+                            cell18 = Split(.Cell(i, 26).Text, ",")
+                            jbdw = .Cell(i, 28).DoubleValue
+                            xtflsj = Split(.Cell(i, 27).Text, ",")
+                            Dim LEFTZ() As String = .Cell(i, 31).Text.Split(",")
                             ' LEFTZ holds groups of five fields: the code at offset 0, and offsets
                             ' 2 and 3 multiplied into the quantity. The bound is fractional, so a
                             ' trailing group of fewer than five is skipped; seven fields give

@@ -85,9 +85,11 @@ Public Class DZBS_OUT_QZ
             ' i, j and k are module fields, not locals, so they keep their last values after these
             ' methods return.
             Module1.j = 1
+            xmldoc.Load(Stpath)
+            Dim projectid As String = xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("项目ID").InnerText
             With FXMQD.GridM
                 Grid2.ListManager.AddNew()
-                Grid2.Cell(1, 1).Text = .Cell(1, 1).Tag
+                Grid2.Cell(1, 1).Text = projectid
                 ' The root row has the all-zero GUID as parent, code "001", order 0 and type "1".
                 ' Level-2 rows get type "2".
                 Grid2.Cell(1, 2).Text = "00000000-0000-0000-0000-000000000000"
@@ -102,14 +104,14 @@ Public Class DZBS_OUT_QZ
                     If a.Level = 2 Then
                         j = j + 1
                         Grid2.ListManager.AddNew()
-                        Grid2.Cell(j, 1).Text = .Cell(1, 1).Tag
+                        Grid2.Cell(j, 1).Text = projectid
                         Grid2.Cell(j, 2).Text = .Cell(Module1.i, 1).Tag
                         Grid2.Cell(j, 3).Text = .Cell(1, 1).Tag
                         ' The row counter also gives the code: the third row becomes "001002".
                         Grid2.Cell(j, 4).Text = "001" & Microsoft.VisualBasic.Format(j - 1, "000")
                         Grid2.Cell(j, 5).Text = j - 1
-                        Grid2.Cell(j, 6).Text = .Cell(Module1.i, 2).Text
-                        Grid2.Cell(j, 7).Text = .Cell(Module1.i, 4).Text
+                        Grid2.Cell(j, 6).Text = .Cell(Module1.i, 3).Text
+                        Grid2.Cell(j, 7).Text = .Cell(Module1.i, 6).Text
                         Grid2.Cell(j, 8).Text = "2"
                     End If
                 Next Module1.i
@@ -143,7 +145,7 @@ Public Class DZBS_OUT_QZ
                     End If
                     ' Strings are joined here, and And does not short-circuit, so DEMC runs for
                     ' every row.
-                    If .Cell(Module1.i, 2).Text + .Cell(Module1.i, 3).Text <> "" And DEMC(.Cell(Module1.i, 15).Text) = False Then
+                    If .Cell(Module1.i, 3).Text + .Cell(Module1.i, 5).Text <> "" And DEMC(.Cell(Module1.i, 23).Text) = False Then
                         Grid1.ListManager.AddNew()
 
                         Module1.j = Module1.j + 1
@@ -158,15 +160,14 @@ Public Class DZBS_OUT_QZ
                             Grid1.Cell(Module1.j, 4).Text = .Cell(a.Parent.AbsIndex - 1, 1).Tag
                         End If
                         If a.Level = 2 Then
-                            Grid1.Cell(Module1.j, 5).Text = "001"
+                            Grid1.Cell(Module1.j, 5).Text = Microsoft.VisualBasic.Format(Val(a.Key.Replace("N", "")), "000")
                         Else
                             ' A node's code is its key number padded to three digits, with
-                            ' ancestor numbers down to level 3 put in front and "001" before that.
-                            ' For example, a level-4 node "N5" under level-3 node "N2" gives
-                            ' "001002005".
+                            ' ancestor numbers down to level 2 put in front. For example, a
+                            ' level-4 node "N5" under "N2" under level-2 "N1" gives "001002005".
                             Dim idx As String = Microsoft.VisualBasic.Format(Val(a.Key.Replace("N", "")), "000")
                             Dim idxm As String = ""
-                            For Module1.k = a.Level - 1 To 3 Step -1
+                            For Module1.k = a.Level - 1 To 2 Step -1
 
                                 ' This reassigns a to its ancestors, so after the loop a no longer
                                 ' points to the current row's node.
@@ -174,30 +175,34 @@ Public Class DZBS_OUT_QZ
                                 idxm = idxm.Insert(0, Microsoft.VisualBasic.Format(Val(a.Key.Replace("N", "")), "000"))
                             Next Module1.k
 
-                            Grid1.Cell(Module1.j, 5).Text = "001" & idxm & idx
+                            Grid1.Cell(Module1.j, 5).Text = idxm & idx
                         End If
 
-                        Grid1.Cell(Module1.j, 6).Text = .Cell(Module1.i, 3).Text
-                        Grid1.Cell(Module1.j, 7).Text = .Cell(Module1.i, 2).Text
-                        If .Cell(Module1.i, 3).Text <> "" Then
+                        Grid1.Cell(Module1.j, 6).Text = .Cell(Module1.i, 5).Text
+                        Grid1.Cell(Module1.j, 7).Text = .Cell(Module1.i, 3).Text
+                        If .Cell(Module1.i, 5).Text <> "" Then
                             ' Column 8 takes at most the first 9 characters of the code.
-                            Grid1.Cell(Module1.j, 8).Text = Microsoft.VisualBasic.Left(.Cell(Module1.i, 3).Text, 9)
+                            Grid1.Cell(Module1.j, 8).Text = Microsoft.VisualBasic.Left(.Cell(Module1.i, 5).Text, 9)
                         End If
 
-                        ' Type "2" marks rows with any of columns 5 to 7 filled; other rows get
-                        ' "1".
-                        If .Cell(Module1.i, 5).Text + .Cell(Module1.i, 6).Text + .Cell(Module1.i, 7).Text <> "" Then
+                        ' Type "2" marks rows with a unit, quantity or price filled; other rows
+                        ' get "1".
+                        If .Cell(Module1.i, 10).Text + .Cell(Module1.i, 12).Text + .Cell(Module1.i, 15).Text <> "" Then
                             Grid1.Cell(Module1.j, 9).Text = "2"
                         Else
                             Grid1.Cell(Module1.j, 9).Text = "1"
                         End If
 
-                        Grid1.Cell(Module1.j, 10).Text = .Cell(Module1.i, 4).Text
-                        Grid1.Cell(Module1.j, 11).Text = .Cell(Module1.i, 5).Text
-                        Grid1.Cell(Module1.j, 12).Text = .Cell(Module1.i, 6).Text
+                        Grid1.Cell(Module1.j, 10).Text = .Cell(Module1.i, 6).Text
+                        Grid1.Cell(Module1.j, 11).Text = .Cell(Module1.i, 10).Text
+                        Grid1.Cell(Module1.j, 12).Text = .Cell(Module1.i, 12).Text
+                        Grid1.Cell(Module1.j, 13).Text = .Cell(Module1.i, 15).Text
+                        Grid1.Cell(Module1.j, 14).Text = .Cell(Module1.i, 16).Text
+                        Grid1.Cell(Module1.j, 15).Text = .Cell(Module1.i, 17).Text
+                        Grid1.Cell(Module1.j, 16).Text = .Cell(Module1.i, 18).Text
                         Grid1.Cell(Module1.j, 19).Text = .Cell(Module1.i, 7).Text
 
-                        Grid1.Cell(Module1.j, 20).Text = .Cell(Module1.i, 12).Text
+                        Grid1.Cell(Module1.j, 20).Text = .Cell(Module1.i, 20).Text
 
 
                     End If
@@ -297,20 +302,19 @@ Public Class DZBS_OUT_QZ
             ' Only the header and the root row are kept before the list is rebuilt.
             .Rows = 2
             .Cell(1, 1).Tag = Grid1.Cell(1, 3).Text
-            ' Rows 1 to Rows-2 of Grid1 are copied, so its last row is left out.
-            For Module1.j = 1 To Grid1.Rows - 2
+            For Module1.j = 1 To Grid1.Rows - 1
                 .AddItem("", True)
 
                 ' The level comes from the code length: "001002005" gives 9 / 3 + 1 = 4, and a
                 ' level-2 code "001" gives 2.
-                .Cell(.Rows - 1, 29).Text = Grid1.Cell(Module1.j, 5).Text.Length / 3 + 1
+                .Cell(.Rows - 1, 5).Tag = Grid1.Cell(Module1.j, 5).Text.Length / 3 + 1
                 .Cell(.Rows - 1, 1).Tag = Grid1.Cell(Module1.j, 3).Text
-                .Cell(.Rows - 1, 2).Text = Grid1.Cell(Module1.j, 7).Text
-                .Cell(.Rows - 1, 3).Text = Grid1.Cell(Module1.j, 6).Text
-                .Cell(.Rows - 1, 4).Text = Grid1.Cell(Module1.j, 10).Text
-                .Cell(.Rows - 1, 5).Text = Grid1.Cell(Module1.j, 11).Text
-                .Cell(.Rows - 1, 6).Text = Grid1.Cell(Module1.j, 12).Text
-                .Cell(.Rows - 1, 12).Text = Grid1.Cell(Module1.j, 20).Text
+                .Cell(.Rows - 1, 3).Text = Grid1.Cell(Module1.j, 7).Text
+                .Cell(.Rows - 1, 5).Text = Grid1.Cell(Module1.j, 6).Text
+                .Cell(.Rows - 1, 6).Text = Grid1.Cell(Module1.j, 10).Text
+                .Cell(.Rows - 1, 10).Text = Grid1.Cell(Module1.j, 11).Text
+                .Cell(.Rows - 1, 12).Text = Grid1.Cell(Module1.j, 12).Text
+                .Cell(.Rows - 1, 20).Text = Grid1.Cell(Module1.j, 20).Text
 
             Next
             YNCX = True
@@ -342,7 +346,6 @@ Public Class DZBS_OUT_QZ
             Loop
             RST.Close()
             CNN.Close()
-            MsgBox(myresult)
 
             With FXMQD.GridM
                 YNCX = False
@@ -367,14 +370,14 @@ Public Class DZBS_OUT_QZ
 
                         ' The level is derived from the code length as in Button3_Click: 6
                         ' characters give level 3.
-                        .Cell(.Rows - 1, 29).Text = RST.Fields("buno_IdxCode").Value.ToString.Length / 3 + 1
+                        .Cell(.Rows - 1, 5).Tag = RST.Fields("buno_IdxCode").Value.ToString.Length / 3 + 1
                         .Cell(.Rows - 1, 1).Tag = RST.Fields("buno_BudgetNodeID").Value
-                        .Cell(.Rows - 1, 2).Text = IIf(IsDBNull(RST.Fields("buno_Idx").Value), "", RST.Fields("buno_Idx").Value)
-                        .Cell(.Rows - 1, 3).Text = IIf(IsDBNull(RST.Fields("buno_Code").Value), "", RST.Fields("buno_Code").Value)
-                        .Cell(.Rows - 1, 4).Text = IIf(IsDBNull(RST.Fields("buno_Name").Value), "", RST.Fields("buno_Name").Value)
-                        .Cell(.Rows - 1, 5).Text = IIf(IsDBNull(RST.Fields("buno_Unit").Value), "", RST.Fields("buno_Unit").Value)
-                        .Cell(.Rows - 1, 6).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value))
-                        .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Memo").Value), "", RST.Fields("buno_Memo").Value)
+                        .Cell(.Rows - 1, 3).Text = IIf(IsDBNull(RST.Fields("buno_Idx").Value), "", RST.Fields("buno_Idx").Value)
+                        .Cell(.Rows - 1, 5).Text = IIf(IsDBNull(RST.Fields("buno_Code").Value), "", RST.Fields("buno_Code").Value)
+                        .Cell(.Rows - 1, 6).Text = IIf(IsDBNull(RST.Fields("buno_Name").Value), "", RST.Fields("buno_Name").Value)
+                        .Cell(.Rows - 1, 10).Text = IIf(IsDBNull(RST.Fields("buno_Unit").Value), "", RST.Fields("buno_Unit").Value)
+                        .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value.ToString))
+                        .Cell(.Rows - 1, 20).Text = IIf(IsDBNull(RST.Fields("buno_Memo").Value), "", RST.Fields("buno_Memo").Value)
                         RST.MoveNext()
                     Loop
                     RST.Close()

@@ -61,29 +61,29 @@ Public Class XBJGGCL
             k = 1
             l = 0
             ' Bill rows start at 2. Column 0 keeps the bill row number m, and hidden column 5
-            ' keeps the code from bill column 25.
+            ' keeps the row's id from the bill column 2 tag.
             For m = 2 To FXMQD.GridM.Rows - 1
-                ' Setting 1 lists only lines whose column 15 makes DEMC return False. Setting 2
+                ' Setting 1 lists only lines whose column 23 makes DEMC return False. Setting 2
                 ' lists every line. Any other value lists none.
                 Select Case FrmMAIN.RJCSGRID.Cell(9, 2).Text
                     Case 1
-                        If DEMC(FXMQD.GridM.Cell(m, 15).Text) = False Then
+                        If DEMC(FXMQD.GridM.Cell(m, 23).Text) = False Then
                             .Cell(k, 0).Text = m
-                            .Cell(k, 1).Text = FXMQD.GridM.Cell(m, 2).Text
-                            .Cell(k, 2).Text = FXMQD.GridM.Cell(m, 4).Text
-                            .Cell(k, 3).Text = FXMQD.GridM.Cell(m, 5).Text
-                            .Cell(k, 4).Text = FXMQD.GridM.Cell(m, 6).Text
-                            .Cell(k, 5).Text = FXMQD.GridM.Cell(m, 25).Text
+                            .Cell(k, 1).Text = FXMQD.GridM.Cell(m, 3).Text
+                            .Cell(k, 2).Text = FXMQD.GridM.Cell(m, 6).Text
+                            .Cell(k, 3).Text = FXMQD.GridM.Cell(m, 10).Text
+                            .Cell(k, 4).Text = FXMQD.GridM.Cell(m, 12).Text
+                            .Cell(k, 5).Text = FXMQD.GridM.Cell(m, 2).Tag
                             k += 1
                             .AddItem("", True)
                         End If
                     Case 2
                         .Cell(k, 0).Text = m
-                        .Cell(k, 1).Text = FXMQD.GridM.Cell(m, 2).Text
-                        .Cell(k, 2).Text = FXMQD.GridM.Cell(m, 4).Text
-                        .Cell(k, 3).Text = FXMQD.GridM.Cell(m, 5).Text
-                        .Cell(k, 4).Text = FXMQD.GridM.Cell(m, 6).Text
-                        .Cell(k, 5).Text = FXMQD.GridM.Cell(m, 25).Text
+                        .Cell(k, 1).Text = FXMQD.GridM.Cell(m, 3).Text
+                        .Cell(k, 2).Text = FXMQD.GridM.Cell(m, 6).Text
+                        .Cell(k, 3).Text = FXMQD.GridM.Cell(m, 10).Text
+                        .Cell(k, 4).Text = FXMQD.GridM.Cell(m, 12).Text
+                        .Cell(k, 5).Text = FXMQD.GridM.Cell(m, 2).Tag
                         k += 1
                         .AddItem("", True)
                 End Select
@@ -92,8 +92,8 @@ Public Class XBJGGCL
                 .Range(i, 1, i, 7).ForeColor = Color.Navy
             Next
             ' Ticks are restored only for a line that OK earlier marked as "细部结构".
-            If FXMQD.GridM.Cell(FXMQD.GridM.ActiveCell.Row, 15).Text = "细部结构" Then
-                xm = Split(FXMQD.GridM.Cell(FXMQD.GridM.ActiveCell.Row, 27).Text, ",")
+            If FXMQD.GridM.Cell(FXMQD.GridM.ActiveCell.Row, 23).Text = "细部结构" Then
+                xm = Split(FXMQD.GridM.Cell(FXMQD.GridM.ActiveCell.Row, 15).Tag, ",")
                 ' The code list looks like "-A-B", which splits on "-" to "", "A", "B". Index 0 is
                 ' skipped, the first empty code ends the scan, and only the text before any comma
                 ' is used.
@@ -148,21 +148,21 @@ Public Class XBJGGCL
                     End If
                 Next j
                 If yn = True Then
-                    .Cell(.ActiveCell.Row, 6).Text = Label2.Text
-                    .Cell(.ActiveCell.Row, 15).Text = "细部结构"
+                    .Cell(.ActiveCell.Row, 12).Text = Label2.Text
+                    .Cell(.ActiveCell.Row, 23).Text = "细部结构"
                     ' Cleared before appending, so no old code stays. Codes A and B become "-A-B",
-                    ' the form loadxzjs reads back.
-                    .Cell(.ActiveCell.Row, 27).Text = ""
+                    ' the form loadxzjs and CXJS.gxxbjggcl read back.
+                    .Cell(.ActiveCell.Row, 15).Tag = ""
                     For i = 1 To BG_XZJS.Rows - 1
                         If BG_XZJS.Cell(i, 6).Text = "1" Then
-                            .Cell(.ActiveCell.Row, 27).Text = .Cell(.ActiveCell.Row, 27).Text & "-" & BG_XZJS.Cell(i, 5).Text
+                            .Cell(.ActiveCell.Row, 15).Tag = .Cell(.ActiveCell.Row, 15).Tag & "-" & BG_XZJS.Cell(i, 5).Text
                         End If
                     Next i
                 Else
                     ' No ticks: quantity, type and codes are all cleared.
-                    .Cell(.ActiveCell.Row, 6).Text = ""
-                    .Cell(.ActiveCell.Row, 15).Text = ""
-                    .Cell(.ActiveCell.Row, 27).Text = ""
+                    .Cell(.ActiveCell.Row, 12).Text = ""
+                    .Cell(.ActiveCell.Row, 23).Text = ""
+                    .Cell(.ActiveCell.Row, 15).Tag = ""
                 End If
             End If
             YNCX = True
