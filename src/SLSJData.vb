@@ -1523,15 +1523,15 @@ Public Class SLSJData
         writer.WriteEndElement()
         writer.WriteEndElement()
 
-        ' The metal-structure section is found by head tag 11 and written with MetalTitle,
-        ' MetalBill and MetalNorm elements, in the same three-level layout as the construction
-        ' section.
+        ' The metal-structure section is found by head tag 11 (安吉: 3) and written with
+        ' MetalTitle, MetalBill and MetalNorm elements, in the same three-level layout as the
+        ' construction section.
         writer.WriteStartElement("MetalTable")
         ProgressBar1.Value = 60
         ListBox1.Items.Add("金属结构设备及安装工程")
         Me.Refresh()
         For i = 2 To grid.Rows - 1
-            If grid.Cell(i, 21).Tag = "11" Then
+            If grid.Cell(i, 21).Tag = "11" Or grid.Cell(i, 21).Tag = "3" Then
                 writer.WriteStartElement("MetalTitle")
                 writer.WriteAttributeString("OrdCode", grid.Cell(i, 3).Text)
                 writer.WriteAttributeString("Code", grid.Cell(i, 5).Text)
