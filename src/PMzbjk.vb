@@ -301,11 +301,9 @@ Public Class PMzbjk
                         .Cell(.Rows - 1, 5).Text = nd2.Attributes("Code").Value
                         .Cell(.Rows - 1, 6).Text = nd2.Attributes("Name").Value
                         .Cell(.Rows - 1, 20).Text = nd2.Attributes("Remark").Value
-                        ' At this level the quantity and a braced formula text are written before
-                        ' the unit check, so they stay even when Unit is empty. The check then
-                        ' stores the formula tag without braces.
+                        ' At this level the quantity is written before the unit check, so it stays
+                        ' even when Unit is empty. The check then stores the formula tag.
                         .Cell(.Rows - 1, 12).Text = nd2.Attributes("Quantity").Value
-                        .Cell(.Rows - 1, 38).Text = "{" & nd2.Attributes("Formulas").Value & "}"
                         .Cell(.Rows - 1, 10).Text = nd2.Attributes("Unit").Value
                         If nd2.Attributes("Unit").Value <> "" Then
                             .Cell(.Rows - 1, 12).Text = nd2.Attributes("Quantity").Value
@@ -606,7 +604,6 @@ Public Class PMzbjk
                         .Cell(.Rows - 1, 6).Text = nd2.Attributes("Name").Value
                         .Cell(.Rows - 1, 20).Text = nd2.Attributes("Remark").Value
                         .Cell(.Rows - 1, 12).Text = nd2.Attributes("Quantity").Value
-                        .Cell(.Rows - 1, 38).Text = "{" & nd2.Attributes("Formulas").Value & "}"
                         .Cell(.Rows - 1, 10).Text = nd2.Attributes("Unit").Value
                         If nd2.Attributes("Unit").Value <> "" Then
                             .Cell(.Rows - 1, 12).Text = nd2.Attributes("Quantity").Value
@@ -949,385 +946,347 @@ Public Class PMzbjk
             writer.WriteEndElement()
             '建筑清单
             writer.WriteStartElement("ConstructionTable")
-            writer.WriteStartElement("ConstrucTable")
-            writer.WriteStartElement("ConstrucTitle")
-            For i = 2 To .Rows - 1
-                ' The first row tagged 1 is taken as the construction head. On import, every child
-                ' row of every section is also tagged 1, so this only finds the right row while
-                ' the construction head sits at row 2, ahead of all other sections.
-                If .Cell(i, 21).Tag = "1" Then
-                    ' These attributes go onto the ConstrucTitle opened before the loop. They must
-                    ' be written before any child element starts.
-                    writer.WriteAttributeString("OrdCode", .Cell(i, 3).Text)
-                    writer.WriteAttributeString("Code", .Cell(i, 5).Text)
-                    writer.WriteAttributeString("Name", .Cell(i, 6).Text)
-                    writer.WriteAttributeString("Total", .Cell(i, 17).Text)
-                    writer.WriteAttributeString("Remark", .Cell(i, 20).Text)
-                    writer.WriteAttributeString("Variable", .Cell(i, 35).Tag)
-                    ' FindNode takes grid row + 1. Throughout this file a tree node's index is one
-                    ' more than its grid row, which is why children are turned back into rows with
-                    ' AbsIndex - 1.
-                    ndi_ = m_Root.FindNode(i + 1)
-                    Exit For
-                End If
+            ' 建筑, 机电 and 金结 (heads tagged 1, 2 and 11) are written alike: the head with its titles,
+            ' bill items and their quotas.
+            For Each zy As String() In {New String() {"ConstrucTable", "ConstrucTitle", "1"}, New String() {"ElectromechanicaTable", "ElectromechanicalTitle", "2"}, New String() {"MetalTable", "MetalTitle", "11"}}
+                writer.WriteStartElement(zy(0))
+                writer.WriteStartElement(zy(1))
+                ' A bill without this head writes it empty.
+                ndi_ = New Node
+                For i = 2 To .Rows - 1
+                    ' The first row tagged 1 is taken as the construction head. On import, every child
+                    ' row of every section is also tagged 1, so this only finds the right row while
+                    ' the construction head sits at row 2, ahead of all other sections.
+                    If .Cell(i, 21).Tag = zy(2) Then
+                        ' These attributes go onto the head opened before the loop. They must be
+                        ' written before any child element starts.
+                        writer.WriteAttributeString("OrdCode", .Cell(i, 3).Text)
+                        writer.WriteAttributeString("Code", .Cell(i, 5).Text)
+                        writer.WriteAttributeString("Name", .Cell(i, 6).Text)
+                        writer.WriteAttributeString("Total", .Cell(i, 17).Text)
+                        writer.WriteAttributeString("Remark", .Cell(i, 20).Text)
+                        writer.WriteAttributeString("Variable", .Cell(i, 35).Tag)
+                        ' FindNode takes grid row + 1. Throughout this file a tree node's index is one
+                        ' more than its grid row, which is why children are turned back into rows with
+                        ' AbsIndex - 1.
+                        ndi_ = m_Root.FindNode(i + 1)
+                        Exit For
+                    End If
+                Next
+
+                '建筑有子节点
+                For j = 1 To ndi_.Nodes.Count
+
+                    k_ = ndi_.Nodes(j).AbsIndex - 1
+                    ' Rows imported as titles never got a column 36 tag. An unset Tag compares equal
+                    ' to "" here, so they take the title branch; a row without the tag but with a
+                    ' unit is a bill item ("8"). A row whose type is neither "" nor "8" writes no
+                    ' element for itself or anything under it.
+                    Select Case If(.Cell(k_, 36).Tag = "" And .Cell(k_, 10).Text <> "", "8", .Cell(k_, 36).Tag)
+                        Case ""
+                            writer.WriteStartElement("ConstrucTitle")
+                            writer.WriteAttributeString("OrdCode", .Cell(k_, 3).Text)
+                            writer.WriteAttributeString("Code", .Cell(k_, 5).Text)
+                            writer.WriteAttributeString("Name", .Cell(k_, 6).Text)
+                            writer.WriteAttributeString("Total", .Cell(k_, 17).Text)
+                            writer.WriteAttributeString("Remark", .Cell(k_, 20).Text)
+                            writer.WriteAttributeString("Variable", .Cell(k_, 35).Tag)
+                            '建筑有子节点
+                            If .Cell(k_ + 1, 20).Tag = "1" Then
+                                ndf_ = m_Root.FindNode(k_ + 1)
+                                For k = 1 To ndf_.Nodes.Count
+                                    l_ = ndf_.Nodes(k).AbsIndex - 1
+                                    Select Case If(.Cell(l_, 36).Tag = "" And .Cell(l_, 10).Text <> "", "8", .Cell(l_, 36).Tag)
+                                        Case ""
+                                            writer.WriteStartElement("ConstrucTitle")
+                                            writer.WriteAttributeString("OrdCode", .Cell(l_, 3).Text)
+                                            writer.WriteAttributeString("Code", .Cell(l_, 5).Text)
+                                            writer.WriteAttributeString("Name", .Cell(l_, 6).Text)
+                                            writer.WriteAttributeString("Total", .Cell(l_, 17).Text)
+                                            writer.WriteAttributeString("Remark", .Cell(l_, 20).Text)
+                                            writer.WriteAttributeString("Variable", .Cell(l_, 35).Tag)
+                                            If .Cell(l_ + 1, 20).Tag = "1" Then
+                                                nds_ = m_Root.FindNode(l_ + 1)
+                                                For l = 1 To nds_.Nodes.Count
+                                                    m_ = nds_.Nodes(l).AbsIndex - 1
+                                                    Select Case If(.Cell(m_, 36).Tag = "" And .Cell(m_, 10).Text <> "", "8", .Cell(m_, 36).Tag)
+                                                        Case ""
+                                                            writer.WriteStartElement("ConstrucTitle")
+                                                            writer.WriteAttributeString("OrdCode", .Cell(m_, 3).Text)
+                                                            writer.WriteAttributeString("Code", .Cell(m_, 5).Text)
+                                                            writer.WriteAttributeString("Name", .Cell(m_, 6).Text)
+                                                            writer.WriteAttributeString("Total", .Cell(m_, 17).Text)
+                                                            writer.WriteAttributeString("Remark", .Cell(m_, 20).Text)
+                                                            writer.WriteAttributeString("Variable", .Cell(m_, 35).Tag)
+                                                            writer.WriteEndElement()
+                                                        Case "8"
+                                                            ' Eleven commas split into twelve empty fields, so
+                                                            ' every index up to 11 read below exists. The
+                                                            ' default is written back into the grid, so the cell
+                                                            ' stays filled after the export.
+                                                            If .Cell(m_, 25).Text = "" Then .Cell(m_, 25).Text = ",,,,,,,,,,,"
+                                                            strr = Split(.Cell(m_, 25).Text, ",")
+                                                            writer.WriteStartElement("ConstructList")
+                                                            writer.WriteAttributeString("OrdCode", .Cell(m_, 3).Text)
+                                                            writer.WriteAttributeString("Code", .Cell(m_, 5).Text)
+                                                            writer.WriteAttributeString("Type", .Cell(m_, 36).Tag)
+                                                            writer.WriteAttributeString("Name", .Cell(m_, 6).Text)
+                                                            writer.WriteAttributeString("Attr", "")
+                                                            writer.WriteAttributeString("Unit", .Cell(m_, 10).Text)
+                                                            writer.WriteAttributeString("Ratio", 1)
+                                                            writer.WriteAttributeString("Formulas", .Cell(m_, 38).Tag)
+                                                            writer.WriteAttributeString("Quantity", .Cell(m_, 12).Text)
+                                                            writer.WriteAttributeString("Rate", .Cell(m_, 15).Text)
+                                                            writer.WriteAttributeString("Total", .Cell(m_, 17).Text)
+                                                            writer.WriteAttributeString("EquipmentRate", .Cell(m_, 16).DoubleValue)
+                                                            writer.WriteAttributeString("EquipmentTotal", .Cell(m_, 18).DoubleValue)
+                                                            ' In column 25 of a list row, Material is field 1
+                                                            ' and Machine is field 2. Norm rows, read from
+                                                            ' column 27, have them the other way round, so the
+                                                            ' indices differ between the two blocks.
+                                                            writer.WriteAttributeString("Labor", strr(0))
+                                                            writer.WriteAttributeString("Machine", strr(2))
+                                                            writer.WriteAttributeString("Material", strr(1))
+                                                            writer.WriteAttributeString("Other", "")
+                                                            writer.WriteAttributeString("Measures", strr(3))
+                                                            writer.WriteAttributeString("Overhead", strr(4))
+                                                            writer.WriteAttributeString("Fees", "")
+                                                            writer.WriteAttributeString("Profit", strr(5))
+                                                            writer.WriteAttributeString("LaborReserve", strr(11))
+                                                            writer.WriteAttributeString("Materialreserve", strr(6))
+                                                            writer.WriteAttributeString("Taxes", strr(7))
+                                                            ' RatePrivilege, like RateClass below, is a fixed
+                                                            ' literal written for every item, not a value read
+                                                            ' from the grid.
+                                                            writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
+                                                            writer.WriteAttributeString("Remark", .Cell(m_, 20).Text)
+                                                            writer.WriteAttributeString("Variable", .Cell(m_, 35).Tag)
+                                                            writer.WriteAttributeString("Mainflag", "")
+                                                            writer.WriteAttributeString("RateGroup", GetCom_Formula(m_))
+                                                            writer.WriteAttributeString("TechnicalTerm", "")
+                                                            ' A list row's children in the tree are its norms.
+                                                            ' Each one becomes a ConstructNorm inside the
+                                                            ' ConstructList.
+                                                            ndr_ = m_Root.FindNode(m_ + 1)
+                                                            If ndr_.Nodes.Count > 0 Then
+                                                                For m = 1 To ndr_.Nodes.Count
+                                                                    o_ = ndr_.Nodes(m).AbsIndex - 1
+                                                                    ' Column 27 of a norm row must split into at least
+                                                                    ' 37 fields, since field 36 is read below.
+                                                                    strr = Split(.Cell(o_, 27).Text, ",")
+                                                                    writer.WriteStartElement("ConstructNorm")
+                                                                    writer.WriteAttributeString("OrdCode", "")
+                                                                    writer.WriteAttributeString("Code", .Cell(o_, 5).Text)
+                                                                    writer.WriteAttributeString("Type", 10)
+                                                                    writer.WriteAttributeString("Name", .Cell(o_, 6).Text)
+
+                                                                    ' The unit joins column 28 and column 10 text with
+                                                                    ' no separator: "100" and "m3" give "100m3".
+                                                                    writer.WriteAttributeString("Unit", .Cell(o_, 28).Text & .Cell(o_, 10).Text)
+                                                                    writer.WriteAttributeString("Ratio", 1)
+                                                                    writer.WriteAttributeString("Formulas", 1)
+                                                                    writer.WriteAttributeString("Quantity", "1")
+
+                                                                    writer.WriteAttributeString("Rate", strr(19))
+                                                                    writer.WriteAttributeString("Total", strr(19))
+                                                                    writer.WriteAttributeString("EquipmentRate", .Cell(o_, 16).DoubleValue)
+                                                                    writer.WriteAttributeString("EquipmentTotal", .Cell(o_, 18).DoubleValue)
+                                                                    writer.WriteAttributeString("RateClass", "4067")
+
+                                                                    writer.WriteAttributeString("Labor", strr(0))
+                                                                    writer.WriteAttributeString("Machine", strr(1))
+                                                                    writer.WriteAttributeString("Material", strr(2))
+                                                                    writer.WriteAttributeString("Other", strr(36))
+                                                                    writer.WriteAttributeString("Measures", strr(5))
+                                                                    writer.WriteAttributeString("Overhead", strr(20))
+                                                                    writer.WriteAttributeString("Fees", strr(21))
+                                                                    writer.WriteAttributeString("Profit", strr(9))
+                                                                    writer.WriteAttributeString("LaborReserve", strr(29))
+                                                                    writer.WriteAttributeString("Materialreserve", strr(10))
+                                                                    writer.WriteAttributeString("Taxes", strr(12))
+                                                                    writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
+                                                                    writer.WriteAttributeString("Remark", .Cell(o_, 20).Text)
+                                                                    ' Job starts at 0 and is shared by every
+                                                                    ' ConstructNorm in the file, so Variable runs 10_0,
+                                                                    ' 10_1, ... in write order and never repeats within
+                                                                    ' one export. Job is Int16, so more than 32767 norms
+                                                                    ' overflow it.
+                                                                    writer.WriteAttributeString("Variable", "10_" & Job)
+                                                                    writer.WriteAttributeString("DEID", .Cell(o_, 43).Tag)
+                                                                    writer.WriteEndElement()
+                                                                    Job = Job + 1
+                                                                Next
+                                                            End If
+                                                            writer.WriteEndElement()
+                                                    End Select
+                                                Next
+                                            End If
+                                            writer.WriteEndElement()
+                                        Case "8"
+                                            If .Cell(l_, 25).Text = "" Then .Cell(l_, 25).Text = ",,,,,,,,,,,"
+                                            strr = Split(.Cell(l_, 25).Text, ",")
+                                            writer.WriteStartElement("ConstructList")
+                                            writer.WriteAttributeString("OrdCode", .Cell(l_, 3).Text)
+                                            writer.WriteAttributeString("Code", .Cell(l_, 5).Text)
+                                            writer.WriteAttributeString("Type", .Cell(l_, 36).Tag)
+                                            writer.WriteAttributeString("Name", .Cell(l_, 6).Text)
+                                            writer.WriteAttributeString("Attr", "")
+                                            writer.WriteAttributeString("Unit", .Cell(l_, 10).Text)
+                                            writer.WriteAttributeString("Ratio", 1)
+                                            writer.WriteAttributeString("Formulas", .Cell(l_, 38).Tag)
+                                            writer.WriteAttributeString("Quantity", .Cell(l_, 12).Text)
+                                            writer.WriteAttributeString("Rate", .Cell(l_, 15).Text)
+                                            writer.WriteAttributeString("Total", .Cell(l_, 17).Text)
+                                            writer.WriteAttributeString("EquipmentRate", .Cell(l_, 16).DoubleValue)
+                                            writer.WriteAttributeString("EquipmentTotal", .Cell(l_, 18).DoubleValue)
+                                            writer.WriteAttributeString("Labor", strr(0))
+                                            writer.WriteAttributeString("Machine", strr(2))
+                                            writer.WriteAttributeString("Material", strr(1))
+                                            writer.WriteAttributeString("Other", "")
+                                            writer.WriteAttributeString("Measures", strr(3))
+                                            writer.WriteAttributeString("Overhead", "")
+                                            writer.WriteAttributeString("Fees", strr(4))
+                                            writer.WriteAttributeString("Profit", strr(5))
+                                            writer.WriteAttributeString("LaborReserve", strr(11))
+                                            writer.WriteAttributeString("Materialreserve", strr(6))
+                                            writer.WriteAttributeString("Taxes", strr(7))
+                                            writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
+                                            writer.WriteAttributeString("Remark", .Cell(l_, 20).Text)
+                                            writer.WriteAttributeString("Variable", .Cell(l_, 35).Tag)
+                                            writer.WriteAttributeString("Mainflag", "")
+                                            writer.WriteAttributeString("RateGroup", GetCom_Formula(l_))
+                                            writer.WriteAttributeString("TechnicalTerm", "")
+                                            ndr_ = m_Root.FindNode(l_ + 1)
+                                            If ndr_.Nodes.Count > 0 Then
+                                                For m = 1 To ndr_.Nodes.Count
+                                                    o_ = ndr_.Nodes(m).AbsIndex - 1
+                                                    strr = Split(.Cell(o_, 27).Text, ",")
+                                                    writer.WriteStartElement("ConstructNorm")
+                                                    writer.WriteAttributeString("OrdCode", "")
+                                                    writer.WriteAttributeString("Code", .Cell(o_, 5).Text)
+                                                    writer.WriteAttributeString("Type", 10)
+                                                    writer.WriteAttributeString("Name", .Cell(o_, 6).Text)
+
+                                                    writer.WriteAttributeString("Unit", .Cell(o_, 28).Text & .Cell(o_, 10).Text)
+                                                    writer.WriteAttributeString("Ratio", 1)
+                                                    writer.WriteAttributeString("Formulas", 1)
+                                                    writer.WriteAttributeString("Quantity", "1")
+
+                                                    writer.WriteAttributeString("Rate", strr(19))
+                                                    writer.WriteAttributeString("Total", strr(19))
+                                                    writer.WriteAttributeString("EquipmentRate", .Cell(o_, 16).DoubleValue)
+                                                    writer.WriteAttributeString("EquipmentTotal", .Cell(o_, 18).DoubleValue)
+                                                    writer.WriteAttributeString("RateClass", "4067")
+
+                                                    writer.WriteAttributeString("Labor", strr(0))
+                                                    writer.WriteAttributeString("Machine", strr(1))
+                                                    writer.WriteAttributeString("Material", strr(2))
+                                                    writer.WriteAttributeString("Other", strr(36))
+                                                    writer.WriteAttributeString("Measures", strr(5))
+                                                    writer.WriteAttributeString("Overhead", strr(20))
+                                                    writer.WriteAttributeString("Fees", strr(21))
+                                                    writer.WriteAttributeString("Profit", strr(9))
+                                                    writer.WriteAttributeString("LaborReserve", strr(29))
+                                                    writer.WriteAttributeString("Materialreserve", strr(10))
+                                                    writer.WriteAttributeString("Taxes", strr(12))
+                                                    writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
+                                                    writer.WriteAttributeString("Remark", .Cell(o_, 20).Text)
+                                                    writer.WriteAttributeString("Variable", "10_" & Job)
+                                                    writer.WriteAttributeString("DEID", .Cell(o_, 43).Tag)
+                                                    writer.WriteEndElement()
+                                                    Job = Job + 1
+                                                Next
+                                            End If
+                                            writer.WriteEndElement()
+                                    End Select
+                                Next
+
+                            End If
+                            writer.WriteEndElement()
+                        Case "8"
+                            If .Cell(k_, 25).Text = "" Then .Cell(k_, 25).Text = ",,,,,,,,,,,"
+                            strr = Split(.Cell(k_, 25).Text, ",")
+                            writer.WriteStartElement("ConstructList")
+                            writer.WriteAttributeString("OrdCode", .Cell(k_, 3).Text)
+                            writer.WriteAttributeString("Code", .Cell(k_, 5).Text)
+                            writer.WriteAttributeString("Type", .Cell(k_, 36).Tag)
+                            writer.WriteAttributeString("Name", .Cell(k_, 6).Text)
+                            writer.WriteAttributeString("Attr", "")
+                            writer.WriteAttributeString("Unit", .Cell(k_, 10).Text)
+                            writer.WriteAttributeString("Ratio", 1)
+                            writer.WriteAttributeString("Formulas", .Cell(k_, 38).Tag)
+                            writer.WriteAttributeString("Quantity", .Cell(k_, 12).Text)
+                            writer.WriteAttributeString("Rate", .Cell(k_, 15).Text)
+                            writer.WriteAttributeString("Total", .Cell(k_, 17).Text)
+                            writer.WriteAttributeString("EquipmentRate", .Cell(k_, 16).DoubleValue)
+                            writer.WriteAttributeString("EquipmentTotal", .Cell(k_, 18).DoubleValue)
+                            writer.WriteAttributeString("Labor", strr(0))
+                            writer.WriteAttributeString("Machine", strr(2))
+                            writer.WriteAttributeString("Material", strr(1))
+                            writer.WriteAttributeString("Other", "")
+                            writer.WriteAttributeString("Measures", strr(3))
+                            writer.WriteAttributeString("Overhead", "")
+                            writer.WriteAttributeString("Fees", strr(4))
+                            writer.WriteAttributeString("Profit", strr(5))
+                            writer.WriteAttributeString("LaborReserve", strr(11))
+                            writer.WriteAttributeString("Materialreserve", strr(6))
+                            writer.WriteAttributeString("Taxes", strr(7))
+                            writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
+                            writer.WriteAttributeString("Remark", .Cell(k_, 20).Text)
+                            writer.WriteAttributeString("Variable", .Cell(k_, 35).Tag)
+                            writer.WriteAttributeString("Mainflag", "")
+                            writer.WriteAttributeString("RateGroup", GetCom_Formula(k_))
+                            writer.WriteAttributeString("TechnicalTerm", "")
+                            ndr_ = m_Root.FindNode(k_ + 1)
+                            If ndr_.Nodes.Count > 0 Then
+                                For m = 1 To ndr_.Nodes.Count
+                                    o_ = ndr_.Nodes(m).AbsIndex - 1
+                                    strr = Split(.Cell(o_, 27).Text, ",")
+                                    writer.WriteStartElement("ConstructNorm")
+                                    writer.WriteAttributeString("OrdCode", "")
+                                    writer.WriteAttributeString("Code", .Cell(o_, 5).Text)
+                                    writer.WriteAttributeString("Type", 10)
+                                    writer.WriteAttributeString("Name", .Cell(o_, 6).Text)
+
+                                    writer.WriteAttributeString("Unit", .Cell(o_, 28).Text & .Cell(o_, 10).Text)
+                                    writer.WriteAttributeString("Ratio", 1)
+                                    writer.WriteAttributeString("Formulas", 1)
+                                    writer.WriteAttributeString("Quantity", "1")
+
+                                    writer.WriteAttributeString("Rate", strr(19))
+                                    writer.WriteAttributeString("Total", strr(19))
+                                    writer.WriteAttributeString("EquipmentRate", .Cell(o_, 16).DoubleValue)
+                                    writer.WriteAttributeString("EquipmentTotal", .Cell(o_, 18).DoubleValue)
+                                    writer.WriteAttributeString("RateClass", "4067")
+
+                                    writer.WriteAttributeString("Labor", strr(0))
+                                    writer.WriteAttributeString("Machine", strr(1))
+                                    writer.WriteAttributeString("Material", strr(2))
+                                    writer.WriteAttributeString("Other", strr(36))
+                                    writer.WriteAttributeString("Measures", strr(5))
+                                    writer.WriteAttributeString("Overhead", strr(20))
+                                    writer.WriteAttributeString("Fees", strr(21))
+                                    writer.WriteAttributeString("Profit", strr(9))
+                                    writer.WriteAttributeString("LaborReserve", strr(29))
+                                    writer.WriteAttributeString("Materialreserve", strr(10))
+                                    writer.WriteAttributeString("Taxes", strr(12))
+                                    writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
+                                    writer.WriteAttributeString("Remark", .Cell(o_, 20).Text)
+                                    writer.WriteAttributeString("Variable", "10_" & Job)
+                                    writer.WriteAttributeString("DEID", .Cell(o_, 43).Tag)
+                                    writer.WriteEndElement()
+                                    Job = Job + 1
+                                Next
+                            End If
+                            writer.WriteEndElement()
+                    End Select
+                Next
+
+                ' Closes the head and then its table. ConstructionTable stays open, because the
+                ' electromechanical and metal tables nest inside it.
+                writer.WriteEndElement()
+                writer.WriteEndElement()
             Next
-
-            '建筑有子节点
-            For j = 1 To ndi_.Nodes.Count
-
-                k_ = ndi_.Nodes(j).AbsIndex - 1
-                ' Rows imported as titles never got a column 36 tag. An unset Tag compares equal
-                ' to "" here, so they take the title branch. A row whose type is neither "" nor
-                ' "8" writes no element for itself or anything under it.
-                Select Case .Cell(ndi_.Nodes(j).AbsIndex - 1, 36).Tag
-                    Case ""
-                        writer.WriteStartElement("ConstrucTitle")
-                        writer.WriteAttributeString("OrdCode", .Cell(k_, 3).Text)
-                        writer.WriteAttributeString("Code", .Cell(k_, 5).Text)
-                        writer.WriteAttributeString("Name", .Cell(k_, 6).Text)
-                        writer.WriteAttributeString("Total", .Cell(k_, 17).Text)
-                        writer.WriteAttributeString("Remark", .Cell(k_, 20).Text)
-                        writer.WriteAttributeString("Variable", .Cell(k_, 35).Tag)
-                        '建筑有子节点
-                        If .Cell(k_ + 1, 20).Tag = "1" Then
-                            ndf_ = m_Root.FindNode(k_ + 1)
-                            For k = 1 To ndf_.Nodes.Count
-                                l_ = ndf_.Nodes(k).AbsIndex - 1
-                                Select Case .Cell(ndf_.Nodes(k).AbsIndex - 1, 36).Tag
-                                    Case ""
-                                        writer.WriteStartElement("ConstrucTitle")
-                                        writer.WriteAttributeString("OrdCode", .Cell(l_, 3).Text)
-                                        writer.WriteAttributeString("Code", .Cell(l_, 5).Text)
-                                        writer.WriteAttributeString("Name", .Cell(l_, 6).Text)
-                                        writer.WriteAttributeString("Total", .Cell(l_, 17).Text)
-                                        writer.WriteAttributeString("Remark", .Cell(l_, 20).Text)
-                                        writer.WriteAttributeString("Variable", .Cell(l_, 35).Tag)
-                                        If .Cell(l_ + 1, 20).Tag = "1" Then
-                                            nds_ = m_Root.FindNode(l_ + 1)
-                                            For l = 1 To nds_.Nodes.Count
-                                                m_ = nds_.Nodes(l).AbsIndex - 1
-                                                Select Case .Cell(nds_.Nodes(l).AbsIndex - 1, 36).Tag
-                                                    Case ""
-                                                        writer.WriteStartElement("ConstrucTitle")
-                                                        writer.WriteAttributeString("OrdCode", .Cell(m_, 3).Text)
-                                                        writer.WriteAttributeString("Code", .Cell(m_, 5).Text)
-                                                        writer.WriteAttributeString("Name", .Cell(m_, 6).Text)
-                                                        writer.WriteAttributeString("Total", .Cell(m_, 17).Text)
-                                                        writer.WriteAttributeString("Remark", .Cell(m_, 20).Text)
-                                                        writer.WriteAttributeString("Variable", .Cell(m_, 35).Tag)
-                                                        writer.WriteEndElement()
-                                                    Case "8"
-                                                        ' Eleven commas split into twelve empty fields, so
-                                                        ' every index up to 11 read below exists. The
-                                                        ' default is written back into the grid, so the cell
-                                                        ' stays filled after the export.
-                                                        If .Cell(m_, 25).Text = "" Then .Cell(m_, 25).Text = ",,,,,,,,,,,"
-                                                        strr = Split(.Cell(m_, 25).Text, ",")
-                                                        writer.WriteStartElement("ConstructList")
-                                                        writer.WriteAttributeString("OrdCode", .Cell(m_, 3).Text)
-                                                        writer.WriteAttributeString("Code", .Cell(m_, 5).Text)
-                                                        writer.WriteAttributeString("Type", .Cell(m_, 36).Tag)
-                                                        writer.WriteAttributeString("Name", .Cell(m_, 6).Text)
-                                                        writer.WriteAttributeString("Attr", "")
-                                                        writer.WriteAttributeString("Unit", .Cell(m_, 10).Text)
-                                                        writer.WriteAttributeString("Ratio", 1)
-                                                        writer.WriteAttributeString("Formulas", .Cell(m_, 38).Tag)
-                                                        writer.WriteAttributeString("Quantity", "")
-                                                        writer.WriteAttributeString("Rate", .Cell(m_, 15).Text)
-                                                        writer.WriteAttributeString("Total", .Cell(m_, 17).Text)
-                                                        writer.WriteAttributeString("EquipmentRate", .Cell(m_, 16).DoubleValue)
-                                                        writer.WriteAttributeString("EquipmentTotal", .Cell(m_, 18).DoubleValue)
-                                                        ' In column 25 of a list row, Material is field 1
-                                                        ' and Machine is field 2. Norm rows, read from
-                                                        ' column 27, have them the other way round, so the
-                                                        ' indices differ between the two blocks.
-                                                        writer.WriteAttributeString("Labor", strr(0))
-                                                        writer.WriteAttributeString("Machine", strr(2))
-                                                        writer.WriteAttributeString("Material", strr(1))
-                                                        writer.WriteAttributeString("Other", "")
-                                                        writer.WriteAttributeString("Measures", strr(3))
-                                                        writer.WriteAttributeString("Overhead", strr(4))
-                                                        writer.WriteAttributeString("Fees", "")
-                                                        writer.WriteAttributeString("Profit", strr(5))
-                                                        writer.WriteAttributeString("LaborReserve", strr(11))
-                                                        writer.WriteAttributeString("Materialreserve", strr(6))
-                                                        writer.WriteAttributeString("Taxes", strr(7))
-                                                        ' RatePrivilege, like RateClass below, is a fixed
-                                                        ' literal written for every item, not a value read
-                                                        ' from the grid.
-                                                        writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
-                                                        writer.WriteAttributeString("Remark", .Cell(m_, 20).Text)
-                                                        writer.WriteAttributeString("Variable", .Cell(m_, 35).Tag)
-                                                        writer.WriteAttributeString("Mainflag", "")
-                                                        writer.WriteAttributeString("RateGroup", GetCom_Formula(m_))
-                                                        writer.WriteAttributeString("TechnicalTerm", "")
-                                                        ' A list row's children in the tree are its norms.
-                                                        ' Each one becomes a ConstructNorm inside the
-                                                        ' ConstructList.
-                                                        ndr_ = m_Root.FindNode(m_ + 1)
-                                                        If ndr_.Nodes.Count > 0 Then
-                                                            For m = 1 To ndr_.Nodes.Count
-                                                                o_ = ndr_.Nodes(m).AbsIndex - 1
-                                                                ' Column 27 of a norm row must split into at least
-                                                                ' 37 fields, since field 36 is read below.
-                                                                strr = Split(.Cell(o_, 27).Text, ",")
-                                                                writer.WriteStartElement("ConstructNorm")
-                                                                writer.WriteAttributeString("OrdCode", "")
-                                                                writer.WriteAttributeString("Code", .Cell(o_, 5).Text)
-                                                                writer.WriteAttributeString("Type", 10)
-                                                                writer.WriteAttributeString("Name", .Cell(o_, 6).Text)
-
-                                                                ' The unit joins column 28 and column 10 text with
-                                                                ' no separator: "100" and "m3" give "100m3".
-                                                                writer.WriteAttributeString("Unit", .Cell(o_, 28).Text & .Cell(o_, 10).Text)
-                                                                writer.WriteAttributeString("Ratio", 1)
-                                                                writer.WriteAttributeString("Formulas", 1)
-                                                                writer.WriteAttributeString("Quantity", "1")
-
-                                                                writer.WriteAttributeString("Rate", strr(19))
-                                                                writer.WriteAttributeString("Total", strr(19))
-                                                                writer.WriteAttributeString("EquipmentRate", .Cell(o_, 16).DoubleValue)
-                                                                writer.WriteAttributeString("EquipmentTotal", .Cell(o_, 18).DoubleValue)
-                                                                writer.WriteAttributeString("RateClass", "4067")
-
-                                                                writer.WriteAttributeString("Labor", strr(0))
-                                                                writer.WriteAttributeString("Machine", strr(1))
-                                                                writer.WriteAttributeString("Material", strr(2))
-                                                                writer.WriteAttributeString("Other", strr(36))
-                                                                writer.WriteAttributeString("Measures", strr(5))
-                                                                writer.WriteAttributeString("Overhead", strr(20))
-                                                                writer.WriteAttributeString("Fees", strr(21))
-                                                                writer.WriteAttributeString("Profit", strr(9))
-                                                                writer.WriteAttributeString("LaborReserve", strr(29))
-                                                                writer.WriteAttributeString("Materialreserve", strr(10))
-                                                                writer.WriteAttributeString("Taxes", strr(12))
-                                                                writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
-                                                                writer.WriteAttributeString("Remark", .Cell(o_, 20).Text)
-                                                                ' Job starts at 0 and is shared by every
-                                                                ' ConstructNorm in the file, so Variable runs 10_0,
-                                                                ' 10_1, ... in write order and never repeats within
-                                                                ' one export. Job is Int16, so more than 32767 norms
-                                                                ' overflow it.
-                                                                writer.WriteAttributeString("Variable", "10_" & Job)
-                                                                writer.WriteAttributeString("DEID", .Cell(o_, 43).Tag)
-                                                                writer.WriteEndElement()
-                                                                Job = Job + 1
-                                                            Next
-                                                        End If
-                                                        writer.WriteEndElement()
-                                                End Select
-                                            Next
-                                        End If
-                                        writer.WriteEndElement()
-                                    Case "8"
-                                        If .Cell(l_, 25).Text = "" Then .Cell(l_, 25).Text = ",,,,,,,,,,,"
-                                        strr = Split(.Cell(l_, 25).Text, ",")
-                                        writer.WriteStartElement("ConstructList")
-                                        writer.WriteAttributeString("OrdCode", .Cell(l_, 3).Text)
-                                        writer.WriteAttributeString("Code", .Cell(l_, 5).Text)
-                                        writer.WriteAttributeString("Type", .Cell(l_, 36).Tag)
-                                        writer.WriteAttributeString("Name", .Cell(l_, 6).Text)
-                                        writer.WriteAttributeString("Attr", "")
-                                        writer.WriteAttributeString("Unit", .Cell(l_, 10).Text)
-                                        writer.WriteAttributeString("Ratio", 1)
-                                        writer.WriteAttributeString("Formulas", .Cell(l_, 38).Tag)
-                                        writer.WriteAttributeString("Quantity", .Cell(l_, 12).Text)
-                                        writer.WriteAttributeString("Rate", .Cell(l_, 15).Text)
-                                        writer.WriteAttributeString("Total", .Cell(l_, 17).Text)
-                                        writer.WriteAttributeString("EquipmentRate", .Cell(l_, 16).DoubleValue)
-                                        writer.WriteAttributeString("EquipmentTotal", .Cell(l_, 18).DoubleValue)
-                                        writer.WriteAttributeString("Labor", strr(0))
-                                        writer.WriteAttributeString("Machine", strr(2))
-                                        writer.WriteAttributeString("Material", strr(1))
-                                        writer.WriteAttributeString("Other", "")
-                                        writer.WriteAttributeString("Measures", strr(3))
-                                        writer.WriteAttributeString("Overhead", "")
-                                        writer.WriteAttributeString("Fees", strr(4))
-                                        writer.WriteAttributeString("Profit", strr(5))
-                                        writer.WriteAttributeString("LaborReserve", strr(11))
-                                        writer.WriteAttributeString("Materialreserve", strr(6))
-                                        writer.WriteAttributeString("Taxes", strr(7))
-                                        writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
-                                        writer.WriteAttributeString("Remark", .Cell(l_, 20).Text)
-                                        writer.WriteAttributeString("Variable", .Cell(l_, 35).Tag)
-                                        writer.WriteAttributeString("Mainflag", "")
-                                        writer.WriteAttributeString("RateGroup", GetCom_Formula(l_))
-                                        writer.WriteAttributeString("TechnicalTerm", "")
-                                        ndr_ = m_Root.FindNode(l_ + 1)
-                                        If ndr_.Nodes.Count > 0 Then
-                                            For m = 1 To ndr_.Nodes.Count
-                                                o_ = ndr_.Nodes(m).AbsIndex - 1
-                                                strr = Split(.Cell(o_, 27).Text, ",")
-                                                writer.WriteStartElement("ConstructNorm")
-                                                writer.WriteAttributeString("OrdCode", "")
-                                                writer.WriteAttributeString("Code", .Cell(o_, 5).Text)
-                                                writer.WriteAttributeString("Type", 10)
-                                                writer.WriteAttributeString("Name", .Cell(o_, 6).Text)
-
-                                                writer.WriteAttributeString("Unit", .Cell(o_, 28).Text & .Cell(o_, 10).Text)
-                                                writer.WriteAttributeString("Ratio", 1)
-                                                writer.WriteAttributeString("Formulas", 1)
-                                                writer.WriteAttributeString("Quantity", "1")
-
-                                                writer.WriteAttributeString("Rate", strr(19))
-                                                writer.WriteAttributeString("Total", strr(19))
-                                                writer.WriteAttributeString("EquipmentRate", .Cell(o_, 16).DoubleValue)
-                                                writer.WriteAttributeString("EquipmentTotal", .Cell(o_, 18).DoubleValue)
-                                                writer.WriteAttributeString("RateClass", "4067")
-
-                                                writer.WriteAttributeString("Labor", strr(0))
-                                                writer.WriteAttributeString("Machine", strr(1))
-                                                writer.WriteAttributeString("Material", strr(2))
-                                                writer.WriteAttributeString("Other", strr(36))
-                                                writer.WriteAttributeString("Measures", strr(5))
-                                                writer.WriteAttributeString("Overhead", strr(20))
-                                                writer.WriteAttributeString("Fees", strr(21))
-                                                writer.WriteAttributeString("Profit", strr(9))
-                                                writer.WriteAttributeString("LaborReserve", strr(29))
-                                                writer.WriteAttributeString("Materialreserve", strr(10))
-                                                writer.WriteAttributeString("Taxes", strr(12))
-                                                writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
-                                                writer.WriteAttributeString("Remark", .Cell(o_, 20).Text)
-                                                writer.WriteAttributeString("Variable", "10_" & Job)
-                                                writer.WriteAttributeString("DEID", .Cell(o_, 43).Tag)
-                                                writer.WriteEndElement()
-                                                Job = Job + 1
-                                            Next
-                                        End If
-                                        writer.WriteEndElement()
-                                End Select
-                            Next
-
-                        End If
-                        writer.WriteEndElement()
-                    Case "8"
-                        If .Cell(k_, 25).Text = "" Then .Cell(k_, 25).Text = ",,,,,,,,,,,"
-                        strr = Split(.Cell(k_, 25).Text, ",")
-                        writer.WriteStartElement("ConstructList")
-                        writer.WriteAttributeString("OrdCode", .Cell(k_, 3).Text)
-                        writer.WriteAttributeString("Code", .Cell(k_, 5).Text)
-                        writer.WriteAttributeString("Type", .Cell(k_, 36).Tag)
-                        writer.WriteAttributeString("Name", .Cell(k_, 6).Text)
-                        writer.WriteAttributeString("Attr", "")
-                        writer.WriteAttributeString("Unit", .Cell(k_, 10).Text)
-                        writer.WriteAttributeString("Ratio", 1)
-                        writer.WriteAttributeString("Formulas", .Cell(k_, 38).Tag)
-                        writer.WriteAttributeString("Quantity", .Cell(k_, 12).Text)
-                        writer.WriteAttributeString("Rate", .Cell(k_, 15).Text)
-                        writer.WriteAttributeString("Total", .Cell(k_, 17).Text)
-                        writer.WriteAttributeString("EquipmentRate", .Cell(k_, 16).DoubleValue)
-                        writer.WriteAttributeString("EquipmentTotal", .Cell(k_, 18).DoubleValue)
-                        writer.WriteAttributeString("Labor", strr(0))
-                        writer.WriteAttributeString("Machine", strr(2))
-                        writer.WriteAttributeString("Material", strr(1))
-                        writer.WriteAttributeString("Other", "")
-                        writer.WriteAttributeString("Measures", strr(3))
-                        writer.WriteAttributeString("Overhead", "")
-                        writer.WriteAttributeString("Fees", strr(4))
-                        writer.WriteAttributeString("Profit", strr(5))
-                        writer.WriteAttributeString("LaborReserve", strr(11))
-                        writer.WriteAttributeString("Materialreserve", strr(6))
-                        writer.WriteAttributeString("Taxes", strr(7))
-                        writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
-                        writer.WriteAttributeString("Remark", .Cell(k_, 20).Text)
-                        writer.WriteAttributeString("Variable", .Cell(k_, 35).Tag)
-                        writer.WriteAttributeString("Mainflag", "")
-                        writer.WriteAttributeString("RateGroup", GetCom_Formula(k_))
-                        writer.WriteAttributeString("TechnicalTerm", "")
-                        ndr_ = m_Root.FindNode(k_ + 1)
-                        If ndr_.Nodes.Count > 0 Then
-                            For m = 1 To ndr_.Nodes.Count
-                                o_ = ndr_.Nodes(m).AbsIndex - 1
-                                strr = Split(.Cell(o_, 27).Text, ",")
-                                writer.WriteStartElement("ConstructNorm")
-                                writer.WriteAttributeString("OrdCode", "")
-                                writer.WriteAttributeString("Code", .Cell(o_, 5).Text)
-                                writer.WriteAttributeString("Type", 10)
-                                writer.WriteAttributeString("Name", .Cell(o_, 6).Text)
-
-                                writer.WriteAttributeString("Unit", .Cell(o_, 28).Text & .Cell(o_, 10).Text)
-                                writer.WriteAttributeString("Ratio", 1)
-                                writer.WriteAttributeString("Formulas", 1)
-                                writer.WriteAttributeString("Quantity", "1")
-
-                                writer.WriteAttributeString("Rate", strr(19))
-                                writer.WriteAttributeString("Total", strr(19))
-                                writer.WriteAttributeString("EquipmentRate", .Cell(o_, 16).DoubleValue)
-                                writer.WriteAttributeString("EquipmentTotal", .Cell(o_, 18).DoubleValue)
-                                writer.WriteAttributeString("RateClass", "4067")
-
-                                writer.WriteAttributeString("Labor", strr(0))
-                                writer.WriteAttributeString("Machine", strr(1))
-                                writer.WriteAttributeString("Material", strr(2))
-                                writer.WriteAttributeString("Other", strr(36))
-                                writer.WriteAttributeString("Measures", strr(5))
-                                writer.WriteAttributeString("Overhead", strr(20))
-                                writer.WriteAttributeString("Fees", strr(21))
-                                writer.WriteAttributeString("Profit", strr(9))
-                                writer.WriteAttributeString("LaborReserve", strr(29))
-                                writer.WriteAttributeString("Materialreserve", strr(10))
-                                writer.WriteAttributeString("Taxes", strr(12))
-                                writer.WriteAttributeString("RatePrivilege", "4.88059031926953E-313")
-                                writer.WriteAttributeString("Remark", .Cell(o_, 20).Text)
-                                writer.WriteAttributeString("Variable", "10_" & Job)
-                                writer.WriteAttributeString("DEID", .Cell(o_, 43).Tag)
-                                writer.WriteEndElement()
-                                Job = Job + 1
-                            Next
-                        End If
-                        writer.WriteEndElement()
-                End Select
-            Next
-
-            ' Closes the construction head ConstrucTitle and then ConstrucTable. ConstructionTable
-            ' stays open, because the electromechanical and metal tables nest inside it.
-            writer.WriteEndElement()
-            writer.WriteEndElement()
-
-
-            '机电
-            writer.WriteStartElement("ElectromechanicaTable")
-            For i = 2 To .Rows - 1
-                If .Cell(i, 21).Tag = "2" Then
-                    ' Only the section head is written, and it is closed right away, so this
-                    ' section is exported without children. ndi_ is set here, but the next section
-                    ' reassigns it before use.
-                    writer.WriteStartElement("ElectromechanicalTitle")
-                    writer.WriteAttributeString("OrdCode", .Cell(i, 3).Text)
-                    writer.WriteAttributeString("Code", .Cell(i, 5).Text)
-                    writer.WriteAttributeString("Name", .Cell(i, 6).Text)
-                    writer.WriteAttributeString("Total", .Cell(i, 17).Text)
-                    writer.WriteAttributeString("Remark", .Cell(i, 20).Text)
-                    writer.WriteAttributeString("Variable", .Cell(i, 35).Tag)
-                    writer.WriteEndElement()
-                    ndi_ = m_Root.FindNode(i + 1)
-                    Exit For
-                End If
-            Next
-
-
-            writer.WriteEndElement()
-
-            '金属结构设备
-            writer.WriteStartElement("MetalTable")
-            For i = 2 To .Rows - 1
-                If .Cell(i, 21).Tag = "11" Then
-                    ' Same as the electromechanical block: only the head row, closed at once with
-                    ' no children.
-                    writer.WriteStartElement("MetalTitle")
-                    writer.WriteAttributeString("OrdCode", .Cell(i, 3).Text)
-                    writer.WriteAttributeString("Code", .Cell(i, 5).Text)
-                    writer.WriteAttributeString("Name", .Cell(i, 6).Text)
-                    writer.WriteAttributeString("Total", .Cell(i, 17).Text)
-                    writer.WriteAttributeString("Remark", .Cell(i, 20).Text)
-                    writer.WriteAttributeString("Variable", .Cell(i, 35).Tag)
-                    writer.WriteEndElement()
-                    ndi_ = m_Root.FindNode(i + 1)
-                    Exit For
-                End If
-            Next
-
-            writer.WriteEndElement()
 
             ' Closes ConstructionTable, which holds the construction, electromechanical and metal
             ' tables.
@@ -1352,9 +1311,9 @@ Public Class PMzbjk
             If ndi_.Nodes.Count > 0 Then
                 For j = 1 To ndi_.Nodes.Count
                     k_ = ndi_.Nodes(j).AbsIndex - 1
-                    ' Measure children are titles (empty type) or items of type "9". Any other
-                    ' type produces nothing.
-                    Select Case .Cell(ndi_.Nodes(j).AbsIndex - 1, 36).Tag
+                    ' Measure children are titles (empty type) or items of type "9", as is a row
+                    ' without a type that has a unit. Any other type produces nothing.
+                    Select Case If(.Cell(k_, 36).Tag = "" And .Cell(k_, 10).Text <> "", "9", .Cell(k_, 36).Tag)
                         Case ""
                             writer.WriteStartElement("MeasureProjectTitle")
                             writer.WriteAttributeString("OrdCode", .Cell(k_, 3).Text)
@@ -1367,7 +1326,7 @@ Public Class PMzbjk
                             If ndf_.Nodes.Count > 0 Then
                                 For k = 1 To ndf_.Nodes.Count
                                     l_ = ndf_.Nodes(k).AbsIndex - 1
-                                    Select Case .Cell(ndf_.Nodes(k).AbsIndex - 1, 36).Tag
+                                    Select Case If(.Cell(l_, 36).Tag = "" And .Cell(l_, 10).Text <> "", "9", .Cell(l_, 36).Tag)
                                         Case ""
                                             writer.WriteStartElement("MeasureProjectTitle")
                                             writer.WriteAttributeString("OrdCode", .Cell(l_, 3).Text)

@@ -458,7 +458,7 @@ Public Class TenderTests
                         Return x.SelectNodes(xpath).Cast(Of Xml.XmlElement)().Select(Function(e) e.GetAttribute("Name") & ":" & e.GetAttribute("Quantity")).ToList()
                     End Function
         Assert.Equal({"场地平整:5000", "一般土方开挖:1000", "施工导流:1", "暂列金额:1"}, Items(hz, "//BQItem"))
-        Assert.Contains("场地平整:", Items(pm, "//ConstrucTitle"))
+        Assert.Contains("场地平整:5000", Items(pm, "//ConstructList"))
         Assert.Contains("暂列金额:", Items(pm, "//OtherProjectsItem"))
         Assert.Equal({"场地平整:5000", "一般土方开挖:1000"}, Items(sj, "//ConstructBill"))
 
@@ -469,6 +469,219 @@ Public Class TenderTests
                   m.ToolStripMenuItem81.PerformClick()
               End Sub)
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", ":场地平整:5000", ":一般土方开挖:1000", "二:机电设备及安装工程:"}, Shown().Take(5)))
+    End Sub
+
+    ' J28: 导出电子投标文件 (DZBS_OUT_PM) writes each bill row's name, unit, quantity and price, and under a quota row
+    ' its resources.
+    <Fact>
+    Public Sub DzbsOutPm_WritesTheBillRowsAndTheQuotasResources()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        Dim lj = Wj("电子投标.xml")
+        Doing(Sub()
+                  m.TabControl3.SelectTab(3)
+                  With garvidor.FXMQD
+                      .GridM.Cell(4, 6).SetFocus()
+                      .TextBox6.Text = "土方"
+                      .Button1.PerformClick()
+                      .CheckBox1.Checked = True
+                      GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0), MouseButtons.Left, 2, 0, 0)})
+                  End With
+                  With garvidor.FCLK.GRID1
+                      For r = 1 To .Rows - 1
+                          If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                      Next
+                  End With
+                  garvidor.FXMQD.GridM.Cell(5, 24).Text = "不计费"
+                  SetInfo("YLFYXS", "1")
+                  m.ToolStripButton12.PerformClick()
+                  Reply(Pick(lj))
+                  m.导出电子投标文件ToolStripMenuItem.PerformClick()
+              End Sub)
+        Dim x As New Xml.XmlDocument
+        x.Load(lj)
+        Dim Rows = x.SelectNodes("//清单").Cast(Of Xml.XmlElement)().Select(Function(e) e.GetAttribute("项目名称") & ":" & e.GetAttribute("单位") & ":" & e.GetAttribute("工程量") & ":" & e.GetAttribute("建安单价")).ToList()
+        Assert.Equal({"一般土方开挖:m3:1000:14.28", "人工挖一般土方 Ⅰ~Ⅱ类土:100m3:1000:14.28"}, Rows.Skip(3).Take(2))
+        Assert.Equal({"C0001:85"}, x.SelectNodes("//清单/定额/工料机").Cast(Of Xml.XmlElement)().Select(Function(e) e.GetAttribute("电算号") & ":" & e.GetAttribute("单价")))
+    End Sub
+
+    ''' <summary>导出电子招标 of a bid project imported from the 诸暨 tender file, 场地平整 priced 12; returns the file.</summary>
+    Private Shared Function QzFile() As String
+        Dim zb = TenderFile("33", "诸暨.招标清单")
+        OpenAs(3, "33")
+        Dim lj = Wj("工程.电子招标")
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"
+                           UI.Messages.Clear()
+                           Reply(Pick(lj), Ok, Ok, Sub(f) f.Close())
+                           garvidor.My.MyProject.Forms.FrmMAIN.导出电子招标ToolStripMenuItem.PerformClick()
+                       End Sub)
+        Assert.Equal({"项目汇总表已经生成", "项目清单表已经生成"}, ms)
+        Return lj
+    End Function
+
+    ' J28: 导出电子招标 (DZBS_OUT_QZ) writes the sections and, under each, its items' names, units, quantities and prices,
+    ' in the bill's order, all under one project.
+    <Fact>
+    Public Sub DzbsOutQz_WritesEachItemUnderItsSection()
+        Dim lj = QzFile()
+        Assert.Equal({"一|建筑工程", "二|机电设备及安装工程", "三|金属结构设备及安装工程", "四|施工临时工程", "五|其他项目"},
+                     Rows(lj, "select mano_Code,mano_Name from td_ManageNode where mano_Type=2 order by mano_IdxCode"))
+        Assert.Equal({"建筑工程|建筑工程|||", "建筑工程|场地平整|m2|5000|12", "建筑工程|一般土方开挖|m3|1000|", "机电设备及安装工程|机电设备及安装工程|||",
+                      "金属结构设备及安装工程|金属结构设备及安装工程|||", "施工临时工程|施工临时工程|||", "施工临时工程|施工导流|项|1|",
+                      "其他项目|其他项目|||", "其他项目|暂列金额|项|1|50000"},
+                     Rows(lj, "select mano_Name,buno_Name,buno_Unit,buno_Amount,buno_Price from td_BudgetNode join td_ManageNode on buno_ManageNodeID=mano_ManageNodeID and buno_ProjectID=mano_ProjectID order by buno_IdxCode"))
+    End Sub
+
+    ' J28: 打开电子招标 → 导入清单, with either button, rebuilds the bill from the file: its tree, units and quantities.
+    <Fact>
+    Public Sub DzbsOpen_ImportRebuildsTheBillsTreeWithUnits()
+        Dim lj = QzFile()
+        UI.Main()
+        For Each b In {"Button3", "Button1"}
+            Dim ms = Doing(Sub()
+                               garvidor.FXMQD.GridM.Rows = 2
+                               Reply(Pick(lj), Sub(f)
+                                                   CType(f, garvidor.DZBS_OUT_QZ).TabControl1.SelectTab(1)
+                                                   Click(f, b)
+                                                   f.Close()
+                                               End Sub)
+                               garvidor.My.MyProject.Forms.FrmMAIN.打开电子招标ToolStripMenuItem.PerformClick()
+                           End Sub)
+            Assert.Empty(ms)
+            UI.Run(Sub()
+                       Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:5000", "2:一般土方开挖:1000", "二:机电设备及安装工程:", "三:金属结构设备及安装工程:",
+                                     "四:施工临时工程:", "1:施工导流:1", "五:其他项目:", "1:暂列金额:1"}, Shown())
+                       With garvidor.FXMQD.GridM
+                           Assert.Equal("m2|3|500101001001", .Cell(3, 10).Text & "|" & CStr(.Cell(3, 5).Tag) & "|" & .Cell(3, 5).Text)
+                       End With
+                   End Sub)
+        Next
+    End Sub
+
+    ' J9: 细部结构工程量 lists the bill's items with unit and quantity; 确定 writes the sum of the ticked ones as the active
+    ' row's quantity, and 重新计算 sums them again.
+    <Fact>
+    Public Sub XBJGGCL_WritesTheTickedItemsSumAsTheRowsQuantity()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        Dim listed As New List(Of String)
+        Doing(Sub()
+                  SetInfo("YLFYXS", "1")
+                  garvidor.FXMQD.GridM.Cell(5, 6).SetFocus()
+                  Reply(Sub(f)
+                            With CType(f, garvidor.XBJGGCL).BG_XZJS
+                                For r = 1 To .Rows - 1
+                                    listed.Add(.Cell(r, 1).Text & ":" & .Cell(r, 2).Text & ":" & .Cell(r, 3).Text & ":" & .Cell(r, 4).Text)
+                                Next
+                                .Cell(2, 6).Text = "1"
+                                .Cell(3, 6).Text = "1"
+                                .Cell(3, 6).SetFocus()
+                            End With
+                            Click(f, "Button1")
+                        End Sub)
+                  m.细部结构工程量ToolStripMenuItem.PerformClick()
+              End Sub)
+        Assert.Equal({"一:建筑工程::", "1:场地平整:m2:5000", "2:一般土方开挖:m3:1000", "3:普通混凝土:m3:200"}, listed.Take(4))
+        UI.Run(Sub()
+                   Assert.Equal("3:普通混凝土:6000", Shown()(4))
+                   garvidor.FXMQD.GridM.Cell(3, 12).Text = "4000"
+                   m.ToolStripButton12.PerformClick()
+                   Assert.Equal("3:普通混凝土:5000", Shown()(4))
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A small PM 招标文件 as 导入PM招标文件 reads it: 工程属性 by position, 建筑 (two items, one under a title), an empty
+    ''' 机电, 金结 with 闸门安装, 施工临时工程 with 施工导流 and 其他项目 with 暂列金额.
+    ''' </summary>
+    Private Shared Function PmTender() As String
+        Dim lj = Wj("PM招标.xml")
+        Dim Item = Function(tag As String, name As String, unit As String, q As String, type As String) _
+                       "<" & tag & " OrdCode=""1"" Code=""50010100100" & q.Length & """ Name=""" & name & """ Remark="""" Variable=""V" & name.Length & q & """ Type=""" & type & """ Unit=""" & unit & """ Quantity=""" & q & """ Formulas=""" & q & """/>"
+        Dim Head = Function(tag As String, idx As String, name As String) "<" & tag & " OrdCode=""" & idx & """ Code="""" Name=""" & name & """ Remark="""" Variable=""T" & idx & """>"
+        IO.File.WriteAllText(lj, "<?xml version=""1.0"" encoding=""utf-8""?><Project><BasicInforTable>" &
+            String.Concat(Enumerable.Range(0, 27).Select(Function(i) "<BasicInforItem Content=""" & If(i = 1, "PM工程", "") & """/>")) & "</BasicInforTable>" &
+            "<ConstructionTable><ConstrucTable>" & Head("ConstrucTitle", "一", "建筑工程") & Item("ConstructList", "土方开挖", "m3", "1000", "8") & Item("ConstructList", "石方开挖", "m3", "500", "8") & "</ConstrucTitle></ConstrucTable>" &
+            "<ElectromechanicaTable>" & Head("ElectromechanicalTitle", "二", "机电设备及安装工程") & "</ElectromechanicalTitle></ElectromechanicaTable>" &
+            "<MetalTable>" & Head("MetalTitle", "三", "金属结构设备及安装工程") & Item("ConstructList", "闸门安装", "t", "20", "8") & "</MetalTitle></MetalTable></ConstructionTable>" &
+            "<MeasureProjectTable>" & Head("MeasureProjectTitle", "四", "施工临时工程") & Item("MeasureProjectList", "施工导流", "项", "1", "9") & "</MeasureProjectTitle></MeasureProjectTable>" &
+            "<OtherProjectTable>" & Head("OtherProjectsItem", "五", "其他项目") & Item("OtherProjectsItem", "暂列金额", "项", "1", "") & "</OtherProjectsItem></OtherProjectTable></Project>")
+        Return lj
+    End Function
+
+    ''' <summary>导入PM招标文件: 选择 the file, 导入, OK.</summary>
+    Private Shared Sub ImportPm(ByVal lj As String)
+        Reply(Sub(f) Click(f, "Button1"), Pick(lj), Sub(f) Click(f, "Button2"), Ok)
+        garvidor.My.MyProject.Forms.FrmMAIN.导入PM招标文件ToolStripMenuItem.PerformClick()
+    End Sub
+
+    ' J28: 导入PM招标文件 fills the bill from the PM file, and 重新计算 keeps its quantities (the PM formula stays a tag).
+    <Fact>
+    Public Sub PmTender_ImportedQuantitiesSurviveRecalculation()
+        Dim pm = PmTender()
+        OpenAs(1, "")
+        Dim ms = Doing(Sub()
+                           ImportPm(pm)
+                           SetInfo("YLFYXS", "1")
+                           garvidor.My.MyProject.Forms.FrmMAIN.ToolStripButton12.PerformClick()
+                       End Sub)
+        UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:土方开挖:1000", "1:石方开挖:500", "二:机电设备及安装工程:", "三:金属结构设备及安装工程:",
+                                   "1:闸门安装:20", "四:施工临时工程:", "1:施工导流:1", "五:其他项目:", "1:暂列金额:1"}, Shown()))
+    End Sub
+
+    ' J28: 导出PM组价文件 writes every section's items with quantity and total: the PM-imported bill, and the quantities
+    ' of an ordinary bill's items.
+    <Fact>
+    Public Sub PmBidFile_HoldsEverySectionsItemsWithQuantityAndTotal()
+        Dim pm = PmTender()
+        OpenAs(1, "")
+        Dim zj = ""
+        Dim Export = Sub()
+                         zj = Wj("PM.组价文件")
+                         UI.Answers.Clear()
+                         Reply(Sub(f) Click(f, "Button1"), Pick(zj), Sub(f) Click(f, "Button2"), Ok)
+                         garvidor.My.MyProject.Forms.FrmMAIN.导出PM组价文件ToolStripMenuItem.PerformClick()
+                     End Sub
+        Dim Items = Function(xpath As String) As List(Of String)
+                        Dim x As New Xml.XmlDocument
+                        x.Load(zj)
+                        Return x.SelectNodes(xpath).Cast(Of Xml.XmlElement)().Select(Function(e) e.GetAttribute("Name") & ":" & e.GetAttribute("Unit") & ":" & e.GetAttribute("Quantity") & ":" & e.GetAttribute("Total")).ToList()
+                    End Function
+        Doing(Sub()
+                  ImportPm(pm)
+                  SetInfo("YLFYXS", "1")
+                  garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"
+                  garvidor.My.MyProject.Forms.FrmMAIN.ToolStripButton12.PerformClick()
+                  Export()
+              End Sub)
+        Assert.Equal({"土方开挖:m3:1000:12000.00", "石方开挖:m3:500:"}, Items("//ConstrucTitle/ConstructList"))
+        Assert.Equal({"闸门安装:t:20:"}, Items("//MetalTitle/ConstructList"))
+        Assert.Equal({"施工导流:::"}, Items("//MeasureProjectTitle/MeasureProjectList"))
+
+        Doing(Sub()
+                  TenderBill()
+                  Export()
+              End Sub)
+        Assert.Equal({"场地平整:m2:5000:", "一般土方开挖:m3:1000:"}, Items("//ConstrucTitle/ConstructList"))
+        Assert.Equal({"施工导流:::"}, Items("//MeasureProjectTitle/MeasureProjectList"))
+    End Sub
+
+    ' J28: 生成水利审价数据 writes a bill whose 金结 section carries 安吉's tag 3 under MetalTitle.
+    <Fact>
+    Public Sub SLSJData_WritesTheMetalSectionTaggedThree()
+        OpenAs(2, "71")
+        Dim sj = Wj("审价.xml")
+        Dim ms = Doing(Sub()
+                           TenderBill("3")
+                           Reply(Sub(f) Click(f, "Button1"), Pick(sj), Sub(f) Click(f, "Button2"), Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.生成水利审价数据ToolStripMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("导出完成！", ms)
+        Dim x As New Xml.XmlDocument
+        x.Load(sj)
+        Assert.Equal("金属结构设备及安装工程", x.SelectSingleNode("//MetalTitle").Attributes("Name").Value)
     End Sub
 
     ' 导入 checks the tender file's area against the project's: a file of another area is refused, 导入招标文件 stays offered.
