@@ -393,6 +393,22 @@ Partial Public Class FrmMAIN
 
     End Sub
 
+    '工程等级的下拉选项
+    Private Sub Grid8_ComboDropDown(ByVal Sender As Object, ByVal e As FlexCell.Grid.ComboDropDownEventArgs) Handles Grid8.ComboDropDown
+        If Trim(Grid8.Cell(e.Row, 3).Text) = Pro_GCDJ Then
+            With Grid8.ComboBox(0)
+                .Items.Add("一类工程")
+                .Items.Add("二类工程")
+                .Items.Add("三类工程")
+            End With
+        End If
+    End Sub
+
+    '工程属性：全角转半角
+    Private Sub Grid8_SetCellText(ByVal Sender As Object, ByVal e As FlexCell.Grid.SetCellTextEventArgs) Handles Grid8.SetCellText
+        qjzbj(Sender, Nothing)
+    End Sub
+
     ''' <summary>
     ''' Draws tree guides, expander and text in column m8_Col. Each level is indented 10 px, and its
     ''' guide sits at Left + 6 + 10 × level.

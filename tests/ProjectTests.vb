@@ -129,6 +129,44 @@ Public Class ProjectTests
         Assert.True(IO.File.Exists(path & ".擎洲水利备份"))
     End Sub
 
+    ' 工程属性: the 工程等级 combo offers the classes; picking 二类工程 offers the batch update of the bill's 取费类别.
+    <Fact>
+    Public Sub ProjectClass_PickedInItsComboUpdatesTheBillsFeeClass()
+        Dim m = UI.Main()
+        UI.OpenSample()
+        UI.Messages.Clear()
+        UI.Answers.Enqueue(Sub(f)
+                               f.DialogResult = DialogResult.Yes
+                               f.Close()
+                           End Sub)
+        UI.Run(Sub()
+                   garvidor.FXMQD.GridM.Cell(4, 24).Text = "一类土方工程"
+                   m.Grid8.Cell(garvidor.GetPRowbyCode("GCDJ"), 2).SetFocus()
+                   Raise(m.Grid8, "OnKeyDown", New KeyEventArgs(Keys.F2))
+                   Dim cb = m.Grid8.Controls.OfType(Of ComboBox)().Single()
+                   Assert.Equal("一类工程|二类工程|三类工程", String.Join("|", cb.Items.Cast(Of String)()))
+                   cb.SelectedIndex = 1
+                   Raise(cb, "OnSelectionChangeCommitted", EventArgs.Empty)
+               End Sub)
+        Assert.Equal({"要批量更新项目清单中定额取费类别吗 ?"}, UI.Messages)
+        UI.Run(Sub() Assert.Equal("二类工程|二类土方工程", garvidor.GetPValuebyCode("GCDJ") & "|" & garvidor.FXMQD.GridM.Cell(4, 24).Text))
+    End Sub
+
+    ' 工程属性: a full-width number typed into 阶段系数 is read as the number.
+    <Fact>
+    Public Sub ProjectProperty_FullWidthNumberIsReadAsTheNumber()
+        Dim m = UI.Main()
+        UI.OpenSample()
+        UI.Run(Sub()
+                   m.Grid8.Cell(garvidor.GetPRowbyCode("JDXS"), 2).SetFocus()
+                   Raise(m.Grid8, "OnKeyPress", New KeyPressEventArgs("１"c))
+                   Dim t = m.Grid8.Controls.OfType(Of TextBox)().Single()
+                   t.AppendText("．０５")
+                   Raise(t, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                   Assert.Equal("1.05", garvidor.GetPValuebyCode("JDXS"))
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub SaveAs_TakesTheEditsAndSaveAsTemplateTakesTheSavedFile()
         Dim m = UI.Main()
@@ -326,6 +364,11 @@ Public Class ProjectTests
         doc.Load(path)
         Return doc.DocumentElement.SelectSingleNode(xpath)
     End Function
+
+    ''' <summary>Raises a control's event as the user's key or pick does (OnKeyDown, OnSelectionChangeCommitted ...).</summary>
+    Private Shared Sub Raise(ByVal c As Control, ByVal name As String, ByVal e As EventArgs)
+        c.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
+    End Sub
 
     ''' <summary>Answers the message box shown over another dialog with OK and records its text.</summary>
     Private Shared Sub Ok(ByVal outer As Form)
