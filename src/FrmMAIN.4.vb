@@ -88,7 +88,7 @@ Partial Public Class FrmMAIN
                     Me.Grid9.InsertRow(Me.Grid9.ActiveCell.Row, 1)
 
                     tnode.Parent.Nodes.InsertBefore(tnode.Key, "", "")
-
+                    Call Jllevel9()
 
                     Me.Grid9.Refresh()
                 ElseIf Me.TabStripButton11.Checked = True Then
@@ -208,7 +208,7 @@ Partial Public Class FrmMAIN
 
                         tnode.Parent.Nodes.InsertAfter(tnode.Key, "", "")
                         Me.Grid9.Row(Me.Grid9.ActiveCell.Row + zjsnodcout + 1).Visible = True
-
+                        Call Jllevel9()
                         Me.Grid9.Refresh()
                     ElseIf Me.TabStripButton11.Checked = True Then
                         Module4.FJGCL.Grid1.InsertRow(Module4.FJGCL.Grid1.ActiveCell.Row + 1, 1)

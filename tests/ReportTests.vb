@@ -139,6 +139,35 @@ Public Class ReportTests
                End Sub)
     End Sub
 
+    ' J20 融资利息 of a 概算 project (程序参数 公式类别 1): 添加行 and 添加同级 put two years under 银行贷款, which take
+    ' their level and show 贷款额, 计息额 and interest, summed up the levels, saved and reopened.
+    <Fact>
+    Public Sub FinancingInterest_TwoYearsComputedSavedAndReopened()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.RJCSGRID.Cell(6, 2).Text = "1"
+                   m.保存工程ToolStripMenuItem.PerformClick()
+                   garvidor.dk.h()
+                   m.TabControl3.SelectTab(5)
+                   m.TabStripButton9.PerformClick()
+                   With m.Grid9
+                       .Cell(2, 1).SetFocus()
+                       m.ToolStripButton9.PerformClick()
+                       .Cell(3, 1).SetFocus()
+                       m.ToolStripMenuItem38.PerformClick()
+                       .Cell(3, 1).Text = "第1年" : .Cell(3, 2).Text = "1000" : .Cell(3, 3).Text = "60" : .Cell(3, 6).Text = "5"
+                       .Cell(4, 1).Text = "第2年" : .Cell(4, 2).Text = "2000" : .Cell(4, 3).Text = "50" : .Cell(4, 6).Text = "5"
+                       Dim rows = Function() Enumerable.Range(1, .Rows - 1).Select(Function(r) String.Join("|", Enumerable.Range(1, 9).Select(Function(c) .Cell(r, c).Text))).ToArray()
+                       Assert.Equal("第2年|2000|50|1000|1115|5|55.75||3", rows()(3))
+                       m.保存工程ToolStripMenuItem.PerformClick()
+                       .Rows = 1
+                       garvidor.dk.h()
+                       Assert.Equal({"建设期融资利息||||||70.75||1", "银行贷款||||||70.75||2", "第1年|1000|60|600|300|5|15||3", "第2年|2000|50|1000|1115|5|55.75||3"}, rows())
+                   End With
+               End Sub)
+    End Sub
+
     ' J21: the 辅助工具 plug-ins — 费用计算 (勘察设计费), 表格算量 (a formula naming another row), 造价审核 (读取 the bill), 档案存档 (生成数据 on the cover).
     <Fact>
     Public Sub PlugIns_ComputeAndFill()
