@@ -342,14 +342,14 @@ Public Class ZT_BELBENIXImport
         Return True
     End Function
     ''' <summary>
-    ''' Appends the temporary-works nodes for the chosen unit project. Row "001" takes type "4";
+    ''' Appends the temporary-works nodes of the file. Row "001" takes type "4";
     ''' every other row takes its own BudgetType.
     ''' </summary>
     Public Function ImportMeasuresNode() As Boolean
         Dim myLevel As Integer
         Dim RST1 As New ADODB.Recordset
         Dim MyStrSQL As String
-        MyStrSQL = "select * from td_MeasuresNode where  meno_ManageNodeID='" & Replace(DWGCGUID, "'", "''") & "'  " & _
+        MyStrSQL = "select * from td_MeasuresNode " & _
             " order by meno_IdxCode asc"
         If RST1.State = 1 Then RST1.Close()
         RST1.Open(MyStrSQL, CNN)
@@ -413,7 +413,7 @@ Public Class ZT_BELBENIXImport
         Dim myLevel As Integer
         Dim RST1 As New ADODB.Recordset
         Dim MyStrSQL As String
-        MyStrSQL = "select * from td_OtherNode  where  otno_ManageNodeID='" & Replace(DWGCGUID, "'", "''") & "'  " & _
+        MyStrSQL = "select * from td_OtherNode  " & _
             "order by otno_IdxCode asc"
         If RST1.State = 1 Then RST1.Close()
         RST1.Open(MyStrSQL, CNN)

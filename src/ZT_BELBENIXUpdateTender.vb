@@ -81,8 +81,7 @@ Public Class ZT_BELBENIXUpdateTender
         If ImportTenderFile() = False Then
             Exit Sub
         End If
-        ' ImportMeasuresNode and ImportOtherNode filter on DWGCGUID, so this call must come before
-        ' them.
+        ' GetGuidByAtype reads under DWGCGUID, so this call must come before it.
         ImportManageNode()
 
         Dim Manguid As String
@@ -511,7 +510,7 @@ Public Class ZT_BELBENIXUpdateTender
         Dim StrSQL As String
         Dim Alevel As Integer
         RST1 = New Recordset
-        StrSQL = "select * from td_MeasuresNode where  meno_ManageNodeID='" + Replace(DWGCGUID, "'", "''") + "'   order by meno_IdxCode asc"
+        StrSQL = "select * from td_MeasuresNode order by meno_IdxCode asc"
         If RST1.State = 1 Then RST1.Close()
         RST1.Open(StrSQL, CNN)
         Do Until RST1.EOF
@@ -563,7 +562,7 @@ Public Class ZT_BELBENIXUpdateTender
         Dim StrSQL As String
         Dim Alevel As Integer
         RST1 = New Recordset
-        StrSQL = "select * from td_OtherNode  where  otno_ManageNodeID='" + Replace(DWGCGUID, "'", "''") + "'  order by otno_IdxCode asc"
+        StrSQL = "select * from td_OtherNode  order by otno_IdxCode asc"
         If RST1.State = 1 Then RST1.Close()
         RST1.Open(StrSQL, CNN)
         Do Until RST1.EOF

@@ -209,9 +209,8 @@ Public Class ZT_HZTLBid
         Dim str As String
 
 
-        ' The update has no WHERE clause, so it applies to every row in td_BidInfo. biin_Name is
-        ' set to a single double-quote character.
-        str = "update  td_BidInfo  set biin_ProjectID='" & SqlText(ZT_PGuid) & "',biin_Name='""'"
+        ' The update has no WHERE clause, so it applies to every row in td_BidInfo.
+        str = "update  td_BidInfo  set biin_ProjectID='" & SqlText(ZT_PGuid) & "',biin_Name='" & SqlText(checker) & "'"
         str += ",biin_Corporate='" & SqlText(corporate) & "',biin_Writer='" & SqlText(cost) & "'"
         str += ",biin_WriteDate='" & SqlText(writedate) & "',biin_bugdtdogid='" & SqlText(NetDog.dogCode.ToString) & "'"
         CNN.Execute(str)
@@ -636,9 +635,8 @@ Public Class ZT_HZTLBid
         End If
         Dog.f26(4, oss)
         str = "INSERT INTO  td_BidInfo (biin_ProjectID,biin_Name,biin_Corporate,biin_Writer,biin_WriteDate,biin_Total,biin_bugdtdogid) values ("
-        ' biin_Name is written as a single double-quote character. biin_Writer takes cost from
-        ' GetValueList, and checker is not written.
-        str += "'" & SqlText(ZT_PGuid) & "','""','" & SqlText(corporate) & "','" & SqlText(cost) & "','"
+        ' biin_Name takes the bidder (checker) and biin_Writer takes cost from GetValueList.
+        str += "'" & SqlText(ZT_PGuid) & "','" & SqlText(checker) & "','" & SqlText(corporate) & "','" & SqlText(cost) & "','"
         ' biin_Total is column 17 plus column 18 of row 1.
         str += SqlText(writedate) & "'," & FXMQD.GridM.Cell(1, 17).DoubleValue + FXMQD.GridM.Cell(1, 18).DoubleValue & ",'"
         str += SqlText(oss) & "')"

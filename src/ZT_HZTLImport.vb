@@ -381,7 +381,7 @@ Public Class ZT_HZTLImport
 
         RST = New Recordset
         Dim sql As String
-        sql = "select * from td_MeasuresNode where  meno_ManageNodeID='" + Replace(DWGCGUID, "'", "''") + "'   order by meno_IdxCode asc"
+        sql = "select * from td_MeasuresNode order by meno_IdxCode asc"
 
         If RST.State = 1 Then RST.Close()
         RST.Open(sql, CNN)
@@ -446,7 +446,7 @@ Public Class ZT_HZTLImport
         RST = New Recordset
 
         Dim sql As String
-        sql = "select * from td_OtherNode  where  otno_ManageNodeID='" + Replace(DWGCGUID, "'", "''") + "'  order by otno_IdxCode asc"
+        sql = "select * from td_OtherNode  order by otno_IdxCode asc"
 
 
         If RST.State = 1 Then RST.Close()

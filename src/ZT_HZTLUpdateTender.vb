@@ -354,7 +354,7 @@ Public Class ZT_HZTLUpdateTender
     End Function
     ''' <summary>
     ''' Lets the user pick a unit project from type-1 td_ManageNode rows through DWGCXZ. DWGCGUID
-    ''' read afterwards is the choice, and the measures and other-items imports filter by it. With
+    ''' read afterwards is the choice. With
     ''' no such rows the dialog is not shown, and DWGCGUID keeps its earlier value.
     ''' </summary>
     Function ImportManageNode() As Boolean
@@ -522,7 +522,7 @@ Public Class ZT_HZTLUpdateTender
         Dim level As Integer
 
         Dim tmpstr As String
-        tmpstr = "select * from td_MeasuresNode where  meno_ManageNodeID='" & Replace(DWGCGUID, "'", "''") & "'   order by meno_IdxCode asc"
+        tmpstr = "select * from td_MeasuresNode order by meno_IdxCode asc"
         If rs.State = 1 Then rs.Close()
         rs.Open(tmpstr, CNN)
         Dim intColor As Integer
@@ -576,7 +576,7 @@ Public Class ZT_HZTLUpdateTender
         Dim level As Integer
 
         Dim tmpstr As String
-        tmpstr = "select * from td_OtherNode  where  otno_ManageNodeID='" & Replace(DWGCGUID, "'", "''") & "'  order by otno_IdxCode asc"
+        tmpstr = "select * from td_OtherNode  order by otno_IdxCode asc"
         If rs.State = 1 Then rs.Close()
         rs.Open(tmpstr, CNN)
         Dim intColor As Integer

@@ -366,6 +366,36 @@ Public Class TenderTests
         Assert.Contains("暂列金额|50000", Rows(tb, "select otno_Name,otno_Total from td_OtherNode_Bid"))
     End Sub
 
+    ' J24–J26 杭州桐庐 (91) and BELBENIX (92): the import keeps the measures and other items that their export writes
+    ' under the all-zero node, and the bid file carries them and the bidder's name.
+    <Theory>
+    <InlineData("91")>
+    <InlineData("92")>
+    Public Sub TenderAndBid_KeepMeasuresOtherItemsAndBidder(ByVal area As String)
+        Dim zb = TenderFile(area, "招标清单")
+        OpenAs(3, area)
+        Dim tb = Wj("组价文件")
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           Assert.Equal({"四:施工临时工程:", "1:施工导流:1", "五:其他项目:", "1:暂列金额:1"}, Shown().Skip(6))
+                           SetInfo("BZSJ", "2024-06-01")
+                           SetInfo("TBRMC", "某建设公司")
+                           Reply(Sub(f)
+                                     Click(f, "Button2")
+                                     Click(f, "Button1")
+                                 End Sub,
+                                 Sub(f)
+                                     Type(f, "TextBox1", tb)
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok, Ok, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.OutZJMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("导出成功！", ms)
+        Assert.Equal({"某建设公司"}, Rows(tb, "select biin_Name from td_BidInfo"))
+        Assert.Contains("施工导流", Rows(tb, "select meno_Name from td_MeasuresNode_Bid"))
+        Assert.Contains("暂列金额", Rows(tb, "select otno_Name from td_OtherNode_Bid"))
+    End Sub
+
     ' J27: 安吉 XML: the tender file and its 控制价 file pass DZJK\hzaj.xsd, the bid project imports the tender file,
     ' and the bid file it writes opens ANCHECK, which finds it matches the tender file.
     <Fact>
