@@ -187,6 +187,8 @@ Public Class hzajUpdateTender
                     .Cell(h, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(h, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(h, 40).Text = AGrid.Cell(ARow, 40).Text
+                    .Cell(h, 15).Text = AGrid.Cell(ARow, 15).Text
+                    .Cell(h, 16).Text = AGrid.Cell(ARow, 16).Text
                     ' A price or base reference is restored only when every row ID it names exists
                     ' in the new grid. Otherwise the row keeps its freshly imported state.
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then

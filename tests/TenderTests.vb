@@ -453,6 +453,48 @@ Public Class TenderTests
         Assert.Contains("***检测通过！***", Kept.Single())
     End Sub
 
+    ' J25 安吉: 更新 from a new tender XML takes its quantities and keeps the unit price the bidder typed on a bill item.
+    <Fact>
+    Public Sub Anji_UpdateKeepsTheBiddersPrice()
+        OpenAs(2, "71")
+        Dim zb = Wj("安吉.ajzb")
+        Dim zb2 = Wj("安吉(更新).ajzb")
+        Doing(Sub()
+                  TenderBill("3")
+                  For Each lj In {zb, zb2}
+                      Dim p = lj
+                      Reply(Sub(f)
+                                Click(f, "Button2")
+                                Click(f, "Button1")
+                            End Sub, Ok,
+                            Sub(f)
+                                Type(f, "TextBox1", p)
+                                Click(f, "Button2")
+                            End Sub, Ok, Ok, Ok, Ok, Ok, Ok, Ok, Ok, Ok, Ok)
+                      garvidor.My.MyProject.Forms.FrmMAIN.OutZBMenuItem.PerformClick()
+                      UI.Answers.Clear()
+                      garvidor.FXMQD.GridM.Cell(3, 12).Text = "6000"
+                  Next
+              End Sub)
+        OpenAs(3, "71")
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"
+                           UI.Messages.Clear()
+                           Reply(Sub(f)
+                                     Type(f, "TextBox1", zb2)
+                                     Type(f, "TextBox2", Wj("投标(更新).qzp"))
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok, Ok, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("更新成功！", ms)
+        UI.Run(Sub()
+                   Assert.Equal("1:场地平整:6000", Shown()(2))
+                   Assert.Equal("12", garvidor.FXMQD.GridM.Cell(3, 15).Text)
+               End Sub)
+    End Sub
+
     ' J28: the other exchanges write the bill of the open bid project: 杭州 XML (DATA_OUT), PM 组价文件 (PMzbjk) and 水利审价数据
     ' (SLSJData); DATA_OUT's 数据导入 reads the 杭州 XML back into the bill.
     <Fact>
