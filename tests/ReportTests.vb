@@ -100,6 +100,80 @@ Public Class ReportTests
         Assert.True(New IO.FileInfo(IO.Path.Combine(dir, "汇总.xls")).Length > 0)
     End Sub
 
+    ' J19/J20: on the priced sample every entry of both report trees loads its template and 生成 fills it: no report
+    ' variable is left and the project's figures show (the 成果报表 entries read FLEXGRID\公共报表, 浙江水利 …).
+    <Fact>
+    Public Sub ReportTrees_EveryEntryLoadsItsTemplateAndFills()
+        Dim m = SampleWithQuota()
+        Dim sheets As New Dictionary(Of String, String)
+        UI.Run(Sub()
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   m.ToolStripButton12.PerformClick()
+                   TakeLists()
+                   garvidor.FXMQD.GridM.Cell(2, 6).SetFocus()
+                   garvidor.FXMQD.ToolStripMenuItem12.PerformClick()       ' 建筑工程 a 总价项目, for 7.5
+                   m.TabControl3.SelectTab(8)
+                   UI.Messages.Clear()
+                   Dim c = garvidor.FCGXT
+                   For Each tree As Tuple(Of Integer, garvidor.Node, FlexCell.Grid) In {Tuple.Create(1, c.m_Tree, c.Grid2), Tuple.Create(0, c.m_BZTree, c.Grid5)}
+                       c.TabControl3.SelectTab(tree.Item1)
+                       For r As Integer = 1 To tree.Item3.Rows - 1
+                           Dim nd = tree.Item2.FindNode(r + 1)
+                           If nd.ChildrenCount > 0 Then Continue For
+                           c.Grid1.Rows = 1
+                           tree.Item3.Row(r).Visible = True
+                           tree.Item3.Cell(r, 1).SetFocus()
+                           Click(tree.Item3)
+                           Assert.True(c.Grid1.Rows > 1, nd.Text & ": no template")
+                           c.Button2.PerformClick()
+                           sheets(nd.Parent.Text & "/" & nd.Text) = String.Join(vbLf, Sheet(c.Grid1))
+                       Next
+                   Next
+               End Sub)
+        Assert.Equal({"点击确定，删除清单，只保留分别。请根据需要选择"}, UI.Messages)      ' 7.4's own question, answered No
+        Assert.Equal(41 + 38, sheets.Count)
+        For Each kv As KeyValuePair(Of String, String) In sheets
+            ' 11.4 shows the 风/水/电 prices the sample has none of; the division sheets (04–08) are mended apart.
+            If kv.Key.EndsWith("11.4-风水价计算表") OrElse kv.Key.EndsWith("工程清单计价表") OrElse kv.Key.EndsWith("独立费用清单计价表") Then Continue For
+            Assert.False(kv.Value.Contains("{") OrElse kv.Value.Contains("<"), kv.Key & vbLf & kv.Value)
+        Next
+        Assert.Contains("一|建筑工程|14280.00|||14280", sheets("成果表格/(2)总概算表"))
+        Assert.Contains("2|一般土方开挖|m3|1000|14.28|14280.00|", sheets("成果表格/(3)概算工程量清单"))
+        Assert.Contains("|合计|14280|", sheets("成果表格/(4)报价汇总表"))
+        Assert.Contains("2|一般土方开挖|m3|14280.00|14280|", sheets("(7)组价分析/7.4-分部报价组成表"))
+        Assert.Contains("一||建筑工程|||合计|14280.00|", sheets("(7)组价分析/7.5-总价项目分解表"))
+        Assert.Contains("1|C0001|人工|工日|85|168|14280", sheets("(8)工料类/8.3-工料机用量统计汇总表"))
+        Assert.Contains("2|一般土方开挖|168|", sheets("(8)工料类/8.5-主材用量分析表"))
+        Assert.Contains("|基本电价(元/kWh)|0.8|", sheets("(11)风水电计算表/11.1-电价计算表"))
+        Assert.Contains("工程名称：示例工程", sheets("(12)附表/12.10-造价审核表"))
+    End Sub
+
+    ' 模板编辑 lists the system variables (FLEXGRID\系统变量.flxt) and the report's own (its folder's help.flxt).
+    <Fact>
+    Public Sub TemplateEditor_ListsTheSystemAndReportVariables()
+        Dim m = ReportsOfSample()
+        Dim sys As New List(Of String), own As New List(Of String)
+        UI.Run(Sub()
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(1)
+                   PickReport(c.m_Tree, c.Grid2, "(5)工程量清单表(合并)")
+                   UI.Answers.Enqueue(Sub(f)
+                                          Dim e = CType(f, garvidor.CGMB)
+                                          For r As Integer = 1 To e.Grid3.Rows - 1 : sys.Add(e.Grid3.Cell(r, 1).Text & "-" & e.Grid3.Cell(r, 2).Text) : Next
+                                          For r As Integer = 1 To e.Grid1.Rows - 1 : own.Add(e.Grid1.Cell(r, 1).Text & "-" & e.Grid1.Cell(r, 2).Text) : Next
+                                          f.Close()
+                                      End Sub)
+                   c.ToolStripButton25.PerformClick()
+               End Sub)
+        Assert.Contains("<GCMC>-工程名称", sys)
+        Assert.Contains("{QDXH}-序号", own)
+        Assert.Contains("{ZJ}-总计", own)
+    End Sub
+
     ' J20: the 附表 tab — 编制说明, 甲供材料, 计日工 typed in, saved with the project, read back on opening, and 12.5-甲供材料 reported from it.
     <Fact>
     Public Sub AttachedTables_SavedReopenedAndReported()
