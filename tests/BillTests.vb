@@ -52,7 +52,9 @@ Public Class BillTests
         c.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
     End Sub
 
-    Private Const Sample As String = "1:分类分项工程,2:建筑工程,3:场地平整,3:一般土方开挖,3:普通混凝土"
+    ''' <summary>The sample's other sections, after 建筑工程's items.</summary>
+    Private Const Zy As String = ",2:机电设备及安装工程,2:金属结构设备及安装工程,2:施工临时工程,2:独立费用"
+    Private Const Sample As String = "1:分类分项工程,2:建筑工程,3:场地平整,3:一般土方开挖,3:普通混凝土" & Zy
 
     <Fact>
     Public Sub J6_ToolbarEditsTheBillTree()
@@ -62,20 +64,20 @@ Public Class BillTests
                    Focus(2) : m.ToolStripButton9.PerformClick()         ' 添加行: a child at the end of 建筑工程
                    garvidor.FXMQD.GridM.Cell(6, 6).Text = "钢筋制作"
                    Focus(6) : m.ToolStripButton15.PerformClick()        ' 上移
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整,3:一般土方开挖,3:钢筋制作,3:普通混凝土", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整,3:一般土方开挖,3:钢筋制作,3:普通混凝土" & Zy, Shown())
                    Focus(4) : m.ToolStripButton26.PerformClick()        ' 降级
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整,4:一般土方开挖,3:钢筋制作,3:普通混凝土", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整,4:一般土方开挖,3:钢筋制作,3:普通混凝土" & Zy, Shown())
                    Focus(3) : m.ToolStripButton24.PerformClick()        ' 升级 carries its child past the later siblings
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:钢筋制作,3:普通混凝土,2:场地平整,3:一般土方开挖", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:钢筋制作,3:普通混凝土,2:场地平整,3:一般土方开挖" & Zy, Shown())
                    Focus(3) : m.ToolStripMenuItem37.PerformClick()      ' 插入行 above 钢筋制作
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:钢筋制作,3:普通混凝土,2:场地平整,3:一般土方开挖", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:钢筋制作,3:普通混凝土,2:场地平整,3:一般土方开挖" & Zy, Shown())
                    Focus(4) : Answer(DialogResult.Yes) : m.ToolStripButton10.PerformClick()   ' 删除行
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:普通混凝土,2:场地平整,3:一般土方开挖", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:普通混凝土,2:场地平整,3:一般土方开挖" & Zy, Shown())
                    Assert.Contains("确认要删除当前行吗?", UI.Messages)
                    m.ToolStripButton40.PerformClick()                   ' 后退
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:钢筋制作,3:普通混凝土,2:场地平整,3:一般土方开挖", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:钢筋制作,3:普通混凝土,2:场地平整,3:一般土方开挖" & Zy, Shown())
                    m.ToolStripButton41.PerformClick()                   ' 前进
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:普通混凝土,2:场地平整,3:一般土方开挖", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:普通混凝土,2:场地平整,3:一般土方开挖" & Zy, Shown())
                End Sub)
     End Sub
 
@@ -130,6 +132,8 @@ Public Class BillTests
         Dim m = OpenBill()
         UI.Run(Sub()
                    Dim hits As New List(Of Integer)
+                   Focus(9) : m.ToolStripButton9.PerformClick()
+                   garvidor.FXMQD.GridM.Cell(10, 6).Text = "土方回填"
                    m.ToolStripTextBox1.PerformClick()
                    m.ToolStripTextBox1.Text = "土"
                    For t = 1 To 3
@@ -144,7 +148,7 @@ Public Class BillTests
                        hits.Add(garvidor.FXMQD.GridM.ActiveCell.Row)
                    Next
                    f.Close()
-                   Assert.Equal({4, 5, 4, 5, 4, 5}, hits)
+                   Assert.Equal({4, 5, 10, 4, 5, 10}, hits)
                End Sub)
     End Sub
 
@@ -172,6 +176,17 @@ Public Class BillTests
                End Sub)
     End Sub
 
+    ''' <summary>删除行 on the root 分类分项工程, a system row, keeps the whole bill.</summary>
+    <Fact>
+    Public Sub TreeEdits_TheRootRowIsNotDeleted()
+        Dim m = OpenBill()
+        UI.Run(Sub()
+                   Focus(1) : Answer(DialogResult.Yes) : m.ToolStripButton10.PerformClick()
+                   Assert.Equal(Sample, Shown())
+                   Assert.Contains("当前节点为系统节点，不允许删除！", UI.Messages)
+               End Sub)
+    End Sub
+
     ''' <summary>视图 folds the tree to a level and back, 配色方案 colours by level, and 显示列 hides columns.</summary>
     <Fact>
     Public Sub Views_FoldColourAndHideColumns()
@@ -181,13 +196,13 @@ Public Class BillTests
                    Focus(4) : m.ToolStripButton9.PerformClick()
                    g.Cell(5, 23).Text = "浙江水利建筑"
                    m.显示分部以上清单ToolStripMenuItem.PerformClick()
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整(hidden),3:一般土方开挖(hidden),4:(hidden),3:普通混凝土(hidden)", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整(hidden),3:一般土方开挖(hidden),4:(hidden),3:普通混凝土(hidden)" & Zy, Shown())
                    m.显示清单ToolStripMenuItem.PerformClick()
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整,3:一般土方开挖,4:(hidden),3:普通混凝土", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整,3:一般土方开挖,4:(hidden),3:普通混凝土" & Zy, Shown())
                    m.只显示定额ToolStripMenuItem.PerformClick()
-                   Assert.Equal("1:分类分项工程,2:建筑工程(hidden),3:场地平整(hidden),3:一般土方开挖(hidden),4:,3:普通混凝土(hidden)", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程(hidden),3:场地平整(hidden),3:一般土方开挖(hidden),4:,3:普通混凝土(hidden),2:机电设备及安装工程(hidden),2:金属结构设备及安装工程(hidden),2:施工临时工程(hidden),2:独立费用(hidden)", Shown())
                    m.显示全部ToolStripMenuItem.PerformClick()
-                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整,3:一般土方开挖,4:,3:普通混凝土", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整,3:一般土方开挖,4:,3:普通混凝土" & Zy, Shown())
 
                    m.ToolStripMenuItem26.PerformClick()                ' 分级方案: L1 for level 2, L2 for a level-3 row with children
                    Assert.Equal({-3355393, -1120086, Color.White.ToArgb()}, {g.Cell(2, 6).BackColor.ToArgb(), g.Cell(4, 6).BackColor.ToArgb(), g.Cell(5, 6).BackColor.ToArgb()})
@@ -237,7 +252,7 @@ Public Class BillTests
                    Assert.True(IO.File.Exists(file))
                    Focus(2) : m.ToolStripMenuItem38.PerformClick()     ' 添加同级: a blank level-2 row after 建筑工程
                    Focus(6) : PickFile(file) : garvidor.FXMQD.ToolStripMenuItem25.PerformClick()
-                   Assert.Equal(Sample & ",2:建筑工程,3:场地平整,3:一般土方开挖,3:普通混凝土", Shown())
+                   Assert.Equal("1:分类分项工程,2:建筑工程,3:场地平整,3:一般土方开挖,3:普通混凝土,2:建筑工程,3:场地平整,3:一般土方开挖,3:普通混凝土" & Zy, Shown())
                    Assert.Equal("500109001001|200", g.Cell(9, 5).Text & "|" & g.Cell(9, 12).Text)
                End Sub)
         IO.File.Delete(file)

@@ -166,7 +166,7 @@ Public Class PriceTests
                    Assert.True(m.Enabled)
                    got = Bill()
                End Sub)
-        Assert.EndsWith("3:3:500109001001:普通混凝土:m3:200 / 3:4:500101004001:土方回填:m3:1200 / 3:5:500103001001:石方开挖:m3:300", got)
+        Assert.Contains("3:3:500109001001:普通混凝土:m3:200 / 3:4:500101004001:土方回填:m3:1200 / 3:5:500103001001:石方开挖:m3:300 / 2:二:", got)
         Assert.Contains("请检查EXCEL中的工程量是否是采取了减少小数位，这样会导致数据不一致！", UI.Messages)
     End Sub
 
@@ -372,6 +372,9 @@ Public Class PriceTests
         d.DynamicInvoke(g, e)
     End Sub
 
+    ''' <summary>The sample's other sections in Items(), after 建筑工程's items.</summary>
+    Private Const Zy As String = " / 2:机电设备及安装工程:: / 2:金属结构设备及安装工程:: / 2:施工临时工程:: / 2:独立费用::"
+
     ''' <summary>The bill as level:名称:单位:工程量.</summary>
     Private Shared Function Items() As String
         With garvidor.FXMQD.GridM
@@ -389,19 +392,19 @@ Public Class PriceTests
         UI.Run(Sub()
                    m.TabControl3.SelectTab(3)
                    Reply(Sub(f)
-                             Assert.Equal(5, CType(f, garvidor.DCHYQD).Grid1.Rows)
+                             Assert.Equal(9, CType(f, garvidor.DCHYQD).Grid1.Rows)
                              Reply(Pick(qd), Ok)
                              Click(f, "Button1")
                          End Sub)
                    m.导出擎洲水利清单ToolStripMenuItem.PerformClick()
                    Dim x As New Xml.XmlDocument
                    x.Load(qd)
-                   Assert.Equal("示例工程|2:建筑工程,3:场地平整,3:一般土方开挖,3:普通混凝土", x.DocumentElement.GetAttribute("Name") & "|" & String.Join(",", x.DocumentElement.ChildNodes.Cast(Of Xml.XmlElement)().Select(Function(q) q.GetAttribute("LE") & ":" & q.GetAttribute("清单名称"))))
+                   Assert.Equal("示例工程|2:建筑工程,3:场地平整,3:一般土方开挖,3:普通混凝土,2:机电设备及安装工程,2:金属结构设备及安装工程,2:施工临时工程,2:独立费用", x.DocumentElement.GetAttribute("Name") & "|" & String.Join(",", x.DocumentElement.ChildNodes.Cast(Of Xml.XmlElement)().Select(Function(q) q.GetAttribute("LE") & ":" & q.GetAttribute("清单名称"))))
                    garvidor.FXMQD.GridM.Cell(4, 6).Text = "改名"
                    garvidor.FXMQD.GridM.Cell(5, 12).Text = "7"
                    Reply(Pick(qd))
                    m.导入擎洲水利清单ToolStripMenuItem.PerformClick()
-                   Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 3:一般土方开挖:m3:1000 / 3:普通混凝土:m3:200", Items())
+                   Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 3:一般土方开挖:m3:1000 / 3:普通混凝土:m3:200" & Zy, Items())
                End Sub)
         Assert.Contains("已经完成格式导出！", UI.Messages)
     End Sub
@@ -435,7 +438,7 @@ Public Class PriceTests
                              End Sub)
                        garvidor.FXMQD.ToolStripMenuItem27.PerformClick()
                        Assert.True(m.Enabled)
-                       Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 3:一般土方开挖:m3:1500 / 3:普通混凝土:m3:200 / 3:土方回填:m3:800", Items())
+                       Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 3:一般土方开挖:m3:1500 / 3:普通混凝土:m3:200 / 3:土方回填:m3:800" & Zy, Items())
                        Assert.Equal("=1500┆2┊甲┊甲|G-NEW|浙江水利建筑,10001|=800┆2┊┊", .Cell(4, 38).Text & "|" & .Cell(6, 1).Tag & "|" & .Cell(6, 34).Text & "|" & .Cell(6, 38).Text)
                    End With
                End Sub)
@@ -454,7 +457,6 @@ Public Class PriceTests
         UI.Run(Sub()
                    m.TabControl3.SelectTab(3)
                    With garvidor.FXMQD.GridM
-                       .Cell(2, 21).Tag = "1"
                        .InsertRow(4, 1)
                        .Cell(4, 4).Text = "10001"
                        .Cell(4, 6).Text = "人工挖一般土方"
@@ -469,7 +471,6 @@ Public Class PriceTests
         UI.OpenSample()
         UI.Run(Sub()
                    m.TabControl3.SelectTab(3)
-                   garvidor.FXMQD.GridM.Cell(2, 21).Tag = "1"
                    Clk("C0130|水泥|42.5|t|250|282.5|13|水泥")
                    Reply(Pick(src))
                    m.导入已存在工程定额ToolStripMenuItem.PerformClick()
@@ -479,13 +480,12 @@ Public Class PriceTests
                    Reply(No, Ok)
                    d.Button3.PerformClick()
                    d.Close()
-                   Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 4:人工挖一般土方:100m3: / 3:一般土方开挖:m3:1000 / 3:普通混凝土:m3:200", Items())
+                   Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 4:人工挖一般土方:100m3: / 3:一般土方开挖:m3:1000 / 3:普通混凝土:m3:200" & Zy, Items())
                    Assert.Equal("浙江水利建筑|10001", garvidor.FXMQD.GridM.Cell(4, 23).Text & "|" & garvidor.FXMQD.GridM.Cell(4, 4).Text)
                End Sub)
         UI.OpenSample()
         UI.Run(Sub()
                    m.TabControl3.SelectTab(3)
-                   garvidor.FXMQD.GridM.Cell(2, 21).Tag = "1"
                    garvidor.FXMQD.GridM.Cell(2, 6).SetFocus()
                    Reply(Pick(src))
                    garvidor.FXMQD.ToolStripMenuItem34.PerformClick()
@@ -494,10 +494,56 @@ Public Class PriceTests
                    Reply(Ok)
                    d.Button1.PerformClick()
                    d.Close()
-                   Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 3:一般土方开挖:m3:1000 / 3:普通混凝土:m3:200 / 3:普通混凝土:m3:200", Items())
+                   Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 3:一般土方开挖:m3:1000 / 3:普通混凝土:m3:200 / 3:普通混凝土:m3:200" & Zy, Items())
                End Sub)
         Assert.Contains("导入完成请检查！", UI.Messages)
         Assert.Contains("完成", UI.Messages)
+    End Sub
+
+    ''' <summary>
+    ''' J10 between two projects made from the new-project template: DRDE puts the quota of 金属结构设备及安装工程's item
+    ''' under the item with the same 序号, DRYYXM copies the ticked item into the same section.
+    ''' </summary>
+    <Fact>
+    Public Sub OtherProject_CopiesBetweenProjectsMadeFromTheTemplate()
+        Dim m = UI.Main()
+        Dim src = Temp(".qzp"), dst = Temp(".qzp")
+        For Each lj In {src, dst}
+            IO.File.Copy(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "新建工程", "新建工程.qzp"), lj)
+        Next
+        Dim Item = Sub(xh As String, quota As Boolean)
+                       With garvidor.FXMQD.GridM
+                           m.TabControl3.SelectTab(3)
+                           .Cell(4, 6).SetFocus() : m.ToolStripButton9.PerformClick()
+                           .Cell(5, 3).Text = xh : .Cell(5, 6).Text = "闸门安装" : .Cell(5, 10).Text = "t" : .Cell(5, 12).Text = "10"
+                           If Not quota Then Return
+                           .Cell(5, 6).SetFocus() : m.ToolStripButton9.PerformClick()
+                           .Cell(6, 4).Text = "10001" : .Cell(6, 6).Text = "人工挖一般土方" : .Cell(6, 10).Text = "100m3" : .Cell(6, 23).Text = "浙江水利建筑"
+                       End With
+                   End Sub
+        UI.Run(Sub()
+                   garvidor.Stpath = src : garvidor.dk.h()
+                   Item("1", True)
+                   garvidor.CLBCGC.baocun()
+                   garvidor.Stpath = dst : garvidor.dk.h()
+                   Item("1", False)
+                   Reply(Pick(src))
+                   m.导入已存在工程定额ToolStripMenuItem.PerformClick()
+                   Dim d = Application.OpenForms.OfType(Of garvidor.DRDE)().First()
+                   d.ComboBox1.Text = "按清单序号匹配"
+                   Reply(No, Ok)
+                   d.Button3.PerformClick()
+                   d.Close()
+                   garvidor.FXMQD.GridM.Cell(4, 6).SetFocus()
+                   Reply(Pick(src))
+                   garvidor.FXMQD.ToolStripMenuItem34.PerformClick()
+                   Dim y = Application.OpenForms.OfType(Of garvidor.DRYYXM)().First()
+                   y.Grid1.Cell(5, 1).Text = "1"
+                   Reply(Ok)
+                   y.Button1.PerformClick()
+                   y.Close()
+                   Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 2:机电设备及安装工程:: / 2:金属结构设备及安装工程:: / 3:闸门安装:t:10 / 4:人工挖一般土方:100m3: / 3:闸门安装:t:10 / 2:施工临时工程:: / 2:独立费用::", Items())
+               End Sub)
     End Sub
 
     ''' <summary>J11: each fee dialog reads and writes the row it was opened on, also when opened again on another row.</summary>

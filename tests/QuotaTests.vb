@@ -181,7 +181,7 @@ Public Class QuotaTests
                        .Cell(2, 6).SetFocus()
                        FXMQD.ToolStripMenuItemyy.PerformClick()      ' a row with children may not reference
                        Assert.Equal({"当前行引用了单价，不能套定额。请取消引用后再套取。", "当前清单包含子节点，不允许引用单价"}, UI.Messages)
-                       Assert.Equal(6, .Rows)
+                       Assert.Equal(10, .Rows)
 
                        .Cell(5, 6).SetFocus()
                        FXMQD.ToolStripMenuItemqxyy.PerformClick()    ' 取消引用

@@ -99,17 +99,14 @@ Public Class TenderTests
     End Function
 
     ''' <summary>
-    ''' Opens a copy of the sample project made a project of the given type (2 招标, 3 投标) and area, as a region's
-    ''' template carries them in 软件版本, the way 打开工程 opens it (Stpath, dk.h); returns its path.
+    ''' A new project from the region's template of the given type (2 招标, 3 投标) under 新建工程, copied as 新建工程
+    ''' (F_KSCK) copies it and opened the way 打开工程 opens it (Stpath, dk.h); returns its path.
     ''' </summary>
     Private Shared Function OpenAs(ByVal ptype As Integer, ByVal area As String) As String
         UI.Main()
         Dim path = Wj("工程.qzp")
         Dim x As New Xml.XmlDocument
-        x.Load(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "示例工程", "示例工程.qzp"))
-        Dim bb = x.DocumentElement.SelectSingleNode("文件保存说明/软件版本")
-        bb.Attributes("PType").Value = ptype
-        bb.Attributes("AreaID").Value = area
+        x.Load(IO.Directory.GetFiles(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "新建工程")).Single(Function(f) IO.File.ReadAllText(f).Contains("AreaID=""" & area & """ PType=""" & ptype & """")))
         x.Save(path)
         UI.Run(Sub()
                    garvidor.Stpath = path
@@ -260,6 +257,7 @@ Public Class TenderTests
         Dim lj = Wj("诸暨.招标清单")
         Dim ms = Doing(Sub()
                            TenderBill()
+                           SetInfo("GCMC", "示例工程")
                            garvidor.FXMQD.GridM.Cell(4, 6).Text = "一般土方开挖(含'弃土')"
                            ExportTender(lj)
                        End Sub)
@@ -804,6 +802,26 @@ Public Class TenderTests
         Assert.Equal("False,False,True,True", State())
         OpenAs(1, "")
         Assert.Equal("False,False,False,False", State())
+    End Sub
+
+    ' 新建工程 offers each region's 招标 and 投标 templates; a project made from one is that region's 招标 or 投标 project.
+    <Fact>
+    Public Sub Menus_NewProjectFromARegionsTemplate()
+        Dim m = UI.Main()
+        For Each lx In {"招标", "投标"}
+            Dim lj = Wj("工程.qzp")
+            Doing(Sub()
+                      Reply(Sub(f)
+                                Dim k = CType(f, garvidor.F_KSCK)
+                                k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "[01]浙江水利")
+                                k.Grid1.Cell(Enumerable.Range(1, k.Grid1.Rows - 1).First(Function(r) k.Grid1.Cell(r, 1).Text = "绍兴诸暨-" & lx & "工程.qzp"), 1).SetFocus()
+                                Reply(Pick(lj))
+                                k.Button2.PerformClick()
+                            End Sub)
+                      m.新建工程ToolStripMenuItem.PerformClick()
+                  End Sub)
+            Assert.Equal(lj & "|33|" & (lx = "招标") & "|" & (lx = "投标"), garvidor.Stpath & "|" & garvidor.ZT_AreaID & "|" & m.OutZBMenuItem.Enabled & "|" & m.ImportZBMenuItem.Enabled)
+        Next
     End Sub
 
     ' 台州玉环 (55) packs its tender file as a zip of the database; its import unpacks it and refuses a file that is not one.
