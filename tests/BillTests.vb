@@ -121,6 +121,15 @@ Public Class BillTests
                                  "部颁水利安装:机电设备安装工程[发电机设备安装],金属结构设备安装工程[卷扬式启闭机设备安装]"}, seen)
                    Focus(5) : Raise(k.GridM, "OnClick", EventArgs.Empty)   ' 普通混凝土 500109001001
                    Assert.Equal({"40001→C20混凝土 墙"}, k.TreeView4.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                   ' An install item's suggestion applies its quota from the 浙江水利安装 quota library.
+                   k.ComboBox3.SelectedItem = "浙江水利安装"
+                   Focus(2) : m.ToolStripButton9.PerformClick()
+                   Dim item = k.TreeView1.Nodes(0).Nodes(0)                 ' 水轮机设备安装
+                   Raise(k.TreeView1, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(item, MouseButtons.Left, 1, 0, 0))
+                   Focus(6) : Raise(k.TreeView1, "OnNodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(item, MouseButtons.Left, 2, 0, 0))
+                   Focus(6) : Raise(k.GridM, "OnClick", EventArgs.Empty)
+                   Raise(k.TreeView4, "OnNodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(k.TreeView4.Nodes(0), MouseButtons.Left, 2, 0, 0))
+                   Assert.Equal("01001|混流式水轮机安装 转轮直径≤1m|台|浙江水利安装", String.Join("|", {5, 6, 10, 23}.Select(Function(c) k.GridM.Cell(7, c).Text)))
                End Sub)
     End Sub
 
