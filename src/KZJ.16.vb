@@ -442,12 +442,12 @@ Partial Public Class KZJ
 
     Private Sub 取消工程量引用ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles 取消工程量引用ToolStripMenuItem.Click
         With Me.GridM
-            ' A non-empty column 34 tag marks a quantity reference. Clearing it unlocks column 14
-            ' for manual entry.
+            ' A non-empty column 34 tag marks a quantity reference. Clearing it empties the linked
+            ' quantity (column 12) and unlocks it for manual entry.
             If .Cell(.ActiveCell.Row, 34).Tag <> "" Then
                 .Cell(.ActiveCell.Row, 34).Tag = ""
-                .Cell(.ActiveCell.Row, 14).Text = ""
-                .Cell(.ActiveCell.Row, 14).Locked = False
+                .Cell(.ActiveCell.Row, 12).Text = ""
+                .Cell(.ActiveCell.Row, 12).Locked = False
             End If
         End With
 

@@ -238,6 +238,11 @@ Public Class QuotaTests
             Assert.Equal("基坑开挖:1", ticked)
             Assert.Equal({"3", "基坑开挖", "m3", "100.00", ",1"}, {.Cell(6, 5).Tag, .Cell(6, 6).Text, .Cell(6, 10).Text, .Cell(6, 12).Text, .Cell(6, 34).Tag})
         End With
+        UI.Run(Sub()
+                   FXMQD.GridM.Cell(4, 12).SetFocus()
+                   FXMQD.取消工程量引用ToolStripMenuItem.PerformClick()
+                   Assert.Equal({"", ""}, {FXMQD.GridM.Cell(4, 12).Text, FXMQD.GridM.Cell(4, 34).Tag})
+               End Sub)
     End Sub
 
     <Fact>
