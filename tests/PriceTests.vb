@@ -352,8 +352,10 @@ Public Class PriceTests
                    m.TabControl3.SelectTab(1)
                    NodeClick(garvidor.FFLK.TreeView1, "载入-措施费中值")
                    With garvidor.FFLK.BG_FL
-                       Assert.Equal("土方工程|2|5.5|7|9|23.5", String.Join("|", {1, 2, 3, 4, 5, 9}.Select(Function(c) .Cell(2, c).Text)))
-                       Assert.Equal("混凝土工程", .Cell(3, 1).Text)
+                       ' Row 2 is the sub-header, the rates follow from row 3: 措施费 column 9, 间接费 12, 利润 13.
+                       Assert.Equal("|费率(%)|基数", String.Join("|", {1, 2, 3}.Select(Function(c) .Cell(2, c).Text)))
+                       Assert.Equal("土方工程|2|5.5|7", String.Join("|", {1, 9, 12, 13}.Select(Function(c) .Cell(3, c).Text)))
+                       Assert.Equal("混凝土工程", .Cell(4, 1).Text)
                        Reply(Pick(flk))
                        NodeClick(garvidor.FFLK.TreeView1, "导入费率数据")
                        Assert.Equal(5, .Rows)
@@ -362,6 +364,50 @@ Public Class PriceTests
                        Assert.Equal("土方工程|28|模板工程|1.5", .Cell(3, 1).Text & "|" & .Cell(3, 9).Text & "|" & .Cell(4, 1).Text & "|" & .Cell(4, 9).Text)
                        Assert.Equal(System.Drawing.Color.Red, .Cell(4, 9).ForeColor)
                    End With
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' J17: the sample ships the fee rows its quotas name; after 载入-措施费高值, 重新计算 finds them from row 3 and prices
+    ''' 措施费, 间接费, 利润 and 税金 into the quota row.
+    ''' </summary>
+    <Fact>
+    Public Sub FeeRates_LoadedSetPricesTheFeesOnRecalculate()
+        UI.Messages.Clear()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   Assert.Equal("土方工程|混凝土工程", garvidor.FFLK.BG_FL.Cell(3, 1).Text & "|" & garvidor.FFLK.BG_FL.Cell(4, 1).Text)
+                   For r = 1 To m.Grid8.Rows - 1
+                       If m.Grid8.Cell(r, 3).Text = "GCSJ" Then m.Grid8.Cell(r, 2).Text = "9"
+                       If m.Grid8.Cell(r, 3).Text = "YLFYXS" Then m.Grid8.Cell(r, 2).Text = "1"
+                   Next
+                   m.TabControl3.SelectTab(3)
+                   With garvidor.FXMQD
+                       .GridM.Cell(4, 6).SetFocus()
+                       .TextBox6.Text = "土方"
+                       .Button1.PerformClick()
+                       .CheckBox1.Checked = True
+                       m.CheckBox1.Checked = True                   ' 套定额后自动计算: the quota's own 取费类别
+                       Raise(.TreeView2, "OnNodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0), MouseButtons.Left, 2, 0, 0))
+                       Assert.Equal("土方工程", .GridM.Cell(5, 24).Text)
+                   End With
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   NodeClick(garvidor.FFLK.TreeView1, "载入-措施费高值")
+                   m.ToolStripButton12.PerformClick()
+                   For Each f In Application.OpenForms.OfType(Of garvidor.材料反查定额)().ToArray()
+                       f.Close()
+                   Next
+                   Assert.DoesNotContain(UI.Messages, Function(x) x.Contains("费率名称有误"))
+                   ' 人工 1428 per 100m3: 措施费 2.5%, 间接费 6%, 利润 7% of the growing base, 税金 9% (GCSJ).
+                   Dim fy = garvidor.FXMQD.GridM.Cell(5, 27).Text.Split(","c)
+                   Assert.Equal("35.7|87.82|108.61|149.41", String.Join("|", {5, 7, 9, 12}.Select(Function(i) fy(i))))
+                   Assert.Equal("18.10", garvidor.FXMQD.GridM.Cell(4, 15).Text)
+                   m.CheckBox1.Checked = False
                End Sub)
     End Sub
     ' ---------------------------------------------------------------- rules and faults the jobs rest on
