@@ -671,6 +671,7 @@ Public Class DKGC
             .TextBox20.Text = xta(1)
             .TextBox21.Text = xta(2)
             .TextBox3.Text = xta(3)
+            DJYHXS = Val(xta(3))
         End With
 
         xta = nd.SelectSingleNode("工程设置").SelectSingleNode("小数点位设置").InnerText.Split("|")

@@ -446,6 +446,11 @@ Partial Public Class FrmMAIN
         FDJK.fsj()
     End Sub
 
+    '材料下浮
+    Private Sub TextBox20_TextChanged(sender As Object, e As EventArgs) Handles TextBox20.TextChanged
+        TYXS_CL = Val(TextBox20.Text)
+    End Sub
+
     '定额库排序：添加定额库
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Dim ofg As New OpenFileDialog()

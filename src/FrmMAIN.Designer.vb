@@ -1966,7 +1966,7 @@ Partial Class FrmMAIN
         Me.Label33.Size = New System.Drawing.Size(65, 12)
         Me.Label33.Name = "Label33"
         Me.Label33.TabIndex = 0
-        Me.Label33.Text = "消耗量系数"
+        Me.Label33.Text = "材料下浮"
         '
         'TextBox20
         '
