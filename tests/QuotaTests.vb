@@ -60,8 +60,80 @@ Public Class QuotaTests
                        Assert.Equal("1700.00", .Grid3.Cell(1, 6).Text)
                        Assert.StartsWith("1700,", .GridM.Cell(5, 27).Text)
                        Assert.StartsWith("C0001,16.8,20,", .GridM.Cell(5, 31).Text)
+                       Assert.Equal("1700.00", .GridM.Cell(5, 27).Text.Split(","c)(19))   ' 合计 × 单价优化系数 1, before any 重新计算
                        .Grid1.Cell(1, 6).Text = "16.8"
                        Assert.StartsWith("1428,", .GridM.Cell(5, 27).Text)
+                   End With
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' J8/J18: 40001's concrete C0201 is a material of the library (class 50, priced and counted as 机械), and its water
+    ''' is priced with the project's 材料下浮: a price set in the pane reaches the bill on 重新计算.
+    ''' </summary>
+    <Fact>
+    Public Sub J8_ConcreteQuotaAppliesAndItsMaterialsArePricedOnRecalculate()
+        UI.Messages.Clear()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   Assert.Equal("材料下浮|1", m.Label33.Text & "|" & m.TextBox20.Text)
+                   For r = 1 To m.Grid8.Rows - 1
+                       If m.Grid8.Cell(r, 3).Text = "YLFYXS" Then m.Grid8.Cell(r, 2).Text = "1"
+                   Next
+                   m.TabControl3.SelectTab(3)
+                   With FXMQD
+                       .GridM.Cell(5, 6).SetFocus()                 ' 普通混凝土
+                       .TextBox6.Text = "混凝土"
+                       .Button1.PerformClick()
+                       .CheckBox1.Checked = True
+                       DoubleClick(.TreeView2, .TreeView2.Nodes(0))   ' 40001
+                       .GridM.Cell(6, 24).Text = "不计费"
+                       Assert.Equal("C0201|混凝土C20|m3", .Grid1.Cell(2, 1).Text & "|" & .Grid1.Cell(2, 2).Text & "|" & .Grid1.Cell(2, 3).Text)
+                       PriceMaterial("C0001", "85")
+                       With FCLK.GRID1
+                           For r = 1 To .Rows - 1
+                               If .Cell(r, 1).Text = "C0120" Then .Cell(r, GRID_COL("含税价")).Text = "5.15"
+                           Next
+                       End With
+                       m.ToolStripButton12.PerformClick()
+                       For Each f In Application.OpenForms.OfType(Of 材料反查定额)().ToArray()
+                           f.Close()
+                       Next
+                       ' Per 100m3: 人工 128.5 × 85, 材料 水 0.5 × 5, 机械 混凝土 103 × 230 + 搅拌机 18.9 × 199.6.
+                       Assert.StartsWith("10922.5,2.5,27462.44,", .GridM.Cell(6, 27).Text)
+                       Assert.Equal("383.87", .GridM.Cell(5, 15).Text)
+                   End With
+               End Sub)
+        Assert.DoesNotContain(UI.Messages, Function(x) x.Contains("C0201"))
+    End Sub
+
+    ''' <summary>J8: the analysis toolbar's 增加 opens the picker on 所有材料; a material picked there joins the quota.</summary>
+    <Fact>
+    Public Sub J8_AnalysisAddPicksAMaterialIntoTheQuota()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        Dim shown As String = Nothing
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   With FXMQD
+                       .GridM.Cell(4, 6).SetFocus()
+                       .TextBox6.Text = "土方"
+                       .Button1.PerformClick()
+                       .CheckBox1.Checked = True
+                       DoubleClick(.TreeView2, .TreeView2.Nodes(0))   ' 10001
+                       ZJCL("C0120", "浙江水利建筑")                   ' 水 among the project's materials
+                       UI.Answers.Enqueue(Sub(f)
+                                              Dim c = CType(f, CLXZ)
+                                              shown = c.TreeView1.SelectedNode?.Text & "|" & c.Grid1.Visible
+                                              Dim r = Enumerable.Range(1, c.Grid1.Rows - 1).First(Function(x) c.Grid1.Cell(x, 1).Text = "C0120")
+                                              c.Grid1.Cell(r, 2).SetFocus()
+                                              c.DC(c.Grid1, EventArgs.Empty)   ' double-click
+                                          End Sub)
+                       Dim add = .TabStrip1.Items.Cast(Of ToolStripItem)().First(Function(x) x.Text.Trim() = "增加")
+                       GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TabStrip1, {New ToolStripItemClickedEventArgs(add)})
+                       Assert.Equal("所有材料|True", shown)
+                       Assert.Contains(",C0120,", .GridM.Cell(5, 31).Text)
                    End With
                End Sub)
     End Sub
