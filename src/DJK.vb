@@ -159,9 +159,11 @@ Public Class DJK
                         t = .Cell(10, 3).DoubleValue
                         m = (.Cell(12, 3).DoubleValue * .Cell(13, 3).DoubleValue * .Cell(14, 3).DoubleValue * .Cell(15, 3).DoubleValue * (1 - .Cell(16, 3).DoubleValue / 100) * (1 - .Cell(17, 3).DoubleValue / 100))
                         .Cell(8, 3).Text = FormatNumber(t / m + .Cell(11, 3).DoubleValue + .Cell(18, 3).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
+                        If .Cell(8, 3).Text = Double.NaN.ToString() Then .Cell(8, 3).Text = 0
                         t1 = .Cell(22, 3).DoubleValue
                         m1 = (.Cell(24, 3).DoubleValue * .Cell(25, 3).DoubleValue * .Cell(26, 3).DoubleValue * .Cell(27, 3).DoubleValue * (1 - .Cell(28, 3).DoubleValue / 100) * (1 - .Cell(29, 3).DoubleValue / 100))
                         .Cell(20, 3).Text = FormatNumber(t1 / m1 + .Cell(23, 3).DoubleValue + .Cell(30, 3).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
+                        If .Cell(20, 3).Text = Double.NaN.ToString() Then .Cell(20, 3).Text = 0
                     Case 2, 3, 4, 5
                         t = .Cell(10, 3).DoubleValue
                         ' Unlike mode 1, these modes leave row 13 (and row 25 below) out of the
@@ -177,8 +179,6 @@ Public Class DJK
                         .Cell(20, 3).Text = FormatNumber(t1 / m1 + .Cell(23, 3).DoubleValue + .Cell(30, 3).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
                         If .Cell(20, 3).Text = Double.NaN.ToString() Then .Cell(20, 3).Text = 0
                 End Select
-                ' Mode 1 has no NaN reset. In that case a NaN generator price drops both generator
-                ' shares and keeps only the grid share.
                 If .Cell(8, 3).Text <> Double.NaN.ToString() And .Cell(20, 3).Text <> Double.NaN.ToString() Then
                     ' Column 4 holds each source's share in percent, so this is a weighted blend.
                     ' Example: 0.59 * 90/100 + 2.00 * 10/100 = 0.73. If XTGZMS is outside 1 to 5,

@@ -80,6 +80,7 @@ Public Class SJK
                         ' loss%) + upkeep. With 100, 10, 1, 0.8, 8% and 0.02: 100/64 = 1.5625,
                         ' /0.92 = 1.698, +0.02 = 1.718.
                         .Cell(i, 4).Text = FormatNumber(.Cell(i, 6).DoubleValue / (.Cell(i, 7).DoubleValue * 8 * Val(TextBox25.Text) * Val(TextBox24.Text)) / (1 - Val(DomainUpDown3.Text) / 100) + Val(TextBox23.Text), 3, True, False, False)
+                        If .Cell(i, 4).Text = Double.NaN.ToString() Then .Cell(i, 4).Text = 0
                         ' Column 5 is a percentage share, so the total is a weighted sum. Each
                         ' row's term is rounded before it is added.
                         SUMSJ += FormatNumber(.Cell(i, 4).DoubleValue * .Cell(i, 5).DoubleValue / 100)
@@ -94,6 +95,7 @@ Public Class SJK
                     If .Cell(i, 2).Text <> "" Then
                         ' Same formula as mode 1, with 60 in place of 8.
                         .Cell(i, 4).Text = FormatNumber(.Cell(i, 6).DoubleValue / (.Cell(i, 7).DoubleValue * 60 * Val(TextBox25.Text) * Val(TextBox24.Text)) / (1 - Val(DomainUpDown3.Text) / 100) + Val(TextBox23.Text), 3, True, False, False)
+                        If .Cell(i, 4).Text = Double.NaN.ToString() Then .Cell(i, 4).Text = 0
                         SUMSJ += FormatNumber(.Cell(i, 4).DoubleValue * .Cell(i, 5).DoubleValue / 100)
                         Me.Label42.Text = SUMSJ
                         sj = SUMSJ

@@ -331,6 +331,7 @@ Public Class PriceTests
                    Pane(m, m.TabStripButton5)
                    ' 电网 0.8/((1-6%)(1-5%))+0.03 = 0.93, no generator: all from the grid.
                    Assert.Equal("0.93|当前电价：0.93", garvidor.FDJK.BG_DJJS.Cell(31, 3).Text & "|" & garvidor.FDJK.Label1.Text)
+                   Assert.Equal("0|0", garvidor.FDJK.BG_DJJS.Cell(8, 3).Text & "|" & garvidor.FDJK.BG_DJJS.Cell(20, 3).Text)   ' no generator: 0, not NaN
                    ' 风 (0.93×0.125+0.02)×1.15+0.003 = 0.160, 水 (0.93×0.7+0.04)×1.15+0.02 = 0.815
                    Assert.Equal("0.93,0.16,0.815", Col("含税价"))
                    ' A higher grid price, left with the cell, is passed on at once.
@@ -717,6 +718,12 @@ Public Class PriceTests
                        .Cell(1, 4).SetFocus()
                        ' 200/(40×8×1×0.8) = 0.78125, /(1-8%) = 0.849, +0.02 = 0.869
                        Assert.Equal("0.869|0.87", .Cell(1, 4).Text & "|" & garvidor.FCLK.GRID1.Cell(2, 8).Text)
+                       ' A pump typed without picking it has no shift cost: priced 0, not NaN.
+                       .Rows = 3
+                       .Cell(2, 2).Text = "水泵"
+                       .Cell(2, 3).SetFocus()
+                       .Cell(1, 4).SetFocus()
+                       Assert.Equal("0|0.87", .Cell(2, 4).Text & "|" & garvidor.FCLK.GRID1.Cell(2, 8).Text)
                    End With
                End Sub)
     End Sub

@@ -240,6 +240,7 @@ Public Class ReportTests
                    End With
                    garvidor.FXMQD.GridM.Cell(4, 6).SetFocus()
                    Click(garvidor.FXMQD.GridM)
+                   Assert.Equal("最高限价|最低限价|设备最高限价|设备最低限价", String.Join("|", Enumerable.Range(1, 4).Select(Function(r) garvidor.FXMQD.Grid8.Cell(r, 1).Text)))
                    garvidor.FXMQD.Grid8.Cell(1, 2).Text = "10"      ' 最高限价 of 一般土方开挖
                    m.ToolStripButton12.PerformClick()
                    lists = TakeLists()
