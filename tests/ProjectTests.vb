@@ -116,18 +116,24 @@ Public Class ProjectTests
     Public Sub Save_ReopensUnchanged()
         Dim m = UI.Main()
         Dim path = UI.OpenSample()
-        Dim before As String = Nothing
+        Dim before As String = Nothing, saved As String = Nothing
+        ' The 风价/水价 rows and the 编制说明 as the file holds them.
+        Dim kept = Function() String.Join("|", {"风价数据", "水价数据", "编制说明/数据"}.Select(Function(x) Node(path, ".//" & x).OuterXml))
         UI.Run(Sub()
                    garvidor.FXMQD.GridM.Cell(4, 12).Text = "1234"
                    m.TextBox1.Text = "工作笔记"
                    before = Bill()
                    m.保存工程ToolStripMenuItem.PerformClick()
+                   saved = kept()
                    garvidor.FXMQD.GridM.Rows = 1
                    garvidor.dk.h()
                    Assert.Equal(before, Bill())
                    Assert.Equal("1234", garvidor.FXMQD.GridM.Cell(4, 12).Text)
                    Assert.Equal("工作笔记", m.TextBox1.Text)
+                   ' Saved again, the file gains no blank 风价/水价 row and no \par.
+                   m.保存工程ToolStripMenuItem.PerformClick()
                End Sub)
+        Assert.Equal(saved, kept())
         Assert.True(IO.File.Exists(path & ".擎洲水利备份"))
     End Sub
 

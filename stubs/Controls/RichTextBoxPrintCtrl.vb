@@ -57,5 +57,17 @@ Namespace Global.RichTextBoxPrintCtrl.RichTextBoxPrintCtrl
             sb.Append(rtf, p, rtf.Length - p)
             System.IO.File.WriteAllText(path, sb.ToString(), System.Text.Encoding.ASCII)
         End Sub
+
+        ''' <summary>
+        ''' As RichTextBox.LoadFile; RTF's closing \par ends the last paragraph and adds no line, as RichEdit reads it
+        ''' (Mono's reader makes an empty line of it, so each save and open added one).
+        ''' </summary>
+        Public Shadows Sub LoadFile(ByVal path As String, ByVal fileType As System.Windows.Forms.RichTextBoxStreamType)
+            If fileType <> System.Windows.Forms.RichTextBoxStreamType.RichText Then MyBase.LoadFile(path, fileType) : Return
+            Dim rtf As String = System.IO.File.ReadAllText(path, System.Text.Encoding.GetEncoding(28591))
+            Dim p As Integer = rtf.LastIndexOf("\par", StringComparison.Ordinal)
+            If p >= 0 AndAlso rtf.Substring(p + 4).Trim(" "c, ControlChars.Cr, ControlChars.Lf, "}"c) = "" Then rtf = rtf.Remove(p, 4)
+            MyBase.LoadFile(New System.IO.MemoryStream(System.Text.Encoding.GetEncoding(28591).GetBytes(rtf)), fileType)
+        End Sub
     End Class
 End Namespace
