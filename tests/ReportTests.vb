@@ -239,6 +239,43 @@ Public Class ReportTests
                        garvidor.dk.h()
                        Assert.Equal({"建设期融资利息||||||70.75||1", "银行贷款||||||70.75||2", "第1年|1000|60|600|300|5|15||3", "第2年|2000|50|1000|1115|5|55.75||3"}, rows())
                    End With
+                   ' 生成 report 12.9: the table under its own headers.
+                   m.TabControl3.SelectTab(8)
+                   Dim cg = garvidor.FCGXT
+                   cg.TabControl3.SelectTab(1)
+                   PickReport(cg.m_Tree, cg.Grid2, "12.9-融资利息计算表")
+                   cg.Button2.PerformClick()
+                   Assert.Equal({"项目|投资额|贷款比例(%)|贷款额|计息额|年利率(%)|利息|备注", "建设期融资利息||||||70.75|", "银行贷款||||||70.75|", "第1年|1000|60|600|300|5|15|", "第2年|2000|50|1000|1115|5|55.75|"}, Sheet(cg.Grid1).Skip(3).Take(5))
+               End Sub)
+    End Sub
+
+    ' J20/J19: 分年投资 — 读取项目, a 投资比例 typed for each year (the grid adds "%"), 计算年度投资 splits the item's
+    ' total and sums it up the tree; report 12.8 shows the years.
+    <Fact>
+    Public Sub FundsByYear_TypedRatiosSplitTheTotalAndReport()
+        Dim m = SampleWithQuota()
+        UI.Run(Sub()
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   m.ToolStripButton12.PerformClick()
+                   m.TabControl3.SelectTab(5)
+                   m.TabStripButton14.PerformClick()
+                   With garvidor.FFNTZ
+                       .ToolStripComboBox1.Text = "2" : .ToolStripComboBox3.Text = "元"
+                       .ToolStripButton1.PerformClick()
+                       .Grid1.Cell(4, 6).SetFocus() : .Grid1.Cell(4, 6).Text = "40"
+                       .Grid1.Cell(4, 8).SetFocus() : .Grid1.Cell(4, 8).Text = "60"
+                       .ToolStripButton3.PerformClick()
+                   End With
+                   m.TabControl3.SelectTab(8)
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(1)
+                   PickReport(c.m_Tree, c.Grid2, "12.8-分年投资计算表")
+                   c.Button2.PerformClick()
+                   Assert.Equal({"序号|项目名称|投资合计|第1年投资|第2年投资", "|汇总|14280|5712|8568", "一|建筑工程|14280|5712|8568", "1|场地平整|0||", "2|一般土方开挖|14280|5712|8568"}, Sheet(c.Grid1).Skip(3).Take(5))
                End Sub)
     End Sub
 

@@ -56,6 +56,8 @@ Namespace Global.FlexCell
                 Dim t As String = Text.Trim()
                 If Double.TryParse(t, Global.System.Globalization.NumberStyles.Any, Global.System.Globalization.CultureInfo.InvariantCulture, v) Then Return v
                 If Double.TryParse(t, v) Then Return v
+                ' A rate the code writes with "%" (分年投资's 投资比例) reads as a fraction, as in a spreadsheet.
+                If t.EndsWith("%") AndAlso Double.TryParse(t.TrimEnd("%"c), Global.System.Globalization.NumberStyles.Any, Global.System.Globalization.CultureInfo.InvariantCulture, v) Then Return v / 100
                 Return 0
             End Get
         End Property
