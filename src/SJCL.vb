@@ -1338,12 +1338,13 @@ Public Class sjcl
                 If DEMC(.Cell(i, 23).Text) = False And .Cell(i, 12).Text <> "" Then
                     If DEMC(.Cell(i + 1, 23).Text) Then
 
-                        ' yscl multiplies every fee in col 27. It is 1 when CheckBox1 is checked,
-                        ' otherwise the first child's col 28.
+                        ' yscl multiplies every fee in col 27. It is the first child's col 28 when
+                        ' CheckBox1 is checked (the report then divides by it), otherwise 1: per
+                        ' unit of the item, as col 31.
                         If FCGXT.CheckBox1.Checked = True Then
-                            yscl = 1
-                        Else
                             yscl = .Cell(i + 1, 28).DoubleValue
+                        Else
+                            yscl = 1
                         End If
 
 
