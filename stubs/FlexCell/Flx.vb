@@ -441,6 +441,13 @@ Namespace Global.FlexCell
         End Sub
 
         Public Sub Print()
+            ' No printer installed: the pages are drawn as the preview draws them, and printing ends there.
+            If Global.System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count = 0 Then
+                For Each im In PageImages()
+                    im.Dispose()
+                Next
+                Return
+            End If
             MakeDocument().Print()
         End Sub
 
