@@ -78,7 +78,7 @@ Public Class ReportTests
                    c.Grid1.Cell(rows.FindIndex(Function(r) r.StartsWith("|投标总价|")) + 1, 1).SetFocus()
                    c.插入分页符ToolStripMenuItem.PerformClick()
                    Assert.Equal(2, c.Grid1.TotalPages)
-                   ' 打印预览 shows the pages; 打印 with no printer is passed over by the handler.
+                   ' 打印预览 shows the pages; 打印 with no printer draws them.
                    UI.Answers.Enqueue(Sub(f)
                                           previews.Add(f.Text)
                                           f.Close()
@@ -98,6 +98,37 @@ Public Class ReportTests
         Assert.Equal({"打印预览"}, previews)
         Assert.StartsWith("%PDF", IO.File.ReadAllText(IO.Path.Combine(dir, "汇总.pdf")))
         Assert.True(New IO.FileInfo(IO.Path.Combine(dir, "汇总.xls")).Length > 0)
+    End Sub
+
+    ' 招投标报表 04-08: a section's sheet lists the items under the bill row whose 专业 tag (column 21, set in
+    ' 开发设置) names the section, and the section's sum.
+    <Fact>
+    Public Sub Report_SectionSheetFromTheTaggedSection()
+        Dim m = SampleWithQuota()
+        UI.Run(Sub()
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   m.ToolStripButton12.PerformClick()
+                   TakeLists()
+                   garvidor.FXMQD.GridM.Cell(2, 6).SetFocus()
+                   UI.Answers.Enqueue(Sub(f)
+                                          CType(f, garvidor.KFCDSZ).TextBox1.Text = "1"
+                                          CType(f, garvidor.KFCDSZ).Button1.PerformClick()
+                                      End Sub)
+                   garvidor.FXMQD.ToolStripMenuItem23.PerformClick()
+                   m.TabControl3.SelectTab(8)
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(0)
+                   PickReport(c.m_BZTree, c.Grid5, "04-建筑工程清单计价表", "投标人")
+                   c.Button2.PerformClick()
+                   Dim rows = Sheet(c.Grid1)
+                   Assert.Contains("2|500101002001|一般土方开挖|m3|1000|14.28|14280.00|", rows)
+                   Assert.Contains("一||建筑工程|||合计|14280.00|", rows)
+                   Assert.DoesNotContain(rows, Function(r) r.Contains("{"))
+               End Sub)
     End Sub
 
     ' J20: the 附表 tab — 编制说明, 甲供材料, 计日工 typed in, saved with the project, read back on opening, and 12.5-甲供材料 reported from it.
@@ -175,6 +206,25 @@ Public Class ReportTests
                        UI.Answers.Enqueue(Pick(Application.StartupPath & "/FLEXGRID/公共报表/存档资料/标的文件/档案封面.flx"))
                        .打开OToolStripButton.PerformClick()
                        .ToolStripButton2.PerformClick()
+                       Assert.Equal("示例工程", .Grid1.Cell(2, 2).Text)
+                   End With
+               End Sub)
+    End Sub
+
+    ' 档案存档 打印 with no printer installed draws its pages and returns.
+    <Fact>
+    Public Sub PlugIns_ArchivePrintsWithNoPrinter()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(6)
+                   m.TabStripButton17.PerformClick()
+                   With garvidor.FSJZX
+                       .TabControl1.SelectTab(0)
+                       UI.Answers.Enqueue(Pick(Application.StartupPath & "/FLEXGRID/公共报表/存档资料/标的文件/档案封面.flx"))
+                       .打开OToolStripButton.PerformClick()
+                       .ToolStripButton2.PerformClick()
+                       .打印PToolStripButton.PerformClick()
                        Assert.Equal("示例工程", .Grid1.Cell(2, 2).Text)
                    End With
                End Sub)
@@ -302,6 +352,30 @@ Public Class ReportTests
         Dim sh = x.Workbooks.Open(xls).Worksheets(1)
         Assert.Equal(-4135, sh.Rows(brk).PageBreak)
         Assert.Equal(-4142, sh.Rows(brk - 1).PageBreak)
+    End Sub
+
+    ' 17-工程单价分析表 按清单生成: the sheet is per unit of the bill item, its lines and 单价合计 alike (0.168 工日 × 85).
+    <Fact>
+    Public Sub UnitPriceAnalysis_ByBillItem_PerUnitOfTheItem()
+        Dim m = SampleWithQuota()
+        UI.Run(Sub()
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   m.ToolStripButton12.PerformClick()
+                   TakeLists()
+                   m.TabControl3.SelectTab(8)
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(0)
+                   PickReport(c.m_BZTree, c.Grid5, "17-工程单价分析表", "投标人")
+                   c.ComboBox5.Text = "项目清单-按清单生成"
+                   c.Button2.PerformClick()
+                   Dim rows = Sheet(c.Grid1)
+                   Assert.Contains("C0001|人工|工日|0.168|85|14.28", rows)
+                   Assert.Contains("|单价合计||||14.28", rows)
+               End Sub)
     End Sub
 
     ' 招标代理费 is charged band by band at the rate of the chosen kind (工程/服务/货物); up to 100万 only the first band.
