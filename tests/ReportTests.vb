@@ -78,7 +78,7 @@ Public Class ReportTests
                    c.Grid1.Cell(rows.FindIndex(Function(r) r.StartsWith("|投标总价|")) + 1, 1).SetFocus()
                    c.插入分页符ToolStripMenuItem.PerformClick()
                    Assert.Equal(2, c.Grid1.TotalPages)
-                   ' 打印预览 shows the pages; 打印 with no printer is passed over by the handler.
+                   ' 打印预览 shows the pages; 打印 with no printer draws them.
                    UI.Answers.Enqueue(Sub(f)
                                           previews.Add(f.Text)
                                           f.Close()
@@ -137,8 +137,8 @@ Public Class ReportTests
         Assert.Equal({"点击确定，删除清单，只保留分别。请根据需要选择"}, UI.Messages)      ' 7.4's own question, answered No
         Assert.Equal(41 + 38, sheets.Count)
         For Each kv As KeyValuePair(Of String, String) In sheets
-            ' 11.4 shows the 风/水/电 prices the sample has none of; the division sheets (04–08) are mended apart.
-            If kv.Key.EndsWith("11.4-风水价计算表") OrElse kv.Key.EndsWith("工程清单计价表") OrElse kv.Key.EndsWith("独立费用清单计价表") Then Continue For
+            ' 11.4 shows the 风/水/电 prices the sample has none of.
+            If kv.Key.EndsWith("11.4-风水价计算表") Then Continue For
             Assert.False(kv.Value.Contains("{") OrElse kv.Value.Contains("<"), kv.Key & vbLf & kv.Value)
         Next
         Assert.Contains("一|建筑工程|14280.00|||14280", sheets("成果表格/(2)总概算表"))
@@ -149,6 +149,9 @@ Public Class ReportTests
         Assert.Contains("1|C0001|人工|工日|85|168|14280", sheets("(8)工料类/8.3-工料机用量统计汇总表"))
         Assert.Contains("2|一般土方开挖|168|", sheets("(8)工料类/8.5-主材用量分析表"))
         Assert.Contains("|基本电价(元/kWh)|0.8|", sheets("(11)风水电计算表/11.1-电价计算表"))
+        ' 04–08: a section's sheet lists the items under the bill row whose 专业 tag names the section, and its sum.
+        Assert.Contains("2|500101002001|一般土方开挖|m3|1000|14.28|14280.00|", sheets("投标人/04-建筑工程清单计价表"))
+        Assert.Contains("一||建筑工程|||合计|14280.00|", sheets("投标人/04-建筑工程清单计价表"))
         Assert.Contains("工程名称：示例工程", sheets("(12)附表/12.10-造价审核表"))
     End Sub
 
@@ -320,6 +323,25 @@ Public Class ReportTests
                End Sub)
     End Sub
 
+    ' 档案存档 打印 with no printer installed draws its pages and returns.
+    <Fact>
+    Public Sub PlugIns_ArchivePrintsWithNoPrinter()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(6)
+                   m.TabStripButton17.PerformClick()
+                   With garvidor.FSJZX
+                       .TabControl1.SelectTab(0)
+                       UI.Answers.Enqueue(Pick(Application.StartupPath & "/FLEXGRID/公共报表/存档资料/标的文件/档案封面.flx"))
+                       .打开OToolStripButton.PerformClick()
+                       .ToolStripButton2.PerformClick()
+                       .打印PToolStripButton.PerformClick()
+                       Assert.Equal("示例工程", .Grid1.Cell(2, 2).Text)
+                   End With
+               End Sub)
+    End Sub
+
     ''' <summary>The lists 重新计算 leaves open (材料反查定额), closed once read: title → "row|name|…" lines.</summary>
     Private Shared Function TakeLists() As Dictionary(Of String, String)
         Dim d As New Dictionary(Of String, String)
@@ -443,6 +465,30 @@ Public Class ReportTests
         Dim sh = x.Workbooks.Open(xls).Worksheets(1)
         Assert.Equal(-4135, sh.Rows(brk).PageBreak)
         Assert.Equal(-4142, sh.Rows(brk - 1).PageBreak)
+    End Sub
+
+    ' 17-工程单价分析表 按清单生成: the sheet is per unit of the bill item, its lines and 单价合计 alike (0.168 工日 × 85).
+    <Fact>
+    Public Sub UnitPriceAnalysis_ByBillItem_PerUnitOfTheItem()
+        Dim m = SampleWithQuota()
+        UI.Run(Sub()
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   m.ToolStripButton12.PerformClick()
+                   TakeLists()
+                   m.TabControl3.SelectTab(8)
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(0)
+                   PickReport(c.m_BZTree, c.Grid5, "17-工程单价分析表", "投标人")
+                   c.ComboBox5.Text = "项目清单-按清单生成"
+                   c.Button2.PerformClick()
+                   Dim rows = Sheet(c.Grid1)
+                   Assert.Contains("C0001|人工|工日|0.168|85|14.28", rows)
+                   Assert.Contains("|单价合计||||14.28", rows)
+               End Sub)
     End Sub
 
     ' 招标代理费 is charged band by band at the rate of the chosen kind (工程/服务/货物); up to 100万 only the first band.
