@@ -212,6 +212,8 @@ Public Class ZT_BELBENIXUpdateTender
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(i, 15).Text = "" Then .Cell(i, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(i, 16).Text = "" Then .Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                     ' The reference mode and its target are copied only if every referenced row
                     ' still exists in the rebuilt grid. Otherwise the new row keeps what the
                     ' import gave it.

@@ -232,6 +232,8 @@ Public Class ZT_EVRELINUpdateTender
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(i, 15).Text = "" Then .Cell(i, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(i, 16).Text = "" Then .Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                     ' A reference mode is carried over only if every row it points at still exists
                     ' in the rebuilt grid; otherwise the row keeps what the import gave it.
                     ' Columns 38 and 40 are copied regardless.

@@ -259,6 +259,8 @@ Public Class ZT_HZFYUpdateTender
                     .Cell(ii, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(ii, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(ii, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(ii, 15).Text = "" Then .Cell(ii, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(ii, 16).Text = "" Then .Cell(ii, 16).Text = AGrid.Cell(ARow, 16).Text
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
                         If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) = True Then
                             .Cell(ii, 23).Text = AGrid.Cell(ARow, 23).Text

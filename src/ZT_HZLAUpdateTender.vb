@@ -298,6 +298,8 @@ Public Class ZT_HZLAUpdateTender
                     .Cell(ARowtemp, 3).Tag = AGrid.Cell(ARow, 1).Tag    '招标图
                     .Cell(ARowtemp, 38).Text = AGrid.Cell(ARow, 38).Text    '校审
                     .Cell(ARowtemp, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(ARowtemp, 15).Text = "" Then .Cell(ARowtemp, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(ARowtemp, 16).Text = "" Then .Cell(ARowtemp, 16).Text = AGrid.Cell(ARow, 16).Text
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
                         If Not (AGrid.Cell(ARowtemp, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARowtemp, 15).Tag, 0) = True Then
                             .Cell(ARowtemp, 23).Text = AGrid.Cell(ARow, 23).Text

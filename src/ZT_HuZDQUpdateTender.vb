@@ -241,6 +241,8 @@ Public Class ZT_HuZDQUpdateTender
                 TempGrid.Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                 TempGrid.Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                 TempGrid.Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
+                If TempGrid.Cell(i, 15).Text = "" Then TempGrid.Cell(i, 15).Text = AGrid.Cell(ARow, 15).Text
+                If TempGrid.Cell(i, 16).Text = "" Then TempGrid.Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                 If AGrid.Cell(ARow, 23).Text = "引用单价" Then
 
                     If AGrid.Cell(i, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 0) Then

@@ -293,6 +293,8 @@ Public Class ZT_JXHNUpdateTender
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(i, 15).Text = "" Then .Cell(i, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(i, 16).Text = "" Then .Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                     ' A reference is carried over only if the rows it points at still exist in the
                     ' new grid. Otherwise the reloaded row keeps no reference.
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then

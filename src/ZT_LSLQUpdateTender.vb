@@ -261,6 +261,8 @@ Public Class ZT_LSLQUpdateTender
                     .Cell(k, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(k, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(k, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(k, 15).Text = "" Then .Cell(k, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(k, 16).Text = "" Then .Cell(k, 16).Text = AGrid.Cell(ARow, 16).Text
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
                         If AGrid.Cell(k, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(k, 15).Tag, 0) Then
                             .Cell(k, 23).Text = AGrid.Cell(ARow, 23).Text

@@ -253,6 +253,8 @@ Public Class ZT_LSQYUpdateTender
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(i, 15).Text = "" Then .Cell(i, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(i, 16).Text = "" Then .Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                     '如果是单价直接读取单价，如果是基数读取基数
 
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then

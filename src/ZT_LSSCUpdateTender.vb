@@ -215,6 +215,8 @@ Public Class ZT_LSSCUpdateTender
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(i, 15).Text = "" Then .Cell(i, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(i, 16).Text = "" Then .Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                     ' A pricing link is carried over only when every row it refers to exists in
                     ' the new grid. Otherwise the row keeps the imported values in columns 23 and
                     ' 15.

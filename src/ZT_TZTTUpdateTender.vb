@@ -296,6 +296,8 @@ Public Class ZT_TZTTUpdateTender
                     .Cell(I, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(I, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(I, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(I, 15).Text = "" Then .Cell(I, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(I, 16).Text = "" Then .Cell(I, 16).Text = AGrid.Cell(ARow, 16).Text
 
                     ' A price reference is restored only if every row ID it names still exists.
                     ' Otherwise the imported values in columns 15 and 23 are left unchanged.

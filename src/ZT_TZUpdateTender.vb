@@ -263,6 +263,8 @@ Public Class ZT_TZUpdateTender
                     '查找到相应的行
                     .Cell(mRow, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(mRow, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(mRow, 15).Text = "" Then .Cell(mRow, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(mRow, 16).Text = "" Then .Cell(mRow, 16).Text = AGrid.Cell(ARow, 16).Text
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
                         If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) Then
                             .Cell(mRow, 23).Text = AGrid.Cell(ARow, 23).Text

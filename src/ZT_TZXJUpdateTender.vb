@@ -254,6 +254,8 @@ Public Class ZT_TZXJUpdateTender
 
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(i, 15).Text = "" Then .Cell(i, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(i, 16).Text = "" Then .Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
                         If AGrid.Cell(i, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 0) Then
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text

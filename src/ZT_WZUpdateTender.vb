@@ -241,6 +241,8 @@ Public Class ZT_WZUpdateTender
                     .Cell(I, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(I, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(I, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(I, 15).Text = "" Then .Cell(I, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(I, 16).Text = "" Then .Cell(I, 16).Text = AGrid.Cell(ARow, 16).Text
                     ' A referenced unit price or base is copied back only when the row IDs it
                     ' refers to all exist in the new grid.
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then

@@ -276,6 +276,8 @@ Public Class ZT_WZWCUpdateTender
                     .Cell(INO, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(INO, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(INO, 40).Text = AGrid.Cell(ARow, 40).Text
+                    If .Cell(INO, 15).Text = "" Then .Cell(INO, 15).Text = AGrid.Cell(ARow, 15).Text
+                    If .Cell(INO, 16).Text = "" Then .Cell(INO, 16).Text = AGrid.Cell(ARow, 16).Text
                     ' A referenced unit price or base is carried over only if every row it refers
                     ' to exists in the new grid. Otherwise the row keeps the imported values.
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then

@@ -284,6 +284,8 @@ Public Class ZT_ZjUpdateTender
                 GridM.Cell(rowindex, 3).Tag = AGrid.Cell(ARow, 1).Tag
                 GridM.Cell(rowindex, 38).Text = AGrid.Cell(ARow, 38).Text
                 GridM.Cell(rowindex, 40).Text = AGrid.Cell(ARow, 40).Text
+                If GridM.Cell(rowindex, 15).Text = "" Then GridM.Cell(rowindex, 15).Text = AGrid.Cell(ARow, 15).Text
+                If GridM.Cell(rowindex, 16).Text = "" Then GridM.Cell(rowindex, 16).Text = AGrid.Cell(ARow, 16).Text
                 If AGrid.Cell(ARow, 23).Text = "引用单价" Then
                     If AGrid.Cell(rowindex, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(rowindex, 15).Tag, 0) = True Then
                         GridM.Cell(rowindex, 23).Text = AGrid.Cell(ARow, 23).Text

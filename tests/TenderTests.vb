@@ -305,6 +305,7 @@ Public Class TenderTests
                   TenderBill()
                   ExportTender(zb)
                   garvidor.FXMQD.GridM.Cell(3, 12).Text = "6000"
+                  garvidor.FXMQD.GridM.Cell(10, 17).Text = "60000"
                   ExportTender(zb2)
               End Sub)
         Dim bid = OpenAs(3, "33")
@@ -318,6 +319,7 @@ Public Class TenderTests
                                .Cell(4, 6).Text = "人工场地平整"
                                .Cell(4, 12).Text = "5000"
                                garvidor.XMQDJLS()
+                               .Cell(5, 15).Text = "12"
                            End With
                            UI.Messages.Clear()
                            Reply(Sub(f)
@@ -330,6 +332,8 @@ Public Class TenderTests
         Assert.Equal({"更新成功！"}, ms)
         UI.Run(Sub()
                    Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:6000", ":人工场地平整:5000", "2:一般土方开挖:1000"}, Shown().Take(5))
+                   ' The price the bidder typed on an item stays; the 暂列金额 the tender gives is the new one.
+                   Assert.Equal({"12", "60000"}, {garvidor.FXMQD.GridM.Cell(5, 15).Text, garvidor.FXMQD.GridM.Cell(11, 15).Text})
                    Assert.Equal(xin, garvidor.Stpath)
                End Sub)
         Assert.True(IO.File.Exists(xin))
