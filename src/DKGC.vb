@@ -568,6 +568,8 @@ Public Class DKGC
             Next
         End With
 
+        ' F_TQDE lays out its fee rows (Grid2) for the 工作模式 it is made in: made again for this project's.
+        F_TQDE.Dispose()
         With F_TQDE.ComboBox1
             .Items.Clear()
             For i = 0 To xta.Length - 1

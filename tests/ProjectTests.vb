@@ -28,6 +28,65 @@ Public Class ProjectTests
         Assert.Equal("", Node(IO.Path.Combine(Module01, "新建工程", "新建工程.qzp"), "文件保存说明/项目ID").InnerText)
     End Sub
 
+    ''' <summary>
+    ''' J2 in the 部颁水利 工作模式 (XTGZMS 2): its template opens with the mode's 费率表 and fee rows, a quota under a new
+    ''' item is priced by 重新计算 (its quota dialog laid out for this mode, not the 浙江水利 project's opened before), and
+    ''' 载入-措施费高值 loads the mode's set into the columns the calculation reads.
+    ''' </summary>
+    <Fact>
+    Public Sub NewProject_Mode2TemplateRecalculatesWithItsFeeRates()
+        Dim m = UI.Main()
+        Dim path = NewPath()
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim k = DirectCast(f, F_KSCK)
+                                                    k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "[03]部颁水利")
+                                                    k.Grid1.Cell(1, 1).SetFocus()
+                                                    UI.Answers.Enqueue(FileAnswer(path))
+                                                    k.Button2.PerformClick()
+                                                End Sub))
+        UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
+        UI.Run(Sub()
+                   Assert.Equal(path & "|2", garvidor.Stpath & "|" & garvidor.XTGZMS)
+                   ' 其他直接费 2-5 (合计 6), 现场经费 7, 间接费 8, 利润 9.
+                   With garvidor.FFLK.BG_FL
+                       Assert.Equal("现场经费|土方工程|2|5.5|7", .Cell(1, 7).Text & "|" & .Cell(3, 1).Text & "|" & .Cell(3, 6).Text & "|" & .Cell(3, 8).Text & "|" & .Cell(3, 9).Text)
+                   End With
+                   For r = 1 To m.Grid8.Rows - 1
+                       If m.Grid8.Cell(r, 3).Text = "GCSJ" Then m.Grid8.Cell(r, 2).Text = "9"
+                       If m.Grid8.Cell(r, 3).Text = "YLFYXS" Then m.Grid8.Cell(r, 2).Text = "1"
+                   Next
+                   m.TabControl3.SelectTab(3)
+                   With garvidor.FXMQD
+                       .GridM.Cell(2, 6).SetFocus() : m.ToolStripButton9.PerformClick()   ' 添加行 under 建筑工程
+                       .GridM.Cell(3, 3).Text = "1" : .GridM.Cell(3, 6).Text = "一般土方开挖" : .GridM.Cell(3, 10).Text = "m3" : .GridM.Cell(3, 12).Text = "1000"
+                       .GridM.Cell(3, 6).SetFocus()
+                       .TextBox6.Text = "土方"
+                       .Button1.PerformClick()
+                       .CheckBox1.Checked = True                    ' 静默模式
+                       m.CheckBox1.Checked = True                   ' 套定额后自动计算: the quota's own 取费类别
+                       Raise(.TreeView2, "OnNodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0), MouseButtons.Left, 2, 0, 0))
+                       .CheckBox1.Checked = False
+                       m.CheckBox1.Checked = False
+                       Assert.Equal("10001|土方工程", .GridM.Cell(4, 5).Text & "|" & .GridM.Cell(4, 24).Text)
+                   End With
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   ' 人工 1428 per 100m3: 其他直接费 2%, 间接费 5.5%, 利润 7% of the growing base, 税金 9% (GCSJ).
+                   m.ToolStripButton12.PerformClick()
+                   Assert.Equal("17.92", garvidor.FXMQD.GridM.Cell(3, 15).Text)
+                   Dim tv = garvidor.FFLK.TreeView1
+                   Dim gz = tv.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = "载入-措施费高值")
+                   Raise(tv, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(gz, MouseButtons.Left, 1, 0, 0))
+                   m.ToolStripButton12.PerformClick()
+                   ' 2.5%, 6%, 7%, 9%.
+                   Assert.Equal("2.5|6|18.10", garvidor.FFLK.BG_FL.Cell(3, 6).Text & "|" & garvidor.FFLK.BG_FL.Cell(3, 8).Text & "|" & garvidor.FXMQD.GridM.Cell(3, 15).Text)
+               End Sub)
+        UI.OpenSample()
+    End Sub
+
     <Fact>
     Public Sub Sample_OpensFromTheSampleTab()
         Dim m = UI.Main()
