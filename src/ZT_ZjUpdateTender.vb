@@ -287,12 +287,12 @@ Public Class ZT_ZjUpdateTender
                 If GridM.Cell(rowindex, 15).Text = "" Then GridM.Cell(rowindex, 15).Text = AGrid.Cell(ARow, 15).Text
                 If GridM.Cell(rowindex, 16).Text = "" Then GridM.Cell(rowindex, 16).Text = AGrid.Cell(ARow, 16).Text
                 If AGrid.Cell(ARow, 23).Text = "引用单价" Then
-                    If AGrid.Cell(rowindex, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(rowindex, 15).Tag, 0) = True Then
+                    If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) = True Then
                         GridM.Cell(rowindex, 23).Text = AGrid.Cell(ARow, 23).Text
                         GridM.Cell(rowindex, 15).Tag = AGrid.Cell(ARow, 15).Tag
                     End If
                 ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then
-                    If AGrid.Cell(rowindex, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(rowindex, 15).Tag, 1) = True Then
+                    If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) = True Then
                         GridM.Cell(rowindex, 23).Text = AGrid.Cell(ARow, 23).Text
                         GridM.Cell(rowindex, 15).Tag = AGrid.Cell(ARow, 15).Tag
                     End If

@@ -306,6 +306,17 @@ Public Class TenderTests
                   ExportTender(zb)
                   garvidor.FXMQD.GridM.Cell(3, 12).Text = "6000"
                   garvidor.FXMQD.GridM.Cell(10, 17).Text = "60000"
+                  With garvidor.FXMQD.GridM                         ' and a new item, 土方回填
+                      .InsertRow(5, 1)
+                      .Cell(5, 2).Tag = "11"
+                      .Cell(5, 5).Tag = 3
+                      .Cell(5, 3).Text = "3"
+                      .Cell(5, 5).Text = "500101003001"
+                      .Cell(5, 6).Text = "土方回填"
+                      .Cell(5, 10).Text = "m3"
+                      .Cell(5, 12).Text = "800"
+                      garvidor.XMQDJLS()
+                  End With
                   ExportTender(zb2)
               End Sub)
         Dim bid = OpenAs(3, "33")
@@ -320,6 +331,12 @@ Public Class TenderTests
                                .Cell(4, 12).Text = "5000"
                                garvidor.XMQDJLS()
                                .Cell(5, 15).Text = "12"
+                               garvidor.My.MyProject.Forms.FrmMAIN.TabControl3.SelectTab(3)           ' 工程量清单
+                               .Cell(9, 6).SetFocus()
+                               garvidor.FXMQD.ToolStripMenuItemyy.PerformClick()      ' 施工导流 引用 一般土方开挖's 单价
+                               Dim yy = garvidor.My.MyProject.Forms.YYDJCT
+                               yy.Grid1.Cell(Enumerable.Range(1, yy.Grid1.Rows - 1).First(Function(r) yy.Grid1.Cell(r, 0).Text = "5"), 2).SetFocus()
+                               yy.Button1.PerformClick()
                            End With
                            UI.Messages.Clear()
                            Reply(Sub(f)
@@ -331,9 +348,11 @@ Public Class TenderTests
                        End Sub)
         Assert.Equal({"更新成功！"}, ms)
         UI.Run(Sub()
-                   Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:6000", ":人工场地平整:5000", "2:一般土方开挖:1000"}, Shown().Take(5))
-                   ' The price the bidder typed on an item stays; the 暂列金额 the tender gives is the new one.
-                   Assert.Equal({"12", "60000"}, {garvidor.FXMQD.GridM.Cell(5, 15).Text, garvidor.FXMQD.GridM.Cell(11, 15).Text})
+                   Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:6000", ":人工场地平整:5000", "2:一般土方开挖:1000", "3:土方回填:800"}, Shown().Take(6))
+                   ' The price the bidder typed on an item stays, so does the 单价 an item references; the 暂列金额 the
+                   ' tender gives is the new one.
+                   Assert.Equal({"12", "60000"}, {garvidor.FXMQD.GridM.Cell(5, 15).Text, garvidor.FXMQD.GridM.Cell(12, 15).Text})
+                   Assert.Equal({"施工导流", "引用单价", garvidor.FXMQD.GridM.Cell(5, 2).Tag}, {garvidor.FXMQD.GridM.Cell(10, 6).Text, garvidor.FXMQD.GridM.Cell(10, 23).Text, garvidor.FXMQD.GridM.Cell(10, 15).Tag})
                    Assert.Equal(xin, garvidor.Stpath)
                End Sub)
         Assert.True(IO.File.Exists(xin))
