@@ -131,10 +131,11 @@ Partial Public Class CGXT
                                 ' 7, and {ZDY1} to {ZDY3} use slots 8 to 10. Adding or reordering
                                 ' a slot here means renumbering every Case below.
                                 .Cell(i, 25).Text = XN(0) & "," & XN(1) & "," & XN(2) & "," & XN(5) & "," & XN(7) & "," & XN(9) & "," & XN(10) & "," & XN(12) & "," & XN(14) & "," & XN(16) & "," & XN(18)
-                            Else
-                                ' Every other row gets a string of empty slots. This overwrites
+                            ElseIf DEMC(.Cell(i, 23).Text) = False Then
+                                ' Every other item row gets a string of empty slots. This overwrites
                                 ' whatever column 25 held before, so pass two never reads a
-                                ' composite left over from an earlier call.
+                                ' composite left over from an earlier call. Quota rows keep their
+                                ' fee rates there.
                                 .Cell(i, 25).Text = ",,,,,,,,,,,"
                             End If
                         Next
@@ -425,7 +426,7 @@ Partial Public Class CGXT
                                 ' and 4, which pushes {JJF} to 5, {LR} to 6, {BC} to 7, {SJ} to 8
                                 ' and {ZDY1} to {ZDY3} to 9 to 11.
                                 .Cell(i, 25).Text = XN(0) & "," & XN(1) & "," & XN(2) & "," & XN(5) & "," & XN(7) & "," & XN(9) & "," & XN(11) & "," & XN(12) & "," & XN(14) & "," & XN(16) & "," & XN(18) & "," & XN(20)
-                            Else
+                            ElseIf DEMC(.Cell(i, 23).Text) = False Then
                                 .Cell(i, 25).Text = ",,,,,,,,,,,"
                             End If
                         Next

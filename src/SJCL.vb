@@ -1827,7 +1827,7 @@ Public Class sjcl
                                     fl = .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
                                     strtemp1 = Split(.Cell(i + j, 27).Text, ",")
 
-                                    ' Child fees 0, 1, 2, 5, 7, 9, 11, 12, 14, 16, 18 and 20 are
+                                    ' Child fees 0, 1, 2, 5, 7, 9, 10, 12, 14, 16, 18 and 29 are
                                     ' each taken per col 28 unit times the child quantity. For
                                     ' example, fee 800 with quantity 50 and col 28 = 100 gives
                                     ' 400.
@@ -1837,12 +1837,12 @@ Public Class sjcl
                                     sgtj(21) = sgtj(21) + Val(strtemp1(5)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
                                     sgtj(22) = sgtj(22) + Val(strtemp1(7)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
                                     sgtj(23) = sgtj(23) + Val(strtemp1(9)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
-                                    sgtj(25) = sgtj(25) + Val(strtemp1(11)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
+                                    sgtj(25) = sgtj(25) + Val(strtemp1(10)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
                                     sgtj(27) = sgtj(27) + Val(strtemp1(12)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
                                     sgtj(48) = sgtj(48) + Val(strtemp1(14)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
                                     sgtj(58) = sgtj(58) + Val(strtemp1(16)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
                                     sgtj(73) = sgtj(73) + Val(strtemp1(18)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
-                                    sgtj(91) = sgtj(91) + Val(strtemp1(20)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
+                                    sgtj(91) = sgtj(91) + Val(strtemp1(29)) * .Cell(i + j, 12).DoubleValue / .Cell(i + j, 28).DoubleValue
 
 
                                 End If
@@ -1948,9 +1948,9 @@ Public Class sjcl
                             sgtj(58) = Math.Round(sgtj(58) / .Cell(i, 12).DoubleValue, 2)
                             sgtj(73) = Math.Round(sgtj(73) / .Cell(i, 12).DoubleValue, 2)
 
-                            ' Here col 25 holds seven values, an empty field, then two more. Rule
-                            ' set 2 writes no col 39.
-                            .Cell(i, 25).Text = CStr(sgtj(1)) & "," & sgtj(2) & "," & sgtj(3) & "," & sgtj(21) & "," & sgtj(22) & "," & sgtj(23) & "," & sgtj(25) & "," & "," & sgtj(58) & "," & sgtj(73)
+                            ' Col 25 holds the 12 values in the order rule set 2 reads them back
+                            ' (其他直接费 and 现场经费 after 机械费). Rule set 2 writes no col 39.
+                            .Cell(i, 25).Text = CStr(sgtj(1)) & "," & sgtj(2) & "," & sgtj(3) & "," & sgtj(21) & "," & sgtj(22) & "," & sgtj(23) & "," & sgtj(94) & "," & sgtj(95) & "," & sgtj(96) & "," & sgtj(97) & "," & sgtj(98) & "," & sgtj(99)
                         End If
                     Next
             End Select

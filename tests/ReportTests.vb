@@ -155,6 +155,69 @@ Public Class ReportTests
         Assert.Contains("工程名称：示例工程", sheets("(12)附表/12.10-造价审核表"))
     End Sub
 
+    ' J19 in the 工作模式 部颁水利 (2) and 水电 (3): a new project from the mode's template, one quota priced, and the
+    ' entries read from FLEXGRID\<专业>\ (7.3, 7.4, 10.2, (13)) load their templates and fill the mode's own fee places.
+    <Fact>
+    Public Sub ReportTrees_ModeEntriesFillTheModesFees()
+        Dim m = UI.Main()
+        Dim sheets As New Dictionary(Of String, String)
+        For Each mode In {"[03]部颁水利", "[04]水电"}
+            Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-" & Guid.NewGuid().ToString("N") & ".qzp")
+            UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                        Dim k = DirectCast(f, garvidor.F_KSCK)
+                                                        k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = mode)
+                                                        k.Grid1.Cell(1, 1).SetFocus()
+                                                        UI.Answers.Enqueue(Pick(path))
+                                                        k.Button2.PerformClick()
+                                                    End Sub))
+            UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
+            UI.Run(Sub()
+                       SetProperty(m, "GCSJ", "9")
+                       SetProperty(m, "YLFYXS", "1")
+                       m.TabControl3.SelectTab(3)
+                       With garvidor.FXMQD
+                           .GridM.Cell(2, 6).SetFocus() : m.ToolStripButton9.PerformClick()    ' 添加行 under 建筑工程
+                           .GridM.Cell(3, 3).Text = "1" : .GridM.Cell(3, 6).Text = "一般土方开挖" : .GridM.Cell(3, 10).Text = "m3" : .GridM.Cell(3, 12).Text = "1000"
+                           .GridM.Cell(3, 6).SetFocus()
+                           .TextBox6.Text = "混凝土"
+                           .Button1.PerformClick()
+                           .CheckBox1.Checked = True : m.CheckBox1.Checked = True
+                           GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0), MouseButtons.Left, 2, 0, 0)})
+                           .CheckBox1.Checked = False : m.CheckBox1.Checked = False
+                       End With
+                       With garvidor.FCLK.GRID1
+                           For r = 1 To .Rows - 1
+                               If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                           Next
+                       End With
+                       m.ToolStripButton12.PerformClick()
+                       TakeLists()
+                       m.TabControl3.SelectTab(8)
+                       Dim c = garvidor.FCGXT
+                       c.TabControl3.SelectTab(1)
+                       For Each entry In {"7.3-单价费用分析汇总表", "7.4-分部报价组成表", "10.2-机械单价分析表", "(13)单价分析表"}
+                           c.Grid1.Rows = 1
+                           PickReport(c.m_Tree, c.Grid2, entry)
+                           Assert.True(c.Grid1.Rows > 1, mode & entry & ": no template")
+                           c.ComboBox5.Text = "项目清单-按定额生成"
+                           c.Button2.PerformClick()
+                           sheets(mode & entry) = String.Join(vbLf, Sheet(c.Grid1))
+                           Assert.False(sheets(mode & entry).Contains("{") OrElse sheets(mode & entry).Contains("<"), mode & entry & vbLf & sheets(mode & entry))
+                       Next
+                   End Sub)
+        Next
+        UI.OpenSample()
+        ' C20 墙 (quota 40001): 人工 128.5 工日 × 85, 搅拌机 and C20 in 机械费; 其他直接费 2.5 %, 间接费 6.5 %, 利润 7 %, 税金 9 %.
+        Assert.Contains("1|一般土方开挖|m3|109.22|0.01|273.55|9.57|0|25.5|29.25|0|40.24|487.34", sheets("[03]部颁水利7.3-单价费用分析汇总表"))
+        Assert.Contains("1|一般土方开挖|m3|487340.00|109220|10|273550|9570||25500|29250||40240", sheets("[03]部颁水利7.4-分部报价组成表"))
+        Assert.Contains("1|J0101|混凝土搅拌机0.4m3|台班|32.5|40.2|18.6|", sheets("[03]部颁水利10.2-机械单价分析表"))
+        Assert.Contains("三|现场经费||38278.00|%|0.00" & vbLf & "四|间接费||39234.95|6.5%|2550.27", sheets("[03]部颁水利(13)单价分析表"))
+        Assert.Contains("|单价合计||||48734.11", sheets("[03]部颁水利(13)单价分析表"))
+        Assert.Contains("1||一般土方开挖|m3|109.23|0.01|273.55|9.57|25.5|29.25||40.24|487.34", sheets("[04]水电7.3-单价费用分析汇总表"))
+        Assert.Contains("1|一般土方开挖|m3|487340.00|109220|10|273550|9570|25500|29250||40240", sheets("[04]水电7.4-分部报价组成表"))
+        Assert.Contains("二|其他直接费||38278.00|2.5%|956.95", sheets("[04]水电(13)单价分析表"))
+    End Sub
+
     ' 模板编辑 lists the system variables (FLEXGRID\系统变量.flxt) and the report's own (its folder's help.flxt).
     <Fact>
     Public Sub TemplateEditor_ListsTheSystemAndReportVariables()
