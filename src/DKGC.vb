@@ -859,8 +859,8 @@ Public Class DKGC
 
     ''' <summary>
     ''' Rebuilds the fee summary in FXMQD.Grid3 and FJCDJ.Grid3 with the same layout, so the two
-    ''' blocks must be kept in step. Modes 1, 3 and 4 use rows 1 to 11, and modes 2 and 5 use rows 1
-    ''' to 12. Any other mode leaves both grids as they are.
+    ''' blocks must be kept in step. Modes 1 to 5 use rows 1 to 12, as KZJ.dibugrid1 lays them out
+    ''' and the analysis writes them. Any other mode leaves both grids as they are.
     ''' </summary>
     Sub Setdbfl()
         '设置表格信息 
@@ -869,7 +869,7 @@ Public Class DKGC
                 With FXMQD.Grid3
                     .AutoRedraw = False
                     ' Shrinking to one row first clears the old contents before resizing.
-                    .Rows = 1 : .Cols = 7 : .Rows = 12
+                    .Rows = 1 : .Cols = 7 : .Rows = 13
                     .Cell(0, 1).Text = "序号"
                     .Cell(0, 2).Text = "项目名称" : .Cell(0, 3).Text = "单位"
                     .Cell(0, 4).Text = "费率" : .Cell(0, 5).Text = "取费基数"
@@ -882,51 +882,51 @@ Public Class DKGC
                         .Cell(2, 2).Text = "其他直接费"
                     End If
                     .Cell(3, 2).Text = "间接费" : .Cell(4, 2).Text = "利润"
-                    .Cell(5, 2).Text = "材料补差" : .Cell(6, 2).Text = "税金"
-                    .Cell(11, 5).Locked = True
-                    .Cell(11, 5).Alignment = 10
+                    .Cell(5, 2).Text = "人工补差" : .Cell(6, 2).Text = "材料补差" : .Cell(7, 2).Text = "税金"
+                    .Cell(12, 5).Locked = True
+                    .Cell(12, 5).Alignment = 10
                     ' Each custom rate row takes its name from FFLK when its box is checked, and a
                     ' placeholder name otherwise.
                     If FFLK.CheckBox1.Checked = True Then
-                        .Cell(7, 2).Text = FFLK.TextBox4.Text
+                        .Cell(8, 2).Text = FFLK.TextBox4.Text
                     Else
-                        .Cell(7, 2).Text = "自定义费率1"
+                        .Cell(8, 2).Text = "自定义费率1"
                     End If
                     If FFLK.CheckBox5.Checked = True Then
-                        .Cell(8, 2).Text = FFLK.TextBox3.Text
+                        .Cell(9, 2).Text = FFLK.TextBox3.Text
 
                     Else
-                        .Cell(8, 2).Text = "自定义费率2"
+                        .Cell(9, 2).Text = "自定义费率2"
                     End If
                     If FFLK.CheckBox6.Checked = True Then
-                        .Cell(9, 2).Text = FFLK.TextBox11.Text
+                        .Cell(10, 2).Text = FFLK.TextBox11.Text
                     Else
-                        .Cell(9, 2).Text = "自定义费率3"
+                        .Cell(10, 2).Text = "自定义费率3"
                     End If
-                    .Cell(10, 2).Text = "合计" : .Cell(11, 2).Text = "单价"
+                    .Cell(11, 2).Text = "合计" : .Cell(12, 2).Text = "单价"
 
 
-                    ' Row 5 gets no cell type, value or lock here.
+                    ' Rows 5 and 6 get no cell type, value or lock here.
                     .Cell(2, 3).CellType = 2 : .Cell(3, 3).CellType = 2
-                    .Cell(4, 3).CellType = 2 : .Cell(6, 3).CellType = 2
-                    .Cell(7, 3).CellType = 2 : .Cell(8, 3).CellType = 2
-                    .Cell(9, 3).CellType = 2
+                    .Cell(4, 3).CellType = 2 : .Cell(7, 3).CellType = 2
+                    .Cell(8, 3).CellType = 2 : .Cell(9, 3).CellType = 2
+                    .Cell(10, 3).CellType = 2
                     .Cell(2, 3).Text = 1 : .Cell(3, 3).Text = 1
-                    .Cell(4, 3).Text = 1 : .Cell(6, 3).Text = 1
-                    .Cell(7, 3).Text = 1 : .Cell(8, 3).Text = 1
-                    .Cell(9, 3).Text = 1
+                    .Cell(4, 3).Text = 1 : .Cell(7, 3).Text = 1
+                    .Cell(8, 3).Text = 1 : .Cell(9, 3).Text = 1
+                    .Cell(10, 3).Text = 1
                     .Cell(2, 4).Locked = True
                     .Cell(3, 4).Locked = True
-                    .Cell(4, 4).Locked = True : .Cell(6, 4).Locked = True
-                    .Cell(7, 4).Locked = True : .Cell(8, 4).Locked = True
-                    .Cell(9, 4).Locked = True
+                    .Cell(4, 4).Locked = True : .Cell(7, 4).Locked = True
+                    .Cell(8, 4).Locked = True : .Cell(9, 4).Locked = True
+                    .Cell(10, 4).Locked = True
                     .Column(1).Alignment = 10
                     .AutoRedraw = True
                     .Refresh()
                 End With
                 With FJCDJ.Grid3
                     .AutoRedraw = False
-                    .Rows = 1 : .Cols = 7 : .Rows = 12
+                    .Rows = 1 : .Cols = 7 : .Rows = 13
                     .Cell(0, 1).Text = "序号"
                     .Cell(0, 2).Text = "项目名称" : .Cell(0, 3).Text = "单位"
                     .Cell(0, 4).Text = "费率" : .Cell(0, 5).Text = "取费基数"
@@ -939,39 +939,39 @@ Public Class DKGC
                         .Cell(2, 2).Text = "其他直接费"
                     End If
                     .Cell(3, 2).Text = "间接费" : .Cell(4, 2).Text = "利润"
-                    .Cell(5, 2).Text = "材料补差" : .Cell(6, 2).Text = "税金"
-                    .Cell(11, 5).Locked = True : .Cell(11, 5).Alignment = 10
+                    .Cell(5, 2).Text = "人工补差" : .Cell(6, 2).Text = "材料补差" : .Cell(7, 2).Text = "税金"
+                    .Cell(12, 5).Locked = True : .Cell(12, 5).Alignment = 10
                     If FFLK.CheckBox1.Checked = True Then
-                        .Cell(7, 2).Text = FFLK.TextBox4.Text
+                        .Cell(8, 2).Text = FFLK.TextBox4.Text
                     Else
-                        .Cell(7, 2).Text = "自定义费率1"
+                        .Cell(8, 2).Text = "自定义费率1"
                     End If
                     If FFLK.CheckBox5.Checked = True Then
-                        .Cell(8, 2).Text = FFLK.TextBox3.Text
+                        .Cell(9, 2).Text = FFLK.TextBox3.Text
 
                     Else
-                        .Cell(8, 2).Text = "自定义费率2"
+                        .Cell(9, 2).Text = "自定义费率2"
                     End If
                     If FFLK.CheckBox6.Checked = True Then
-                        .Cell(9, 2).Text = FFLK.TextBox11.Text
+                        .Cell(10, 2).Text = FFLK.TextBox11.Text
                     Else
-                        .Cell(9, 2).Text = "自定义费率3"
+                        .Cell(10, 2).Text = "自定义费率3"
                     End If
-                    .Cell(10, 2).Text = "合计"
-                    .Cell(11, 2).Text = "单价"
+                    .Cell(11, 2).Text = "合计"
+                    .Cell(12, 2).Text = "单价"
 
 
                     .Cell(2, 3).CellType = 2
                     .Cell(3, 3).CellType = 2 : .Cell(4, 3).CellType = 2
-                    .Cell(6, 3).CellType = 2 : .Cell(7, 3).CellType = 2
-                    .Cell(8, 3).CellType = 2 : .Cell(9, 3).CellType = 2
+                    .Cell(7, 3).CellType = 2 : .Cell(8, 3).CellType = 2
+                    .Cell(9, 3).CellType = 2 : .Cell(10, 3).CellType = 2
                     .Cell(2, 3).Text = 1 : .Cell(3, 3).Text = 1
-                    .Cell(4, 3).Text = 1 : .Cell(6, 3).Text = 1
-                    .Cell(7, 3).Text = 1 : .Cell(8, 3).Text = 1
-                    .Cell(9, 3).Text = 1 : .Cell(2, 4).Locked = True
+                    .Cell(4, 3).Text = 1 : .Cell(7, 3).Text = 1
+                    .Cell(8, 3).Text = 1 : .Cell(9, 3).Text = 1
+                    .Cell(10, 3).Text = 1 : .Cell(2, 4).Locked = True
                     .Cell(3, 4).Locked = True : .Cell(4, 4).Locked = True
-                    .Cell(6, 4).Locked = True : .Cell(7, 4).Locked = True
-                    .Cell(8, 4).Locked = True : .Cell(9, 4).Locked = True
+                    .Cell(7, 4).Locked = True : .Cell(8, 4).Locked = True
+                    .Cell(9, 4).Locked = True : .Cell(10, 4).Locked = True
                     .Column(1).Alignment = 10
                     .AutoRedraw = True : .Refresh()
 

@@ -629,6 +629,7 @@ Module Module1
             FCLK.GRID1.Cell(FCLK.GRID1.Rows - 1, GRID_COL("含税价")).Text = IIf(IsDBNull(rs.Fields("信息价").Value), "", rs.Fields("信息价").Value)
             ' A null tax rate is filled with "17".
             FCLK.GRID1.Cell(FCLK.GRID1.Rows - 1, GRID_COL("税率")).Text = IIf(IsDBNull(rs.Fields("税率").Value), "17", rs.Fields("税率").Value)
+            FCLK.GRID1.Cell(FCLK.GRID1.Rows - 1, GRID_COL("其他")).Text = IIf(IsDBNull(rs.Fields("其他").Value), "", rs.Fields("其他").Value)
 
         Else
             MsgBox("对不起，第" & row & "行没有该材料，请新增" & dsh, MsgBoxStyle.Information, "提示")

@@ -345,6 +345,7 @@ Public Class PriceTests
 
     <Fact>
     Public Sub FeeRates_LoadAStandardSetAndImportARateFile()
+        UI.OpenSample()
         Dim m = UI.Main()
         Dim flk = Temp(".flk")
         IO.File.WriteAllText(flk, "<?xml version=""1.0"" encoding=""utf-8""?><DRABENIX><费率库><费率数据><R1>土方工程|1|2|3|4|5|6|7</R1><R2>模板工程|1.5|0|0|0|0|0|0</R2></费率数据></费率库></DRABENIX>")
@@ -353,8 +354,8 @@ Public Class PriceTests
                    m.TabControl3.SelectTab(1)
                    NodeClick(garvidor.FFLK.TreeView1, "载入-措施费中值")
                    With garvidor.FFLK.BG_FL
-                       ' Row 2 is the sub-header, the rates follow from row 3: 措施费 column 9, 间接费 12, 利润 13.
-                       Assert.Equal("|费率(%)|基数", String.Join("|", {1, 2, 3}.Select(Function(c) .Cell(2, c).Text)))
+                       ' Row 2 is the sub-header, the rates follow from row 3: 措施费 column 9, 间接费 12, 利润 13, labelled so.
+                       Assert.Equal("措施费|小计|间接费|小计|利润", String.Join("|", {.Cell(1, 2), .Cell(2, 9), .Cell(1, 10), .Cell(2, 12), .Cell(1, 13)}.Select(Function(c) c.Text)))
                        Assert.Equal("土方工程|2|5.5|7", String.Join("|", {1, 9, 12, 13}.Select(Function(c) .Cell(3, c).Text)))
                        Assert.Equal("混凝土工程", .Cell(4, 1).Text)
                        Reply(Pick(flk))
@@ -380,7 +381,7 @@ Public Class PriceTests
         UI.Run(Sub()
                    Assert.Equal("土方工程|混凝土工程", garvidor.FFLK.BG_FL.Cell(3, 1).Text & "|" & garvidor.FFLK.BG_FL.Cell(4, 1).Text)
                    For r = 1 To m.Grid8.Rows - 1
-                       If m.Grid8.Cell(r, 3).Text = "GCSJ" Then m.Grid8.Cell(r, 2).Text = "9"
+                       If m.Grid8.Cell(r, 1).Text = "税金" Then m.Grid8.Cell(r, 2).Text = "9"   ' GCSJ, by its label
                        If m.Grid8.Cell(r, 3).Text = "YLFYXS" Then m.Grid8.Cell(r, 2).Text = "1"
                    Next
                    m.TabControl3.SelectTab(3)

@@ -18,6 +18,17 @@ Public Class QuotaTests
         End With
     End Sub
 
+    ''' <summary>Answers 费率选择 (F_FLXZ, asked on applying a quota without 套定额后自动计算) as the user does: ticks the category, 确定.</summary>
+    Private Shared Sub PickFee(ByVal name As String)
+        UI.Answers.Enqueue(Sub(f)
+                               Dim d = CType(f, F_FLXZ)
+                               For r = 1 To d.Grid1.Rows - 1
+                                   If d.Grid1.Cell(r, 1).Text = name Then d.Grid1.Cell(r, 2).Text = "1"
+                               Next
+                               d.Button1.PerformClick()
+                           End Sub)
+    End Sub
+
     ''' <summary>
     ''' Answers a dialog that opens while an answer is still running (the harness timer does not tick again until its
     ''' answer returns): a timer of its own waits for the first visible modal form that matches, then acts on it.
@@ -60,7 +71,7 @@ Public Class QuotaTests
                        Assert.Equal("1700.00", .Grid3.Cell(1, 6).Text)
                        Assert.StartsWith("1700,", .GridM.Cell(5, 27).Text)
                        Assert.StartsWith("C0001,16.8,20,", .GridM.Cell(5, 31).Text)
-                       Assert.Equal("1700.00", .GridM.Cell(5, 27).Text.Split(","c)(19))   ' 合计 × 单价优化系数 1, before any 重新计算
+                       Assert.Equal("17.00", .GridM.Cell(5, 15).Text)   ' 1700 / 100m3 × 单价优化系数 1, before any 重新计算
                        .Grid1.Cell(1, 6).Text = "16.8"
                        Assert.StartsWith("1428,", .GridM.Cell(5, 27).Text)
                    End With
@@ -76,6 +87,7 @@ Public Class QuotaTests
         UI.Messages.Clear()
         UI.OpenSample()
         Dim m = UI.Main()
+        Dim shown As New List(Of String)
         UI.Run(Sub()
                    Assert.Equal("材料下浮|1", m.Label33.Text & "|" & m.TextBox20.Text)
                    For r = 1 To m.Grid8.Rows - 1
@@ -87,7 +99,17 @@ Public Class QuotaTests
                        .TextBox6.Text = "混凝土"
                        .Button1.PerformClick()
                        .CheckBox1.Checked = True
+                       m.CheckBox2.Checked = True                   ' 套定额时带出工作内容: the resource pickers
+                       ZJCL("C0201", "浙江水利建筑")                   ' C0201 among the project's materials, as an earlier 40001 leaves it
+                       For i = 1 To 3
+                           UI.Answers.Enqueue(Sub(f)
+                                                  shown.Add(f.GetType().Name)
+                                                  f.Close()
+                                              End Sub)
+                       Next
                        DoubleClick(.TreeView2, .TreeView2.Nodes(0))   ' 40001
+                       m.CheckBox2.Checked = False
+                       Assert.Equal({"F_FLXZ", "F_HNTSJXZ", "F_CLXZXT"}, shown)   ' 费率选择, then C0201's 混凝土 pickers
                        .GridM.Cell(6, 24).Text = "不计费"
                        Assert.Equal("C0201|混凝土C20|m3", .Grid1.Cell(2, 1).Text & "|" & .Grid1.Cell(2, 2).Text & "|" & .Grid1.Cell(2, 3).Text)
                        PriceMaterial("C0001", "85")
@@ -355,6 +377,7 @@ Public Class QuotaTests
                        .TextBox6.Text = "土方"
                        .Button1.PerformClick()
                        .CheckBox1.Checked = True
+                       PickFee("土方工程")
                        UI.Answers.Enqueue(Sub(f)
                                               Dim xs = CType(f, DEXSSZ)                   ' 定额系数, from the library's DEH10002/A
                                               Assert.Equal({"含水率大于25%", "RG,*,1.1"}, {xs.Grid1.Cell(1, 4).Text, xs.Grid1.Cell(1, 3).Text})
@@ -362,7 +385,7 @@ Public Class QuotaTests
                                               xs.Button1.PerformClick()
                                           End Sub)
                        DoubleClick(.TreeView2, .TreeView2.Nodes(1))   ' 10002
-                       Assert.Equal("10002", .GridM.Cell(5, 5).Text)
+                       Assert.Equal("10002|土方工程", .GridM.Cell(5, 5).Text & "|" & .GridM.Cell(5, 24).Text)
                        Assert.StartsWith("1,1.1,1,1,", .GridM.Cell(5, 26).Text)
                        Assert.StartsWith("1│含水率大于25%│RG,*,1.1─", .GridM.Cell(5, 34).Text)
                        Assert.Equal("1.1", .Grid4.Cell(3, 2).Text)    ' 人工系数 in the analysis
