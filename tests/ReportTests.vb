@@ -107,12 +107,7 @@ Public Class ReportTests
         Dim m = SampleWithQuota()
         Dim sheets As New Dictionary(Of String, String)
         UI.Run(Sub()
-                   With garvidor.FCLK.GRID1
-                       For r = 1 To .Rows - 1
-                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
-                       Next
-                   End With
-                   m.ToolStripButton12.PerformClick()
+                   PriceLabour(m)
                    TakeLists()
                    garvidor.FXMQD.GridM.Cell(2, 6).SetFocus()
                    garvidor.FXMQD.ToolStripMenuItem12.PerformClick()       ' 建筑工程 a 总价项目, for 7.5
@@ -185,12 +180,7 @@ Public Class ReportTests
                            GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0), MouseButtons.Left, 2, 0, 0)})
                            .CheckBox1.Checked = False : m.CheckBox1.Checked = False
                        End With
-                       With garvidor.FCLK.GRID1
-                           For r = 1 To .Rows - 1
-                               If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
-                           Next
-                       End With
-                       m.ToolStripButton12.PerformClick()
+                       PriceLabour(m)
                        TakeLists()
                        m.TabControl3.SelectTab(8)
                        Dim c = garvidor.FCGXT
@@ -321,12 +311,7 @@ Public Class ReportTests
     Public Sub FundsByYear_TypedRatiosSplitTheTotalAndReport()
         Dim m = SampleWithQuota()
         UI.Run(Sub()
-                   With garvidor.FCLK.GRID1
-                       For r = 1 To .Rows - 1
-                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
-                       Next
-                   End With
-                   m.ToolStripButton12.PerformClick()
+                   PriceLabour(m)
                    m.TabControl3.SelectTab(5)
                    m.TabStripButton14.PerformClick()
                    With garvidor.FFNTZ
@@ -427,6 +412,16 @@ Public Class ReportTests
     End Sub
 
     ''' <summary>The sample with quota 10001 (人工 C0001 16.8 工日/100m3, 不计费) applied under 一般土方开挖 (row 4 → quota row 5).</summary>
+    ''' <summary>Prices 人工 (C0001) at 85 in the 材料 pane and presses 重新计算; call on the UI thread.</summary>
+    Private Shared Sub PriceLabour(ByVal m As garvidor.FrmMAIN)
+        With garvidor.FCLK.GRID1
+            For r = 1 To .Rows - 1
+                If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+            Next
+        End With
+        m.ToolStripButton12.PerformClick()
+    End Sub
+
     Private Shared Function SampleWithQuota() As garvidor.FrmMAIN
         UI.OpenSample()
         Dim m = UI.Main()
@@ -497,12 +492,7 @@ Public Class ReportTests
                        GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(1), MouseButtons.Left, 2, 0, 0)})
                        .GridM.Cell(6, 24).Text = "不计费"
                    End With
-                   With garvidor.FCLK.GRID1
-                       For r = 1 To .Rows - 1
-                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
-                       Next
-                   End With
-                   m.ToolStripButton12.PerformClick()
+                   PriceLabour(m)
                    TakeLists()
                    m.TabControl3.SelectTab(8)
                    Dim c = garvidor.FCGXT
@@ -535,12 +525,7 @@ Public Class ReportTests
     Public Sub UnitPriceAnalysis_ByBillItem_PerUnitOfTheItem()
         Dim m = SampleWithQuota()
         UI.Run(Sub()
-                   With garvidor.FCLK.GRID1
-                       For r = 1 To .Rows - 1
-                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
-                       Next
-                   End With
-                   m.ToolStripButton12.PerformClick()
+                   PriceLabour(m)
                    TakeLists()
                    m.TabControl3.SelectTab(8)
                    Dim c = garvidor.FCGXT
@@ -645,12 +630,7 @@ Public Class ReportTests
     Public Sub AnnualInvestment_SplitsByRatioAndRollsUp()
         Dim m = SampleWithQuota()
         UI.Run(Sub()
-                   With garvidor.FCLK.GRID1
-                       For r = 1 To .Rows - 1
-                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
-                       Next
-                   End With
-                   m.ToolStripButton12.PerformClick()
+                   PriceLabour(m)
                    TakeLists()
                    m.TabControl3.SelectTab(5)
                    m.TabStripButton14.PerformClick()
