@@ -14,7 +14,7 @@ Public Class DJFXB_BBSL
     Dim CGBGROW, HS As Short
     Dim DEG As String
     Dim yn As Boolean = False
-    Dim deg1, deg2, deg3, deg4, deg5, deg6, deg7, deg8, deg9, deg10, deg11 As String '扩展的定额编号
+    Dim deg1, deg2, deg3, deg4, deg5, deg6, deg7, deg8, deg9, deg10, deg11, deg12 As String '扩展的定额编号
     Dim xmxhbm() As String '单元工程编号
     Dim dxh As String '电算号
     Dim cybcjs As Double '采用补差的人材机数
@@ -89,6 +89,7 @@ Public Class DJFXB_BBSL
                         objNode = m_Root.FindNode(i + 1)
                         deg1 = .Cell(objNode.Parent.AbsIndex - 1, 3).Text & Replace(objNode.Key, "N", "@")
                         deg8 = .Cell(objNode.Parent.AbsIndex - 1, 5).Text & Replace(objNode.Key, "N", "@")
+                        deg12 = .Cell(objNode.Parent.AbsIndex - 1, 6).Text & .Cell(objNode.Parent.AbsIndex - 1, 7).Text
                         xmxhbm = .Cell(objNode.Parent.AbsIndex - 1, 40).Text.Split("┆"c)
                         If xmxhbm.Length - 1 > 0 Then
                             ' Column 40 is read in triples, and the middle field of each triple
@@ -144,6 +145,7 @@ Public Class DJFXB_BBSL
                         FL = Split(.Cell(i, 31).Text, ",")
                         FLffjs = Split(.Cell(i, 27).Text, ",")
                         TempArray = Split(.Cell(i, 25).Text, ",")
+                        deg12 = .Cell(i, 6).Text & .Cell(i, 7).Text
 
                         ' Column 40 holds triples separated by "┆". The three joined strings take
                         ' one field from each triple, separated by "、".
@@ -1014,6 +1016,8 @@ Public Class DJFXB_BBSL
                                 FCGXT.Grid1.Cell(m, n).Text = deg11
                             Case "{DEBH}"
                                 FCGXT.Grid1.Cell(m, n).Text = deg5
+                            Case "{QDMCTZ}"
+                                FCGXT.Grid1.Cell(m, n).Text = deg12
                             Case "{DEMC}"
 
                                 FCGXT.Grid1.Cell(m, n).Text = deg2
