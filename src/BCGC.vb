@@ -415,6 +415,8 @@ Public Class BCGC
         With FJGRID
             For i = 1 To .Rows - 1
                 strzj = .Cell(i, 1).Text & "|" & .Cell(i, 2).Text & "|" & .Cell(i, 3).Text & "|" & .Cell(i, 4).Text & "|" & .Cell(i, 5).Text & "|" & .Cell(i, 6).Text & "|" & .Cell(i, 7).Text
+                ' The blank row left for the next machine is not written.
+                If strzj = "||||||" And i = .Rows - 1 Then Exit For
 
                 xel = xmlDoc.CreateElement("R" & i)
                 xel.InnerText = Safer(strzj, mGetString_SAVE())
@@ -432,6 +434,7 @@ Public Class BCGC
         With SJGRID
             For i = 1 To .Rows - 1
                 strzj = .Cell(i, 1).Text & "|" & .Cell(i, 2).Text & "|" & .Cell(i, 3).Text & "|" & .Cell(i, 4).Text & "|" & .Cell(i, 5).Text & "|" & .Cell(i, 6).Text & "|" & .Cell(i, 7).Text
+                If strzj = "||||||" And i = .Rows - 1 Then Exit For
 
                 xel = xmlDoc.CreateElement("R" & i)
                 xel.InnerText = Safer(strzj, mGetString_SAVE())

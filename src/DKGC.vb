@@ -1388,6 +1388,8 @@ Public Class DKGC
                 ZJSJ = nd.SelectSingleNode("价格库").SelectSingleNode("风价").SelectSingleNode("风价数据").SelectSingleNode("R" & i).InnerText.ToString()
                 .AddItem(Replace(Lglp(ZJSJ, mGetString_SAVE()), "|", vbTab), False)
             Next
+            ' A blank row follows the loaded records.
+            .Rows += 1
             .AutoRedraw = True
             .Refresh()
         End With
@@ -1420,6 +1422,7 @@ Public Class DKGC
                 ZJSJ = nd.SelectSingleNode("价格库").SelectSingleNode("水价").SelectSingleNode("水价数据").SelectSingleNode("R" & i).InnerText.ToString()
                 .AddItem(Replace(Lglp(ZJSJ, mGetString_SAVE()), "|", vbTab), False)
             Next
+            .Rows += 1
             .AutoRedraw = True
             .Refresh()
         End With

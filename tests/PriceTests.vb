@@ -774,4 +774,53 @@ Public Class PriceTests
                    End With
                End Sub)
     End Sub
+
+    ''' <summary>
+    ''' J16, J4: in the sample each 风价/水价 pane opens with a blank row; a user types a 空压机 (水泵) there, adds a row
+    ''' (添加同级) for the second, the pane prices both, and saved and opened twice each pane has the two machines and
+    ''' one blank row for the next.
+    ''' </summary>
+    <Fact>
+    Public Sub AirAndWater_TwoMachinesEachKeptBySaveAndReopen()
+        Dim m = UI.Main()
+        UI.OpenSample()
+        Dim names = Function(g As FlexCell.Grid) String.Join("|", Enumerable.Range(1, g.Rows - 1).Select(Function(r) g.Cell(r, 2).Text))
+        UI.Run(Sub()
+                   Clk("C0111|风||m3||||风", "C0120|水||m3||||水")
+                   With garvidor.FJXK.GRID1
+                       .Rows = 1
+                       For Each r In {"电动空压机|9m3/min|480|20|F", "电动空压机|20m3/min|600|40|F", "离心水泵|22kW|200|40|S", "离心水泵|55kW|300|80|S"}
+                           Dim a = r.Split("|"c)
+                           .AddItem("J0" & .Rows & vbTab & a(0) & vbTab & a(1), False)
+                           .Cell(.Rows - 1, 8).Text = a(2) : .Cell(.Rows - 1, 13).Text = a(3) : .Cell(.Rows - 1, 14).Text = a(4)
+                       Next
+                   End With
+                   Pane(m, m.TabStripButton6)
+                   With garvidor.FFJK.BG_FJJS
+                       .Cell(1, 2).Text = "电动空压机9m3/min" : .Cell(1, 5).Text = "60"
+                       .Cell(1, 2).SetFocus() : m.ToolStripMenuItem38.PerformClick()
+                       .Cell(2, 2).Text = "电动空压机20m3/min" : .Cell(2, 5).Text = "40"
+                       .Cell(2, 4).SetFocus()
+                       ' 0.088 × 60% + 0.062 × 40% = 0.053 + 0.025
+                       Assert.Equal("0.088|0.062|0.078", .Cell(1, 4).Text & "|" & .Cell(2, 4).Text & "|" & garvidor.FCLK.GRID1.Cell(1, 8).Text)
+                   End With
+                   Pane(m, m.TabStripButton7)
+                   With garvidor.FSJK.BG_SJJS
+                       .Cell(1, 2).Text = "离心水泵22kW" : .Cell(1, 5).Text = "60"
+                       .Cell(1, 2).SetFocus() : Fire(garvidor.FSJK.BG_SJJS, "ComboClick", New FlexCell.Grid.ComboClickEventArgs)
+                       m.ToolStripMenuItem38.PerformClick()
+                       .Cell(2, 2).Text = "离心水泵55kW" : .Cell(2, 5).Text = "40"
+                       .Cell(2, 2).SetFocus() : Fire(garvidor.FSJK.BG_SJJS, "ComboClick", New FlexCell.Grid.ComboClickEventArgs)
+                       .Cell(2, 4).SetFocus()
+                       ' 0.869 × 60% + 0.657 × 40% = 0.52 + 0.26
+                       Assert.Equal("0.869|0.657|0.78", .Cell(1, 4).Text & "|" & .Cell(2, 4).Text & "|" & garvidor.FCLK.GRID1.Cell(2, 8).Text)
+                   End With
+                   For n As Integer = 1 To 2
+                       m.保存工程ToolStripMenuItem.PerformClick()
+                       garvidor.dk.h()
+                   Next
+                   Assert.Equal("电动空压机9m3/min|电动空压机20m3/min|", names(garvidor.FFJK.BG_FJJS))
+                   Assert.Equal("离心水泵22kW|离心水泵55kW|", names(garvidor.FSJK.BG_SJJS))
+               End Sub)
+    End Sub
 End Class
