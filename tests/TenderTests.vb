@@ -847,6 +847,47 @@ Public Class TenderTests
         Next
     End Sub
 
+    ' J23/J24: a project made with 新建工程 from a region's 招标 template has the 暂列金额 row its export reads by tag (杭州富阳
+    ' and 杭州建德: tag 53 under 独立费用; 丽水青田: the tag-6 row after it, which its export writes as the 暂列); the amount
+    ' typed on it goes into the tender file, and the bid project imports it.
+    <Fact>
+    Public Sub NewTenderProject_ProvisionalSumReachesTheBid()
+        Dim m = UI.Main()
+        For Each dq In {"杭州富阳|57", "丽水青田|29", "杭州建德|86"}
+            Dim a = dq.Split("|"c)
+            Dim lj = Wj("工程.qzp")
+            Dim zb = Wj("招标清单")
+            Dim ms = Doing(Sub()
+                               Reply(Sub(f)
+                                         Dim k = CType(f, garvidor.F_KSCK)
+                                         k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "[01]浙江水利")
+                                         k.Grid1.Cell(Enumerable.Range(1, k.Grid1.Rows - 1).First(Function(r) k.Grid1.Cell(r, 1).Text = a(0) & "-招标工程.qzp"), 1).SetFocus()
+                                         Reply(Pick(lj))
+                                         k.Button2.PerformClick()
+                                     End Sub)
+                               m.新建工程ToolStripMenuItem.PerformClick()
+                               UI.Answers.Clear()
+                               With garvidor.FXMQD.GridM
+                                   .Cell(Enumerable.Range(1, .Rows - 1).First(Function(r) .Cell(r, 6).Text = "暂列金额"), 15).Text = "50000"
+                               End With
+                               SetInfo("BZSJ", "2024-05-01")
+                               SetInfo("ZBRMC", "某水利局")
+                               SetInfo("YLFYXS", "1")
+                               m.ToolStripButton12.PerformClick()                  ' 重新计算
+                               ExportTender(zb)
+                           End Sub)
+            Assert.True(ms.Contains("导出成功！"), a(1) & ": " & String.Join(" / ", ms))
+            OpenAs(3, a(1))
+            ms = Doing(Sub() ImportTender(zb))
+            Assert.Contains("导入成功！", ms)
+            UI.Run(Sub()
+                       With garvidor.FXMQD.GridM
+                           Assert.Contains(a(1) & ":暂列金额:50000", Enumerable.Range(1, .Rows - 1).Select(Function(r) a(1) & ":" & .Cell(r, 6).Text & ":" & .Cell(r, 17).Text))
+                       End With
+                   End Sub)
+        Next
+    End Sub
+
     ' 台州玉环 (55) packs its tender file as a zip of the database; its import unpacks it and refuses a file that is not one.
     <Fact>
     Public Sub ZippedTenderFile_ImportsAndAPlainFileIsRefused()
