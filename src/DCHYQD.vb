@@ -113,10 +113,10 @@ Public Class DCHYQD
             For ik = kr + 1 To kr + objNode.ChildrenCount
                 ' And binds tighter than Or, so subtotal rows ("小计行") are always listed; other
                 ' rows need a serial or code and must fail DEMC on column 23.
-                If Not .Cell(ik, 3).Text & .Cell(ik, 4).Text = "" And Not DEMC(.Cell(ik, 23).Text) Or .Cell(ik, 23).Text = "小计行" Then
+                If Not .Cell(ik, 3).Text & .Cell(ik, 5).Text = "" And Not DEMC(.Cell(ik, 23).Text) Or .Cell(ik, 23).Text = "小计行" Then
                     Me.Grid1.AddItem("", True)
                     Me.Grid1.Cell(k, 1).Text = .Cell(ik, 3).Text
-                    Me.Grid1.Cell(k, 2).Text = .Cell(ik, 4).Text
+                    Me.Grid1.Cell(k, 2).Text = .Cell(ik, 5).Text
                     Me.Grid1.Cell(k, 3).Text = .Cell(ik, 6).Text
                     Me.Grid1.Cell(k, 4).Text = .Cell(ik, 10).Text
                     Me.Grid1.Cell(k, 5).Text = .Cell(ik, 12).Text

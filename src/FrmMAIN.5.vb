@@ -564,7 +564,7 @@ Partial Public Class FrmMAIN
                     ' missing attribute, or a comment or text child, gives Nothing, and .Value
                     ' then throws out of this handler.
                     .Cell(i + 1, 3).Text = xmldoc.DocumentElement.ChildNodes(i - 1).Attributes("序号").Value
-                    .Cell(i + 1, 4).Text = xmldoc.DocumentElement.ChildNodes(i - 1).Attributes("编码").Value
+                    .Cell(i + 1, 5).Text = xmldoc.DocumentElement.ChildNodes(i - 1).Attributes("编码").Value
                     .Cell(i + 1, 6).Text = xmldoc.DocumentElement.ChildNodes(i - 1).Attributes("清单名称").Value
                     .Cell(i + 1, 10).Text = xmldoc.DocumentElement.ChildNodes(i - 1).Attributes("单位").Value
                     .Cell(i + 1, 12).Text = xmldoc.DocumentElement.ChildNodes(i - 1).Attributes("工程量").Value

@@ -1394,15 +1394,14 @@ Public Class PMzbjk
                     writer.WriteStartElement("NormItem")
                     writer.WriteAttributeString("DEID", .Cell(i, 43).Tag)
                     strs = Split(.Cell(i, 41).Text, ",")
-                    ' Column 41 begins with one field that is skipped, then holds code and
-                    ' quantity pairs. For "x,A,2,B,0" the length is 5, the loop runs j = 0 and 1,
-                    ' and only A is written, since B has quantity 0.
-                    For j = 0 To (strs.Length - 1) / 2 - 1
-                        ' Pairs whose quantity is zero or negative are left out.
-                        If CDbl(strs(j * 2 + 2)) > 0 Then
+                    ' Column 41 holds code, quantity and factor triplets, as the calculation
+                    ' writes them.
+                    For j = 0 To strs.Length / 3 - 1
+                        ' Triplets whose quantity is zero or negative are left out.
+                        If CDbl(strs(j * 3 + 1)) > 0 Then
                             writer.WriteStartElement("NormResourceItem")
-                            writer.WriteAttributeString("Code", strs(j * 2 + 1))
-                            writer.WriteAttributeString("Quantity", strs(j * 2 + 2))
+                            writer.WriteAttributeString("Code", strs(j * 3))
+                            writer.WriteAttributeString("Quantity", strs(j * 3 + 1))
                             writer.WriteEndElement()
                         End If
                     Next

@@ -430,7 +430,7 @@ Public Class PriceTests
         End With
     End Function
 
-    ''' <summary>J10: 导出擎洲水利清单 writes the items under the first row; 导入擎洲水利清单 rebuilds the bill from it.</summary>
+    ''' <summary>J10: 导出擎洲水利清单 writes the items under the first row; 导入擎洲水利清单 rebuilds the bill from it, codes included.</summary>
     <Fact>
     Public Sub QzslqdBill_ExportedItemsComeBackOnImport()
         UI.Messages.Clear()
@@ -452,7 +452,7 @@ Public Class PriceTests
                    garvidor.FXMQD.GridM.Cell(5, 12).Text = "7"
                    Reply(Pick(qd))
                    m.导入擎洲水利清单ToolStripMenuItem.PerformClick()
-                   Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 3:一般土方开挖:m3:1000 / 3:普通混凝土:m3:200" & Zy, Items())
+                   Assert.Equal("1:::分类分项工程:: / 2:一::建筑工程:: / 3:1:500101001001:场地平整:m2:5000 / 3:2:500101002001:一般土方开挖:m3:1000 / 3:3:500109001001:普通混凝土:m3:200 / 2:二::机电设备及安装工程:: / 2:三::金属结构设备及安装工程:: / 2:四::施工临时工程:: / 2:五::独立费用::", Bill())
                End Sub)
         Assert.Contains("已经完成格式导出！", UI.Messages)
     End Sub

@@ -564,6 +564,36 @@ Public Class TenderTests
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", ":场地平整:5000", ":一般土方开挖:1000", "二:机电设备及安装工程:"}, Shown().Take(5)))
     End Sub
 
+    ' J28: 导出PM组价文件 (PMzbjk) lists under each quota its resources, with their codes and quantities.
+    <Fact>
+    Public Sub PmExport_ListsEachQuotasResources()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        Dim pm = Wj("PM.组价文件")
+        Doing(Sub()
+                  m.TabControl3.SelectTab(3)
+                  With garvidor.FXMQD                                ' 10001 from the library's tree, under 一般土方开挖
+                      .GridM.Cell(4, 6).SetFocus()
+                      .CheckBox1.Checked = True
+                      m.CheckBox1.Checked = True                      ' 套定额后自动计算: the quota's own 取费类别
+                      GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0).Nodes(0).Nodes(0), MouseButtons.Left, 2, 0, 0)})
+                      m.CheckBox1.Checked = False
+                  End With
+                  With garvidor.FCLK.GRID1
+                      For r = 1 To .Rows - 1
+                          If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                      Next
+                  End With
+                  SetInfo("YLFYXS", "1")
+                  m.ToolStripButton12.PerformClick()
+                  Reply(Sub(f) Click(f, "Button1"), Pick(pm), Sub(f) Click(f, "Button2"), Ok)
+                  m.导出PM组价文件ToolStripMenuItem.PerformClick()
+              End Sub)
+        Dim x As New Xml.XmlDocument
+        x.Load(pm)
+        Assert.Contains("C0001:16.8", x.SelectNodes("//NormResourceItem").Cast(Of Xml.XmlElement)().Select(Function(e) e.GetAttribute("Code") & ":" & e.GetAttribute("Quantity")))
+    End Sub
+
     ' J28: 导出电子投标文件 (DZBS_OUT_PM) writes each bill row's name, unit, quantity and price, and under a quota row
     ' its resources.
     <Fact>
