@@ -36,8 +36,8 @@ Partial Public Class CXJS
         If GetPValuebyCode("GCSJ") = 0 Then MsgBox("工程税金费率为0，请检查！")
         ' A zero tax rate only warns, while a zero stage factor or class-one machine cost stops
         ' the run.
-        If GetPValuebyCode("JDXS") = 0 Then MsgBox("阶段系数为0，请检查！") : Exit Sub
-        If GetPValuebyCode("YLFYXS") = 0 Then MsgBox("机械一类费用为0，请检查！") : Exit Sub
+        If GetPValuebyCode("JDXS") = 0 Then MsgBox("阶段系数为0，请检查！") : cxjsing = False : FXMQD.GridM.AutoRedraw = True : FrmMAIN.ToolStripProgressBar1.Visible = False : Exit Sub
+        If GetPValuebyCode("YLFYXS") = 0 Then MsgBox("机械一类费用为0，请检查！") : cxjsing = False : FXMQD.GridM.AutoRedraw = True : FrmMAIN.ToolStripProgressBar1.Visible = False : Exit Sub
 
         Sckh()
         qk25()

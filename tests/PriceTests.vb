@@ -382,7 +382,6 @@ Public Class PriceTests
                    Assert.Equal("土方工程|混凝土工程", garvidor.FFLK.BG_FL.Cell(3, 1).Text & "|" & garvidor.FFLK.BG_FL.Cell(4, 1).Text)
                    For r = 1 To m.Grid8.Rows - 1
                        If m.Grid8.Cell(r, 1).Text = "税金" Then m.Grid8.Cell(r, 2).Text = "9"   ' GCSJ, by its label
-                       If m.Grid8.Cell(r, 3).Text = "YLFYXS" Then m.Grid8.Cell(r, 2).Text = "1"
                    Next
                    m.TabControl3.SelectTab(3)
                    With garvidor.FXMQD

@@ -53,7 +53,6 @@ Public Class ProjectTests
                    End With
                    For r = 1 To m.Grid8.Rows - 1
                        If m.Grid8.Cell(r, 3).Text = "GCSJ" Then m.Grid8.Cell(r, 2).Text = "9"
-                       If m.Grid8.Cell(r, 3).Text = "YLFYXS" Then m.Grid8.Cell(r, 2).Text = "1"
                    Next
                    m.TabControl3.SelectTab(3)
                    With garvidor.FXMQD

@@ -90,9 +90,6 @@ Public Class QuotaTests
         Dim shown As New List(Of String)
         UI.Run(Sub()
                    Assert.Equal("材料下浮|1", m.Label33.Text & "|" & m.TextBox20.Text)
-                   For r = 1 To m.Grid8.Rows - 1
-                       If m.Grid8.Cell(r, 3).Text = "YLFYXS" Then m.Grid8.Cell(r, 2).Text = "1"
-                   Next
                    m.TabControl3.SelectTab(3)
                    With FXMQD
                        .GridM.Cell(5, 6).SetFocus()                 ' 普通混凝土

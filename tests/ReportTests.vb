@@ -168,7 +168,6 @@ Public Class ReportTests
             UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
             UI.Run(Sub()
                        SetProperty(m, "GCSJ", "9")
-                       SetProperty(m, "YLFYXS", "1")
                        m.TabControl3.SelectTab(3)
                        With garvidor.FXMQD
                            .GridM.Cell(2, 6).SetFocus() : m.ToolStripButton9.PerformClick()    ' 添加行 under 建筑工程
@@ -269,17 +268,23 @@ Public Class ReportTests
                End Sub)
     End Sub
 
-    ' J20 融资利息 of a 概算 project (程序参数 公式类别 1): 添加行 and 添加同级 put two years under 银行贷款, which take
-    ' their level and show 贷款额, 计息额 and interest, summed up the levels, saved and reopened.
+    ' J20 融资利息 of a 概算 project (新建工程 from the 概算 template, 公式类别 1): 添加行 and 添加同级 put two years under
+    ' 银行贷款, which take their level and show 贷款额, 计息额 and interest, summed up the levels, saved and reopened.
     <Fact>
     Public Sub FinancingInterest_TwoYearsComputedSavedAndReopened()
-        UI.OpenSample()
         Dim m = UI.Main()
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-" & Guid.NewGuid().ToString("N") & ".qzp")
+        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                    Dim k = DirectCast(f, garvidor.F_KSCK)
+                                                    k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "[01]浙江水利")
+                                                    k.Grid1.Cell(Enumerable.Range(1, k.Grid1.Rows - 1).First(Function(r) k.Grid1.Cell(r, 1).Text = "概算工程.qzp"), 1).SetFocus()
+                                                    UI.Answers.Enqueue(Pick(path))
+                                                    k.Button2.PerformClick()
+                                                End Sub))
+        UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
         UI.Run(Sub()
-                   m.RJCSGRID.Cell(6, 2).Text = "1"
-                   m.保存工程ToolStripMenuItem.PerformClick()
-                   garvidor.dk.h()
                    m.TabControl3.SelectTab(5)
+                   Assert.Equal(path & "|True", garvidor.Stpath & "|" & m.TabStripButton9.Visible)
                    m.TabStripButton9.PerformClick()
                    With m.Grid9
                        .Cell(2, 1).SetFocus()
@@ -426,8 +431,6 @@ Public Class ReportTests
         UI.OpenSample()
         Dim m = UI.Main()
         UI.Run(Sub()
-                   SetProperty(m, "GCSJ", "9")
-                   SetProperty(m, "YLFYXS", "1")
                    m.TabControl3.SelectTab(3)
                    With garvidor.FXMQD
                        .GridM.Cell(4, 6).SetFocus()
@@ -441,6 +444,22 @@ Public Class ReportTests
                End Sub)
         Return m
     End Function
+
+    ' J18: a 重新计算 refused for a zero 阶段系数 leaves the bill as it was: a price typed afterwards still gets its 合价.
+    <Fact>
+    Public Sub Recalculate_RefusedLeavesTypedPricesTotalled()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   UI.Messages.Clear()
+                   SetProperty(m, "JDXS", "0")
+                   m.ToolStripButton12.PerformClick()
+                   Assert.Equal({"阶段系数为0，请检查！"}, UI.Messages.Distinct())
+                   m.TabControl3.SelectTab(3)
+                   garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"      ' 场地平整, 5000 m2
+                   Assert.Equal("60000.00", garvidor.FXMQD.GridM.Cell(3, 17).Text)
+               End Sub)
+    End Sub
 
     ' J18: 重新计算 lists the rows whose quotas hold a zero-priced resource; once priced, it prices the bill, lists the
     ' row over its 限价, and 统计分析 shows the labour total.

@@ -99,14 +99,15 @@ Public Class TenderTests
     End Function
 
     ''' <summary>
-    ''' A new project from the region's template of the given type (2 招标, 3 投标) under 新建工程, copied as 新建工程
-    ''' (F_KSCK) copies it and opened the way 打开工程 opens it (Stpath, dk.h); returns its path.
+    ''' A new project from the region's template of the given type (2 招标, 3 投标; 1 with no region: 新建工程.qzp, not
+    ''' the 概算 template) under 新建工程, copied as 新建工程 (F_KSCK) copies it and opened the way 打开工程 opens it
+    ''' (Stpath, dk.h); returns its path.
     ''' </summary>
     Private Shared Function OpenAs(ByVal ptype As Integer, ByVal area As String) As String
         UI.Main()
         Dim path = Wj("工程.qzp")
         Dim x As New Xml.XmlDocument
-        x.Load(IO.Directory.GetFiles(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "新建工程")).Single(Function(f) IO.File.ReadAllText(f).Contains("AreaID=""" & area & """ PType=""" & ptype & """")))
+        x.Load(IO.Directory.GetFiles(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "新建工程")).Single(Function(f) Not f.EndsWith("概算工程.qzp") AndAlso IO.File.ReadAllText(f).Contains("AreaID=""" & area & """ PType=""" & ptype & """")))
         x.Save(path)
         UI.Run(Sub()
                    garvidor.Stpath = path
@@ -586,7 +587,6 @@ Public Class TenderTests
                       Next
                   End With
                   garvidor.FXMQD.GridM.Cell(5, 24).Text = "不计费"
-                  SetInfo("YLFYXS", "1")
                   m.ToolStripButton12.PerformClick()
                   Reply(Pick(lj))
                   m.导出电子投标文件ToolStripMenuItem.PerformClick()
@@ -661,7 +661,6 @@ Public Class TenderTests
         Dim m = UI.Main()
         Dim listed As New List(Of String)
         Doing(Sub()
-                  SetInfo("YLFYXS", "1")
                   garvidor.FXMQD.GridM.Cell(5, 6).SetFocus()
                   Reply(Sub(f)
                             With CType(f, garvidor.XBJGGCL).BG_XZJS
@@ -717,7 +716,6 @@ Public Class TenderTests
         OpenAs(1, "")
         Dim ms = Doing(Sub()
                            ImportPm(pm)
-                           SetInfo("YLFYXS", "1")
                            garvidor.My.MyProject.Forms.FrmMAIN.ToolStripButton12.PerformClick()
                        End Sub)
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:土方开挖:1000", "1:石方开挖:500", "二:机电设备及安装工程:", "三:金属结构设备及安装工程:",
@@ -744,7 +742,6 @@ Public Class TenderTests
                     End Function
         Doing(Sub()
                   ImportPm(pm)
-                  SetInfo("YLFYXS", "1")
                   garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"
                   garvidor.My.MyProject.Forms.FrmMAIN.ToolStripButton12.PerformClick()
                   Export()

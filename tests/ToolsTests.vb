@@ -239,12 +239,12 @@ Public Class ToolsTests
     End Sub
 
     ''' <summary>J30: 主窗体显示列设置 and 软件设置 show the settings tab, whose column list hides and shows the bill's columns;
-    ''' 开发设置 writes the bill row's type tag; 软件地区 (offered in a project with GSYS = 1) sets the region.</summary>
+    ''' 开发设置 writes the bill row's type tag; 软件地区 (offered in a 概算 project, GSYS = 1) sets the region.</summary>
     <Fact>
     Public Sub Settings_ColumnsDevelopmentTagAndRegion()
         UI.OpenSample()
         Dim m = UI.Main()
-        Dim gsys = garvidor.GSYS, rjdq = garvidor.RJDQ
+        Dim rjdq = garvidor.RJDQ
         Dim mc = ""
         UI.Run(Sub()
                    m.TabControl3.SelectTab(0)
@@ -277,7 +277,7 @@ Public Class ToolsTests
         Assert.NotEqual("", mc)
         Assert.Equal("9", garvidor.FXMQD.GridM.Cell(2, 21).Tag)
         Try
-            garvidor.GSYS = 1
+            OpenBudget()
             garvidor.RJDQ = "通用"
             Dim was = ""
             Dlg(Of FRJDQ)(Sub() m.ToolStripMenuItem41.PerformClick(),
@@ -289,30 +289,37 @@ Public Class ToolsTests
             Assert.Equal("True|True", was)
             Assert.Equal("义乌", garvidor.RJDQ)
         Finally
-            garvidor.GSYS = gsys
             garvidor.RJDQ = rjdq
+            UI.OpenSample()
         End Try
     End Sub
 
-    ''' <summary>J30: 软件地区 shown again after a showing in a GSYS = 0 project shows its region choices (one panel each time).</summary>
+    ''' <summary>J30: 软件地区 shown again after a showing in a GSYS = 0 project (the sample) shows a 概算 project's region
+    ''' choices (one panel each time).</summary>
     <Fact>
     Public Sub Settings_RegionShownAgainAfterAGsys0Project()
         Dim m = UI.Main()
-        Dim gsys = garvidor.GSYS
         Dim seen As New List(Of String)
-        Try
-            For Each g As Short In {0, 1}
-                garvidor.GSYS = g
-                Dlg(Of FRJDQ)(Sub() m.ToolStripMenuItem41.PerformClick(),
-                              Sub(q)
-                                  seen.Add(q.SplitContainer1.Panel1Collapsed & "|" & q.SplitContainer1.Panel2Collapsed)
-                                  q.Button1.PerformClick()
-                              End Sub)
-            Next
-        Finally
-            garvidor.GSYS = gsys
-        End Try
+        For Each open As Action In {Sub() UI.OpenSample(), AddressOf OpenBudget}
+            open()
+            Dlg(Of FRJDQ)(Sub() m.ToolStripMenuItem41.PerformClick(),
+                          Sub(q)
+                              seen.Add(q.SplitContainer1.Panel1Collapsed & "|" & q.SplitContainer1.Panel2Collapsed)
+                              q.Button1.PerformClick()
+                          End Sub)
+        Next
+        UI.OpenSample()
         Assert.Equal({"True|False", "False|True"}, seen)
+    End Sub
+
+    ''' <summary>A new project from the 概算 template (公式类别 1), copied as 新建工程 copies it and opened as 打开工程 opens it.</summary>
+    Private Shared Sub OpenBudget()
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-" & Guid.NewGuid().ToString("N") & ".qzp")
+        IO.File.Copy(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "新建工程", "概算工程.qzp"), path)
+        UI.Run(Sub()
+                   garvidor.Stpath = path
+                   garvidor.dk.h()
+               End Sub)
     End Sub
 
     ''' <summary>J30: 风格: a level's colour chosen in the colour dialog is saved to the scheme, which becomes the default.</summary>
