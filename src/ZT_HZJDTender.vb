@@ -801,6 +801,15 @@ Public Class ZT_HZJDTender
                     End If
 
                     CNN.Execute(Sqlstr)
+                    ' The 暂列金额 insert leaves otno_Price at 0, while the bid side's import takes 单价 from it.
+                    If intValue = 53 Then
+                        Dim cmd As New ADODB.Command
+                        cmd.ActiveConnection = CNN
+                        cmd.CommandText = "UPDATE td_OtherNode SET otno_Price=? WHERE otno_OtherNodeID=?"
+                        cmd.Parameters.Append(cmd.CreateParameter("otno_Price", ADODB.DataTypeEnum.adDouble, ADODB.ParameterDirectionEnum.adParamInput, 8, .Cell(i + AIndex, 15).DoubleValue))
+                        cmd.Parameters.Append(cmd.CreateParameter("otno_OtherNodeID", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, Math.Max(Len(.Cell(i + AIndex, 1).Tag), 1), .Cell(i + AIndex, 1).Tag))
+                        cmd.Execute()
+                    End If
 
                 End If
             Next

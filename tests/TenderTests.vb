@@ -99,14 +99,15 @@ Public Class TenderTests
     End Function
 
     ''' <summary>
-    ''' A new project from the region's template of the given type (2 招标, 3 投标) under 新建工程, copied as 新建工程
-    ''' (F_KSCK) copies it and opened the way 打开工程 opens it (Stpath, dk.h); returns its path.
+    ''' A new project from the region's template of the given type (2 招标, 3 投标; 1 with no region: 新建工程.qzp, not
+    ''' the 概算 template) under 新建工程, copied as 新建工程 (F_KSCK) copies it and opened the way 打开工程 opens it
+    ''' (Stpath, dk.h); returns its path.
     ''' </summary>
     Private Shared Function OpenAs(ByVal ptype As Integer, ByVal area As String) As String
         UI.Main()
         Dim path = Wj("工程.qzp")
         Dim x As New Xml.XmlDocument
-        x.Load(IO.Directory.GetFiles(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "新建工程")).Single(Function(f) IO.File.ReadAllText(f).Contains("AreaID=""" & area & """ PType=""" & ptype & """")))
+        x.Load(IO.Directory.GetFiles(IO.Path.Combine(Application.StartupPath, "SYSTEM", "[01]浙江水利", "新建工程")).Single(Function(f) Not f.EndsWith("概算工程.qzp") AndAlso IO.File.ReadAllText(f).Contains("AreaID=""" & area & """ PType=""" & ptype & """")))
         x.Save(path)
         UI.Run(Sub()
                    garvidor.Stpath = path
@@ -584,7 +585,6 @@ Public Class TenderTests
                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
                       Next
                   End With
-                  SetInfo("YLFYXS", "1")
                   m.ToolStripButton12.PerformClick()
                   Reply(Sub(f) Click(f, "Button1"), Pick(pm), Sub(f) Click(f, "Button2"), Ok)
                   m.导出PM组价文件ToolStripMenuItem.PerformClick()
@@ -616,7 +616,6 @@ Public Class TenderTests
                       Next
                   End With
                   garvidor.FXMQD.GridM.Cell(5, 24).Text = "不计费"
-                  SetInfo("YLFYXS", "1")
                   m.ToolStripButton12.PerformClick()
                   Reply(Pick(lj))
                   m.导出电子投标文件ToolStripMenuItem.PerformClick()
@@ -691,7 +690,6 @@ Public Class TenderTests
         Dim m = UI.Main()
         Dim listed As New List(Of String)
         Doing(Sub()
-                  SetInfo("YLFYXS", "1")
                   garvidor.FXMQD.GridM.Cell(5, 6).SetFocus()
                   Reply(Sub(f)
                             With CType(f, garvidor.XBJGGCL).BG_XZJS
@@ -747,7 +745,6 @@ Public Class TenderTests
         OpenAs(1, "")
         Dim ms = Doing(Sub()
                            ImportPm(pm)
-                           SetInfo("YLFYXS", "1")
                            garvidor.My.MyProject.Forms.FrmMAIN.ToolStripButton12.PerformClick()
                        End Sub)
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:土方开挖:1000", "1:石方开挖:500", "二:机电设备及安装工程:", "三:金属结构设备及安装工程:",
@@ -774,7 +771,6 @@ Public Class TenderTests
                     End Function
         Doing(Sub()
                   ImportPm(pm)
-                  SetInfo("YLFYXS", "1")
                   garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"
                   garvidor.My.MyProject.Forms.FrmMAIN.ToolStripButton12.PerformClick()
                   Export()
@@ -902,7 +898,6 @@ Public Class TenderTests
                                End With
                                SetInfo("BZSJ", "2024-05-01")
                                SetInfo("ZBRMC", "某水利局")
-                               SetInfo("YLFYXS", "1")
                                m.ToolStripButton12.PerformClick()                  ' 重新计算
                                ExportTender(zb)
                            End Sub)
@@ -912,7 +907,7 @@ Public Class TenderTests
             Assert.Contains("导入成功！", ms)
             UI.Run(Sub()
                        With garvidor.FXMQD.GridM
-                           Assert.Contains(a(1) & ":暂列金额:50000", Enumerable.Range(1, .Rows - 1).Select(Function(r) a(1) & ":" & .Cell(r, 6).Text & ":" & .Cell(r, 17).Text))
+                           Assert.Contains(a(1) & ":暂列金额:50000", Enumerable.Range(1, .Rows - 1).Select(Function(r) a(1) & ":" & .Cell(r, 6).Text & ":" & Val(.Cell(r, 17).Text)))
                        End With
                    End Sub)
         Next
