@@ -151,7 +151,8 @@ Public Class ReportTests
     End Sub
 
     ' J19 in the 工作模式 部颁水利 (2) and 水电 (3): a new project from the mode's template, one quota priced, and the
-    ' entries read from FLEXGRID\<专业>\ (7.3, 7.4, 10.2, (13)) load their templates and fill the mode's own fee places.
+    ' entries read from FLEXGRID\<专业>\ (7.3, 7.4, 10.2, (13)) load their templates and fill the mode's own fee places;
+    ' the tender trees' 工程单价分析表 fill every variable, 按清单 and 按定额.
     <Fact>
     Public Sub ReportTrees_ModeEntriesFillTheModesFees()
         Dim m = UI.Main()
@@ -192,6 +193,18 @@ Public Class ReportTests
                            c.Button2.PerformClick()
                            sheets(mode & entry) = String.Join(vbLf, Sheet(c.Grid1))
                            Assert.False(sheets(mode & entry).Contains("{") OrElse sheets(mode & entry).Contains("<"), mode & entry & vbLf & sheets(mode & entry))
+                       Next
+                       ' The 工程单价分析表 of each tender tree shares its template (FLEXGRID\浙江清单) with every mode.
+                       c.TabControl3.SelectTab(0)
+                       For Each entry In {"投标人/17-工程单价分析表", "招标人/19-工程单价分析表", "控制价/17-工程单价分析表"}
+                           For Each way In {"项目清单-按清单生成", "项目清单-按定额生成"}
+                               PickReport(c.m_BZTree, c.Grid5, entry.Split("/"c)(1), entry.Split("/"c)(0))
+                               c.ComboBox5.Text = way
+                               c.Button2.PerformClick()
+                               Dim rows = Sheet(c.Grid1)
+                               Assert.Contains(rows, Function(r) r.Contains("项目名称|一般土方开挖"))
+                               Assert.False(rows.Any(Function(r) r.Contains("{")), mode & entry & way & vbLf & String.Join(vbLf, rows))
+                           Next
                        Next
                    End Sub)
         Next
@@ -555,49 +568,6 @@ Public Class ReportTests
                    Dim rows = Sheet(c.Grid1)
                    Assert.Contains("C0001|人工|工日|0.168|85|14.28", rows)
                    Assert.Contains("|单价合计||||14.28", rows)
-               End Sub)
-    End Sub
-
-    ' 工作模式 2 (部颁水利): 工程单价分析表 of each tender tree (DJFXB_BBSL, 按清单 and 按定额) fills every variable of the shared template.
-    <Fact>
-    Public Sub UnitPriceAnalysis_BuBanMode_TenderSheetsFilled()
-        Dim m = UI.Main()
-        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-" & Guid.NewGuid().ToString("N") & ".qzp")
-        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
-                                                    Dim k = DirectCast(f, garvidor.F_KSCK)
-                                                    k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "[03]部颁水利")
-                                                    k.Grid1.Cell(1, 1).SetFocus()
-                                                    UI.Answers.Enqueue(Pick(path))
-                                                    k.Button2.PerformClick()
-                                                End Sub))
-        UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
-        UI.Run(Sub()
-                   m.TabControl3.SelectTab(3)
-                   With garvidor.FXMQD
-                       .GridM.Cell(2, 6).SetFocus() : m.ToolStripButton9.PerformClick()    ' 添加行 under 建筑工程
-                       .GridM.Cell(3, 3).Text = "1" : .GridM.Cell(3, 6).Text = "一般土方开挖" : .GridM.Cell(3, 10).Text = "m3" : .GridM.Cell(3, 12).Text = "1000"
-                       .GridM.Cell(3, 6).SetFocus()
-                       .TextBox6.Text = "混凝土"
-                       .Button1.PerformClick()
-                       .CheckBox1.Checked = True : m.CheckBox1.Checked = True
-                       GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0), MouseButtons.Left, 2, 0, 0)})
-                       .CheckBox1.Checked = False : m.CheckBox1.Checked = False
-                   End With
-                   PriceLabour(m)
-                   TakeLists()
-                   m.TabControl3.SelectTab(8)
-                   Dim c = garvidor.FCGXT
-                   c.TabControl3.SelectTab(0)
-                   For Each entry In {"投标人/17-工程单价分析表", "招标人/19-工程单价分析表", "控制价/17-工程单价分析表"}
-                       For Each way In {"项目清单-按清单生成", "项目清单-按定额生成"}
-                           PickReport(c.m_BZTree, c.Grid5, entry.Split("/"c)(1), entry.Split("/"c)(0))
-                           c.ComboBox5.Text = way
-                           c.Button2.PerformClick()
-                           Dim rows = Sheet(c.Grid1)
-                           Assert.Contains(rows, Function(r) r.Contains("项目名称|一般土方开挖"))
-                           Assert.False(rows.Any(Function(r) r.Contains("{")), entry & way & vbLf & String.Join(vbLf, rows))
-                       Next
-                   Next
                End Sub)
     End Sub
 
