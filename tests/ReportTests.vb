@@ -429,9 +429,8 @@ Public Class ReportTests
         Next
     End Sub
 
-    ''' <summary>The sample with quota 10001 (人工 C0001 16.8 工日/100m3, 不计费) applied under 一般土方开挖 (row 4 → quota row 5).</summary>
     ''' <summary>Prices 人工 (C0001) at 85 in the 材料 pane and presses 重新计算; call on the UI thread.</summary>
-    Private Shared Sub PriceLabour(ByVal m As garvidor.FrmMAIN)
+    Friend Shared Sub PriceLabour(ByVal m As garvidor.FrmMAIN)
         With garvidor.FCLK.GRID1
             For r = 1 To .Rows - 1
                 If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
@@ -440,6 +439,7 @@ Public Class ReportTests
         m.ToolStripButton12.PerformClick()
     End Sub
 
+    ''' <summary>The sample with quota 10001 (人工 C0001 16.8 工日/100m3, 不计费) applied under 一般土方开挖 (row 4 → quota row 5).</summary>
     Private Shared Function SampleWithQuota() As garvidor.FrmMAIN
         UI.OpenSample()
         Dim m = UI.Main()

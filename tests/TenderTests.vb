@@ -580,12 +580,7 @@ Public Class TenderTests
                       GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0).Nodes(0).Nodes(0), MouseButtons.Left, 2, 0, 0)})
                       m.CheckBox1.Checked = False
                   End With
-                  With garvidor.FCLK.GRID1
-                      For r = 1 To .Rows - 1
-                          If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
-                      Next
-                  End With
-                  m.ToolStripButton12.PerformClick()
+                  ReportTests.PriceLabour(m)
                   Reply(Sub(f) Click(f, "Button1"), Pick(pm), Sub(f) Click(f, "Button2"), Ok)
                   m.导出PM组价文件ToolStripMenuItem.PerformClick()
               End Sub)
