@@ -99,8 +99,8 @@ Partial Public Class CXJS
         Gljxhl()
         Checkfl()
         ' sfzd was set True at the start. If it is False by now, the run stops before the row unit
-        ' prices.
-        If Not sfzd Then Exit Sub
+        ' prices, leaving the state as its end does.
+        If Not sfzd Then FrmMAIN.ToolStripProgressBar1.Visible = False : YNCX = True : cxjsing = False : Exit Sub
         For zz = 1 To FXMQD.GridM.Rows - 1
             If DEMC(FXMQD.GridM.Cell(zz, 23).Text) Then Jsdedj(1, zz)
 

@@ -85,8 +85,9 @@ Public Class DATA_OUT
                     End If
             End Select
         End If
-        ' The form is disposed after every click, whichever branch ran, so each opening of the
-        ' form serves one action.
+        ' The form is closed and disposed after every click, whichever branch ran, so each opening
+        ' of the form serves one action.
+        Close()
         Dispose()
     End Sub
 

@@ -458,7 +458,8 @@ Public Class ReportTests
         Return m
     End Function
 
-    ' J18: a 重新计算 refused for a zero 阶段系数 leaves the bill as it was: a price typed afterwards still gets its 合价.
+    ' J18: a 重新计算 refused for a zero 阶段系数, or for a quota row without 取费类别, leaves the bill as it was: a price
+    ' typed afterwards still gets its 合价.
     <Fact>
     Public Sub Recalculate_RefusedLeavesTypedPricesTotalled()
         UI.OpenSample()
@@ -470,6 +471,15 @@ Public Class ReportTests
                    Assert.Equal({"阶段系数为0，请检查！"}, UI.Messages.Distinct())
                    m.TabControl3.SelectTab(3)
                    garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"      ' 场地平整, 5000 m2
+                   Assert.Equal("60000.00", garvidor.FXMQD.GridM.Cell(3, 17).Text)
+               End Sub)
+        m = SampleWithQuota()
+        UI.Run(Sub()
+                   garvidor.FXMQD.GridM.Cell(5, 24).Text = ""        ' the quota under 一般土方开挖, no 取费类别
+                   UI.Messages.Clear()
+                   m.ToolStripButton12.PerformClick()
+                   Assert.Equal({"第5行没有设置取费！请检查"}, UI.Messages.Distinct())
+                   garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"
                    Assert.Equal("60000.00", garvidor.FXMQD.GridM.Cell(3, 17).Text)
                End Sub)
     End Sub

@@ -537,6 +537,7 @@ Public Class TenderTests
                            ImportTender(zb)
                            Reply(Hangzhou, Pick(hz), Ok)
                            m.ToolStripMenuItem80.PerformClick()
+                           Assert.True(m.Enabled)                         ' the closed dialog gives the main window back
                            UI.Answers.Clear()
                            Reply(Sub(f) Click(f, "Button1"), Pick(pm), Sub(f) Click(f, "Button2"), Ok)
                            m.导出PM组价文件ToolStripMenuItem.PerformClick()
@@ -561,6 +562,7 @@ Public Class TenderTests
                   garvidor.FXMQD.GridM.Rows = 2
                   Reply(Hangzhou, Pick(hz), Ok)
                   m.ToolStripMenuItem81.PerformClick()
+                  Assert.True(m.Enabled)
               End Sub)
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", ":场地平整:5000", ":一般土方开挖:1000", "二:机电设备及安装工程:"}, Shown().Take(5)))
     End Sub
