@@ -131,4 +131,37 @@ Public Module UI
             End Sub)
         Return path
     End Function
+
+    ''' <summary>
+    ''' 新建工程 as the user goes through it: picks the 工作模式 folder and its template (the first row where none is
+    ''' named) in F_KSCK and saves the copy at a fresh temp path, which the program opens; returns that path.
+    ''' </summary>
+    Public Function NewProject(ByVal mode As String, Optional ByVal template As String = Nothing) As String
+        Dim m = Main()
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-" & Guid.NewGuid().ToString("N") & ".qzp")
+        Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
+                                                 Dim k = DirectCast(f, garvidor.F_KSCK)
+                                                 k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = mode)
+                                                 k.Grid1.Cell(If(template Is Nothing, 1, Enumerable.Range(1, k.Grid1.Rows - 1).First(Function(r) k.Grid1.Cell(r, 1).Text = template)), 1).SetFocus()
+                                                 Answers.Enqueue(Pick(path))
+                                                 k.Button2.PerformClick()
+                                             End Sub))
+        Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
+        Return path
+    End Function
+
+    ''' <summary>
+    ''' Answers the file dialog now open (alone or over another dialog) with the path lj: types it and clicks its
+    ''' open/save button; where the dialog isn't open yet, it answers the next one.
+    ''' </summary>
+    Public Function Pick(ByVal lj As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim g = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
+                   Dim fd = g.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(g)
+                   If fd Is Nothing Then Answers.Enqueue(Pick(lj)) : Return
+                   Dim t = GetType(FileDialog)
+                   CType(t.GetField("fileNameComboBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fd), ComboBox).Text = lj
+                   CType(t.GetField("openSaveButton", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fd), Button).PerformClick()
+               End Sub
+    End Function
 End Module

@@ -40,18 +40,6 @@ Public Class PriceTests
                                                         f.Close()
                                                     End Sub
 
-    ''' <summary>Answers a file dialog (Mono's dialog form): types the path and presses its Open/Save button.</summary>
-    Private Shared Function Pick(ByVal path As String) As Action(Of Form)
-        Return Sub(f)
-                   All(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
-                   CType(f.AcceptButton, Button).PerformClick()
-               End Sub
-    End Function
-
-    Private Shared Function All(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(All(x)))
-    End Function
-
     Private Shared Sub Click(ByVal f As Form, ByVal name As String)
         CType(f.Controls.Find(name, True)(0), Button).PerformClick()
     End Sub

@@ -8,15 +8,7 @@ Public Class ProjectTests
     <Fact>
     Public Sub NewProject_CopiesTheTemplateAndOpensIt()
         Dim m = UI.Main()
-        Dim path = NewPath()
-        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
-                                                    Dim k = DirectCast(f, F_KSCK)
-                                                    k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "[01]浙江水利")
-                                                    k.Grid1.Cell(Enumerable.Range(1, k.Grid1.Rows - 1).First(Function(r) k.Grid1.Cell(r, 1).Text = "新建工程.qzp"), 1).SetFocus()
-                                                    UI.Answers.Enqueue(FileAnswer(path))
-                                                    k.Button2.PerformClick()
-                                                End Sub))
-        UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
+        Dim path = UI.NewProject("[01]浙江水利", "新建工程.qzp")
         UI.Run(Sub()
                    Assert.Equal(path, garvidor.Stpath)
                    Assert.Equal(7, garvidor.FXMQD.GridM.Rows)
@@ -36,15 +28,7 @@ Public Class ProjectTests
     <Fact>
     Public Sub NewProject_Mode2TemplateRecalculatesWithItsFeeRates()
         Dim m = UI.Main()
-        Dim path = NewPath()
-        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
-                                                    Dim k = DirectCast(f, F_KSCK)
-                                                    k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "[03]部颁水利")
-                                                    k.Grid1.Cell(1, 1).SetFocus()
-                                                    UI.Answers.Enqueue(FileAnswer(path))
-                                                    k.Button2.PerformClick()
-                                                End Sub))
-        UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
+        Dim path = UI.NewProject("[03]部颁水利")
         UI.Run(Sub()
                    Assert.Equal(path & "|2", garvidor.Stpath & "|" & garvidor.XTGZMS)
                    ' 其他直接费 2-5 (合计 6), 现场经费 7, 间接费 8, 利润 9.
@@ -114,7 +98,7 @@ Public Class ProjectTests
         IO.File.Copy(IO.Path.Combine(Module01, "新建工程", "新建工程.qzp"), path)
         UI.Messages.Clear()
         UI.Answers.Enqueue(AddressOf No)
-        UI.Answers.Enqueue(FileAnswer(path))
+        UI.Answers.Enqueue(Pick(path))
         UI.Run(Sub() m.打开工程ToolStripMenuItem.PerformClick())
         UI.Run(Sub()
                    Assert.Equal(path, garvidor.Stpath)
@@ -240,10 +224,10 @@ Public Class ProjectTests
         Dim copy = NewPath()
         Dim template = NewPath()
         UI.Run(Sub() garvidor.FXMQD.GridM.Cell(4, 12).Text = "777")
-        UI.Answers.Enqueue(FileAnswer(copy))
+        UI.Answers.Enqueue(Pick(copy))
         UI.Run(Sub() m.另存工程ToolStripMenuItem.PerformClick())
         UI.Run(Sub() garvidor.FXMQD.GridM.Cell(4, 12).Text = "888")
-        UI.Answers.Enqueue(FileAnswer(template))
+        UI.Answers.Enqueue(Pick(template))
         UI.Run(Sub() m.ToolStripMenuItem47.PerformClick())
         UI.Run(Sub()
                    Assert.Equal(copy, garvidor.Stpath)
@@ -448,17 +432,4 @@ Public Class ProjectTests
         f.DialogResult = DialogResult.No
         f.Close()
     End Sub
-
-    ''' <summary>Answers the open or save file dialog (shown alone or over another dialog): types the path and clicks its OK button.</summary>
-    Private Shared Function FileAnswer(ByVal path As String) As Action(Of Form)
-        Return Sub(outer)
-                   Dim f = Application.OpenForms.Cast(Of Form)().Last(Function(x) x.Modal AndAlso x.Visible)
-                   Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                   Dim d = DirectCast(f.GetType().GetField("owner", flags).GetValue(f), FileDialog)
-                   f.BeginInvoke(Sub()
-                                     DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(d), ComboBox).Text = path
-                                     DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(d), Button).PerformClick()
-                                 End Sub)
-               End Sub
-    End Function
 End Class

@@ -21,18 +21,6 @@ Public Class ReportTests
         Throw New Exception("no report " & text)
     End Sub
 
-    ''' <summary>Answers the file dialog now open with the path lj (types it and clicks its OK button).</summary>
-    Private Shared Function Pick(ByVal lj As String) As Action(Of Form)
-        Return Sub(f)
-                   Dim g = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
-                   Dim fd = g.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(g)
-                   If fd Is Nothing Then UI.Answers.Enqueue(Pick(lj)) : Return
-                   Dim t = GetType(FileDialog)
-                   CType(t.GetField("fileNameComboBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fd), ComboBox).Text = lj
-                   CType(t.GetField("openSaveButton", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fd), Button).PerformClick()
-               End Sub
-    End Function
-
     ''' <summary>The report's rows as the user sees them, cells joined by "|".</summary>
     Private Shared Function Sheet(ByVal g As FlexCell.Grid) As List(Of String)
         Dim l As New List(Of String)
@@ -158,15 +146,7 @@ Public Class ReportTests
         Dim m = UI.Main()
         Dim sheets As New Dictionary(Of String, String)
         For Each mode In {"[03]部颁水利", "[04]水电"}
-            Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-" & Guid.NewGuid().ToString("N") & ".qzp")
-            UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
-                                                        Dim k = DirectCast(f, garvidor.F_KSCK)
-                                                        k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = mode)
-                                                        k.Grid1.Cell(1, 1).SetFocus()
-                                                        UI.Answers.Enqueue(Pick(path))
-                                                        k.Button2.PerformClick()
-                                                    End Sub))
-            UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
+            UI.NewProject(mode)
             UI.Run(Sub()
                        SetProperty(m, "GCSJ", "9")
                        m.TabControl3.SelectTab(3)
@@ -286,15 +266,7 @@ Public Class ReportTests
     <Fact>
     Public Sub FinancingInterest_TwoYearsComputedSavedAndReopened()
         Dim m = UI.Main()
-        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "garvidor-" & Guid.NewGuid().ToString("N") & ".qzp")
-        UI.Answers.Enqueue(Sub(f) f.BeginInvoke(Sub()
-                                                    Dim k = DirectCast(f, garvidor.F_KSCK)
-                                                    k.TreeView1.SelectedNode = k.TreeView1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "[01]浙江水利")
-                                                    k.Grid1.Cell(Enumerable.Range(1, k.Grid1.Rows - 1).First(Function(r) k.Grid1.Cell(r, 1).Text = "概算工程.qzp"), 1).SetFocus()
-                                                    UI.Answers.Enqueue(Pick(path))
-                                                    k.Button2.PerformClick()
-                                                End Sub))
-        UI.Run(Sub() m.新建工程ToolStripMenuItem.PerformClick())
+        Dim path = UI.NewProject("[01]浙江水利", "概算工程.qzp")
         UI.Run(Sub()
                    m.TabControl3.SelectTab(5)
                    Assert.Equal(path & "|True", garvidor.Stpath & "|" & m.TabStripButton9.Visible)
@@ -440,7 +412,7 @@ Public Class ReportTests
     End Sub
 
     ''' <summary>The sample with quota 10001 (人工 C0001 16.8 工日/100m3, 不计费) applied under 一般土方开挖 (row 4 → quota row 5).</summary>
-    Private Shared Function SampleWithQuota() As garvidor.FrmMAIN
+    Friend Shared Function SampleWithQuota() As garvidor.FrmMAIN
         UI.OpenSample()
         Dim m = UI.Main()
         UI.Run(Sub()

@@ -65,16 +65,6 @@ Public Class TenderTests
         f.Controls.Find(name, True)(0).Text = text
     End Sub
 
-    ''' <summary>Answers a file dialog: types the path into it and clicks its open/save button.</summary>
-    Private Shared Function Pick(ByVal lj As String) As Action(Of Form)
-        Return Sub(f)
-                   Dim bf = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                   Dim fd = f.GetType().GetField("owner", bf).GetValue(f)
-                   CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd), ComboBox).Text = lj
-                   CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(fd), Button).PerformClick()
-               End Sub
-    End Function
-
     ''' <summary>Runs the steps on the UI thread with fresh answers and messages; returns the messages shown.</summary>
     Private Shared Function Doing(ByVal steps As Action) As List(Of String)
         UI.Answers.Clear()
@@ -595,25 +585,10 @@ Public Class TenderTests
     ' its resources.
     <Fact>
     Public Sub DzbsOutPm_WritesTheBillRowsAndTheQuotasResources()
-        UI.OpenSample()
-        Dim m = UI.Main()
+        Dim m = ReportTests.SampleWithQuota()
         Dim lj = Wj("电子投标.xml")
         Doing(Sub()
-                  m.TabControl3.SelectTab(3)
-                  With garvidor.FXMQD
-                      .GridM.Cell(4, 6).SetFocus()
-                      .TextBox6.Text = "土方"
-                      .Button1.PerformClick()
-                      .CheckBox1.Checked = True
-                      GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0), MouseButtons.Left, 2, 0, 0)})
-                  End With
-                  With garvidor.FCLK.GRID1
-                      For r = 1 To .Rows - 1
-                          If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
-                      Next
-                  End With
-                  garvidor.FXMQD.GridM.Cell(5, 24).Text = "不计费"
-                  m.ToolStripButton12.PerformClick()
+                  ReportTests.PriceLabour(m)
                   Reply(Pick(lj))
                   m.导出电子投标文件ToolStripMenuItem.PerformClick()
               End Sub)

@@ -483,18 +483,6 @@ Public Class ToolsTests
         g.Close()
     End Sub
 
-    ''' <summary>Answers the file dialog a dialog opened over itself with the path lj.</summary>
-    Private Shared Function Pick(ByVal lj As String) As Action(Of Form)
-        Return Sub(f)
-                   Dim bf = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                   Dim g = Top()
-                   Dim fd = If(g Is Nothing, Nothing, g.GetType().GetField("owner", bf)?.GetValue(g))
-                   If fd Is Nothing Then UI.Answers.Enqueue(Pick(lj)) : Return
-                   CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd), ComboBox).Text = lj
-                   CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(fd), Button).PerformClick()
-               End Sub
-    End Function
-
     ''' <summary>Points DEStpath at a copy of the shipped quota libraries for the test's time.</summary>
     Private Class LibCopy
         Implements IDisposable
