@@ -13,7 +13,7 @@ Public Class ANCHECK
     ''' Row where the next "查看下一处" scan starts. It starts at 1 because row 0 is the header row.
     ''' </summary>
     Private rc As Short = 1
-    Private Const DivChar As Char = "|"c
+    Private Const DivChar As Char = ChrW(31)
     Public Sub New()
 
         ' 此调用是 Windows 窗体设计器所必需的。
@@ -31,7 +31,7 @@ Public Class ANCHECK
         Dim anjic As New OpenFileDialog()
         anjic.Title = "选择招标清单导入路径"
         anjic.Filter = "浙江水利(*.ajzb)|*.ajzb|all files(*.*)|*.*"
-        anjic.DefaultExt = "浙江水利(*.ajzb)|*.ajzb|all files(*.*)|*.*"
+        anjic.DefaultExt = "ajzb"
         If anjic.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim xzzbwj As String = anjic.FileName
             LoadTenderFile(xzzbwj, Me.Grid1, nd, nd1)
@@ -160,6 +160,7 @@ Public Class ANCHECK
                             ImportBudgetNodeCS(tmpNode, AGrid)
                         End If  '一条父节点
                     Case "CsxmMx"
+                        .Cell(.Rows - 1, 2).Text = tmpNode.Attributes("Xmbm").Value
                         .Cell(.Rows - 1, 4).Text = tmpNode.Attributes("Xmtz").Value
                         .Cell(.Rows - 1, 8).Text = tmpNode.Attributes("Bz").Value
                         .Cell(.Rows - 1, 5).Text = tmpNode.Attributes("Dw").Value
@@ -228,7 +229,7 @@ Public Class ANCHECK
         Dim tbtd As New OpenFileDialog()
         tbtd.Title = "选择投标组价导入路径"
         tbtd.Filter = "浙江水利(*.ajtb)|*.ajtb|all files(*.*)|*.*"
-        tbtd.DefaultExt = "浙江水利(*.ajtb)|*.ajtb|all files(*.*)|*.*"
+        tbtd.DefaultExt = "ajtb"
         If tbtd.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim xztbwj As String = tbtd.FileName
             LoadTenderFile(xztbwj, Me.Grid2, nd3, nd4)
@@ -249,7 +250,9 @@ Public Class ANCHECK
         Me.Grid1.TopRow = Me.Grid2.TopRow
         ' Focus moves to the same cell in Grid1 and then back, so both grids show it while
         ' keystrokes still go to Grid2.
-        Me.Grid1.Cell(Me.Grid2.ActiveCell.Row, Me.Grid2.ActiveCell.Col).SetFocus()
+        If Me.Grid2.ActiveCell.Row < Me.Grid1.Rows Then
+            Me.Grid1.Cell(Me.Grid2.ActiveCell.Row, Me.Grid2.ActiveCell.Col).SetFocus()
+        End If
         Grid2.ActiveCell.SetFocus()
 
     End Sub
@@ -259,12 +262,25 @@ Public Class ANCHECK
         Dim k As Short
         ' k is a Short, so more than 32767 differences overflows.
         k = 0
-        With Me.Grid1
+        With Me.Grid2
             For i = 1 To .Rows - 1
+                For j = 0 To .Cols - 1
+                    If .Cell(i, j).Tag = "1" Then
+                        .Cell(i, j).Tag = ""
+                        If j > 0 Then
+                            .Cell(i, j).ForeColor = .ForeColor
+                            .Cell(i, j).FontBold = False
+                        End If
+                    End If
+                Next
+            Next
+        End With
+        With Me.Grid1
+            For i = 1 To Math.Min(.Rows, Me.Grid2.Rows) - 1
                 For j = 1 To .Cols - 1
 
-                    ' Leading and trailing spaces and line breaks are ignored. Only rows up to
-                    ' Grid1's row count are compared.
+                    ' Leading and trailing spaces and line breaks are ignored. Only rows present
+                    ' in both grids are compared.
                     If .Cell(i, j).Text.Trim.Replace(Chr(10), "").Replace(vbCr, "") <> Me.Grid2.Cell(i, j).Text.Trim.Replace(Chr(10), "").Replace(vbCr, "") Then
                         Me.Grid2.Cell(i, j).ForeColor = Color.OrangeRed
                         Me.Grid2.Cell(i, j).Tag = "1"
@@ -291,14 +307,14 @@ Public Class ANCHECK
         cxjsing = True
         SFTODBC = False
         With Me.Grid2
-            For i = 1 To .Rows - 1
+            For i = 1 To Math.Min(.Rows, Me.Grid1.Rows) - 1
                 If .Cell(i, 0).Tag = "1" Then
                     ' This key is joined with no separator, the same way row builds its key from
                     ' GridM.
                     jggj2 = .Cell(i, 1).Text & .Cell(i, 2).Text & .Cell(i, 3).Text & .Cell(i, 4).Text & .Cell(i, 5).Text & .Cell(i, 6).Text & .Cell(i, 7).Text & .Cell(i, 8).Text
-                    ' This value is joined with "|" so row can split it into 8 parts. Tender text
-                    ' that contains "|" shifts the later fields.
-                    jggj1 = Me.Grid1.Cell(i, 1).Text & "|" & Me.Grid1.Cell(i, 2).Text & "|" & Me.Grid1.Cell(i, 3).Text & "|" & Me.Grid1.Cell(i, 4).Text & "|" & Me.Grid1.Cell(i, 5).Text & "|" & Me.Grid1.Cell(i, 6).Text & "|" & Me.Grid1.Cell(i, 7).Text & "|" & Me.Grid1.Cell(i, 8).Text
+                    ' This value is joined with DivChar so row can split it into 8 parts. DivChar is
+                    ' a control character that text loaded from XML cannot contain.
+                    jggj1 = Me.Grid1.Cell(i, 1).Text & DivChar & Me.Grid1.Cell(i, 2).Text & DivChar & Me.Grid1.Cell(i, 3).Text & DivChar & Me.Grid1.Cell(i, 4).Text & DivChar & Me.Grid1.Cell(i, 5).Text & DivChar & Me.Grid1.Cell(i, 6).Text & DivChar & Me.Grid1.Cell(i, 7).Text & DivChar & Me.Grid1.Cell(i, 8).Text
                     row(jggj2, jggj1)
                 End If
             Next
@@ -318,7 +334,7 @@ Public Class ANCHECK
     Sub row(ByVal old As String, ByVal newsj As String)
         Dim sjarr() As String
         Dim s As String
-        sjarr = newsj.Split("|")
+        sjarr = newsj.Split(DivChar)
         With FXMQD.GridM
             For k = 1 To .Rows - 1
                 s = .Cell(k, 3).Text & .Cell(k, 5).Text & .Cell(k, 6).Text & .Cell(k, 7).Text & .Cell(k, 10).Text & .Cell(k, 12).Text & .Cell(k, 19).Text & .Cell(k, 20).Text
@@ -340,6 +356,7 @@ Public Class ANCHECK
 
     Private Sub ToolStripButton4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton4.Click
         '查看下一处
+        If rc > Grid2.Rows - 1 Then rc = 1
         For i = rc To Grid2.Rows - 1
             If Grid2.Cell(i, 0).Tag = "1" Then
                 Grid2.Cell(i, 0).SetFocus()
