@@ -181,6 +181,7 @@ Module Acclink
         Else
             mDataBase.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DesDataBasePathName & ";Persist Security Info=" & CStr(Security) & ";Jet OLEDB:Database Password=" & PassWord)
         End If
+        mDataBase.Close()
     End Function
 
     ''' <summary>
@@ -198,6 +199,7 @@ Module Acclink
         Else
             mDataBase.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DesDataBasePathName & ";Persist Security Info=" & CStr(Security) & ";Jet OLEDB:Database Password=" & PassWord)
         End If
+        mDataBase.Close()
 
     End Function
 
@@ -219,6 +221,7 @@ Module Acclink
             mDataBase.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DesDataBasePathName & ";Persist Security Info=" & CStr(Security) & ";Jet OLEDB:Database Password=" & PassWord)
 
         End If
+        mDataBase.Close()
     End Function
 
     ''' <summary>
@@ -235,6 +238,7 @@ Module Acclink
             mDataBase.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DesDataBasePathName & ";Persist Security Info=" & CStr(Security) & ";Jet OLEDB:Database Password=" & PassWord)
 
         End If
+        mDataBase.Close()
 
     End Function
 End Module
