@@ -9,7 +9,7 @@ Public Class BCGC
 
     Public Sub baocun()
         ' On Error Resume Next skips any statement that fails and carries on with the next one. If
-        ' a section node is missing, the lines that use it are skipped and the rest of the save
+        ' a node inside the work-type section is missing, the lines that use it are skipped and the rest of the save
         ' still runs.
         On Error Resume Next
         Dim i As Short
@@ -35,6 +35,7 @@ Public Class BCGC
         Else
             DIR_XMLNAME = Replace(Stpath, ".qzp", ".qzp.擎洲水利备份")
         End If
+        If DIR_XMLNAME = Stpath Then DIR_XMLNAME = Stpath & ".擎洲水利备份"
 
 
         ' The backup is copied from the file as last saved, before this save rewrites it.
@@ -60,6 +61,10 @@ Public Class BCGC
 
         Dim xmlSavePath As String = Stpath
         xmlDoc.Load(xmlSavePath)
+        If xmlDoc.DocumentElement Is Nothing Then
+            FrmMAIN.ToolStripStatusLabel5.Text = "保存数据失败"
+            Exit Sub
+        End If
 
 
         FrmMAIN.ToolStripProgressBar1.Visible = True
@@ -122,9 +127,14 @@ Public Class BCGC
 
 
         ' The section is chosen by the work-type text in cell (7,2), the same text written to 工作类型
-        ' above. If no section has that name, NS is Nothing and every step that depends on it is
-        ' skipped.
+        ' above. If no section has that name, NS is Nothing and the save stops before anything
+        ' is written.
         NS = xmlDoc.DocumentElement.SelectSingleNode(FrmMAIN.RJCSGRID.Cell(7, 2).Text)
+        If NS Is Nothing Then
+            FrmMAIN.ToolStripProgressBar1.Visible = False
+            FrmMAIN.ToolStripStatusLabel5.Text = "保存数据失败"
+            Exit Sub
+        End If
         NX = NS.SelectSingleNode("软件设置")
         Dim JSGZ As String
         With FrmMAIN.RJCSGRID
