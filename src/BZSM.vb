@@ -73,12 +73,12 @@ Public Class BZSM
                 For i As Integer = 0 To length - 1
                     tmpRichTextBox.Select(FontGetStart + i, 1)
 
-                    ' When the last character has the style, each character's style is flipped
-                    ' with Xor. Otherwise the style is added with Or.
+                    ' When the last character has the style, the style is removed from each
+                    ' character. Otherwise the style is added with Or.
                     If (style = FontStyle.Bold AndAlso fontTmp.Bold) _
                                  OrElse (style = FontStyle.Italic AndAlso fontTmp.Italic) _
                                  OrElse (style = FontStyle.Underline AndAlso fontTmp.Underline) Then
-                        tmpRichTextBox.SelectionFont = New Font(tmpRichTextBox.SelectionFont, tmpRichTextBox.SelectionFont.Style Xor style)
+                        tmpRichTextBox.SelectionFont = New Font(tmpRichTextBox.SelectionFont, tmpRichTextBox.SelectionFont.Style And Not style)
                     Else
                         If (style = FontStyle.Bold AndAlso Not fontTmp.Bold) _
                              OrElse (style = FontStyle.Italic AndAlso Not fontTmp.Italic) _
@@ -97,6 +97,7 @@ Public Class BZSM
                 ' again.
                 RichTextBoxPrintCtrl1.Select(selectstart, length)
             End If
+            tmpRichTextBox.Dispose()
         End If
     End Sub
     ''' <summary> 设置字体 </summary>
@@ -142,10 +143,11 @@ Public Class BZSM
             ' 设置文本焦点 
             RichTextBoxPrintCtrl1.Focus()
         End If
+        tmpRichTextBox.Dispose()
     End Sub
     ''' <summary> 设置字号 </summary>
     Private Sub ChangeFontSize(ByVal fontSize As Single)
-        ' Zero or negative sizes throw InvalidProgramException. The size buttons do not catch it.
+        ' Zero or negative sizes throw InvalidProgramException. The size buttons never pass one.
         If fontSize <= 0.0 Then
             Throw New InvalidProgramException("字号参数错误，不能小于等于0.0")
         End If
@@ -189,6 +191,7 @@ Public Class BZSM
             ' 设置文本焦点 
             RichTextBoxPrintCtrl1.Focus()
         End If
+        TempRichTextBox.Dispose()
     End Sub
     ''' <summary> 插入图片 </summary>
     Private Sub InsertImage()
@@ -214,13 +217,14 @@ Public Class BZSM
                 img = New Bitmap(sPath)
 
                 ' This replaces whatever the user had on the clipboard.
-                Clipboard.SetDataObject(img)
+                Clipboard.SetDataObject(img, True)
                 Dim df As DataFormats.Format = DataFormats.GetFormat((DataFormats.Bitmap))
 
                 ' The paste is skipped silently if the editor does not accept the bitmap format.
                 If RichTextBoxPrintCtrl1.CanPaste(df) Then
                     RichTextBoxPrintCtrl1.Paste(df)
                 End If
+                img.Dispose()
             Catch ex As Exception
                 ' Load and paste failures are shown to the user and not rethrown.
                 MessageBox.Show("图片插入失败。" & ex.Message, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -317,15 +321,15 @@ Public Class BZSM
 
     Private Sub ToolStripButton28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton28.Click
         '放大
-        ChangeFontSize(RichTextBoxPrintCtrl1.SelectionFont.Size + 1)
+        If RichTextBoxPrintCtrl1.SelectionFont IsNot Nothing Then ChangeFontSize(RichTextBoxPrintCtrl1.SelectionFont.Size + 1)
     End Sub
 
     ''' <summary>
-    ''' From size 1 this passes 0, which ChangeFontSize rejects.
+    ''' At size 1 or below nothing changes, since ChangeFontSize rejects sizes of 0 or less.
     ''' </summary>
     Private Sub ToolStripButton29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton29.Click
         '缩小
-        ChangeFontSize(RichTextBoxPrintCtrl1.SelectionFont.Size - 1)
+        If RichTextBoxPrintCtrl1.SelectionFont IsNot Nothing AndAlso RichTextBoxPrintCtrl1.SelectionFont.Size - 1 > 0 Then ChangeFontSize(RichTextBoxPrintCtrl1.SelectionFont.Size - 1)
     End Sub
 
     Private Sub ToolStripButton30_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton30.Click
