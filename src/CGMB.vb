@@ -41,6 +41,7 @@ Public Class CGMB
         Grid2.Rows = 1
         Grid2.Rows = 15
         Grid2.Cols = 10
+        lj = ""
     End Sub
 
     Private Sub 打开OToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 打开OToolStripButton.Click
@@ -74,12 +75,16 @@ Public Class CGMB
             If fileDialogObj1.ShowDialog() = DialogResult.OK Then
                 lj = fileDialogObj1.FileName
                 Grid2.PageSetup.PrinterName = ""
-                Grid2.SaveFile(lj)
-                MsgBox("保存完成", MsgBoxStyle.OkOnly + MsgBoxStyle.Information)
+            Else
+                Exit Sub
             End If
-        Else
-            Grid2.SaveFile(lj)
+        End If
+        Err.Clear()
+        Grid2.SaveFile(lj)
+        If Err.Number = 0 Then
             MsgBox("保存完成", MsgBoxStyle.OkOnly + MsgBoxStyle.Information)
+        Else
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
         End If
     End Sub
 
@@ -104,8 +109,7 @@ Public Class CGMB
         If fileDialogObj1.ShowDialog() = DialogResult.OK Then
             ' Save As also redirects later plain saves to the newly chosen file.
             lj = fileDialogObj1.FileName
-            Grid2.SaveFile(lj)
-            MsgBox("保存完成", MsgBoxStyle.OkOnly + MsgBoxStyle.Information)
+            保存SToolStripButton_Click(sender, e)
         End If
     End Sub
 
@@ -397,12 +401,12 @@ Public Class CGMB
         Dim bb As String
         Dim bbb As Integer
         bbb = Minute(TimeString)
-        bb = Format(bbb.ToString, "00")
+        bb = Format(bbb, "00")
 
         Dim cc As String
         Dim ccc As Integer
         ccc = Second(TimeString)
-        cc = Format(ccc.ToString, "00")
+        cc = Format(ccc, "00")
 
         Dim fileDialogObj2 As New System.Windows.Forms.OpenFileDialog
         fileDialogObj2.Title = "选择需要的图片文件"
