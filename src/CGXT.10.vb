@@ -304,7 +304,7 @@ Partial Public Class CGXT
                                                     ' cells keep their template text until the final
                                                     ' pass.
                                                     Case "{BC}"
-                                                        If arrayM(6) = "0.00" Then
+                                                        If Val(arrayM(6)) + Val(arrayM(11)) = 0 Then
                                                             FCGXT.Grid1.Cell(m + eD - 1, n).Text = ""
                                                         Else
                                                             FCGXT.Grid1.Cell(m + eD - 1, n).Text = Val(arrayM(6)) + Val(arrayM(11))
@@ -980,7 +980,7 @@ Partial Public Class CGXT
                                                     If arrayM(12) = "0.00" Then
                                                         FCGXT.Grid1.Cell(m + eD - 1, n).Text = ""
                                                     Else
-                                                        FCGXT.Grid1.Cell(m + eD - 1, n).Text = FormatNumber(Val(arrayM(12)) / .Cell(i, 20).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
+                                                        FCGXT.Grid1.Cell(m + eD - 1, n).Text = FormatNumber(Val(arrayM(12)) / .Cell(i, 28).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
                                                     End If
                                                 Case "{SJ}"
                                                     If arrayM(14) = "0.00" Then
