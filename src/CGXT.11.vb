@@ -856,7 +856,7 @@ Partial Public Class CGXT
                                                         If XHLJ(10) = "0.00" Then
                                                             FCGXT.Grid1.Cell(m + Allheight - 1, n).Text = ""
                                                         Else
-                                                            FCGXT.Grid1.Cell(m + Allheight - 1, n).Text = FormatNumber(.Cell(i, 12).DoubleValue * Val(XHLJ(10)) / .Cell(row2, 28).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
+                                                            FCGXT.Grid1.Cell(m + Allheight - 1, n).Text = FormatNumber(.Cell(i, 12).DoubleValue * (Val(XHLJ(10)) + Val(XHLJ(29))) / .Cell(row2, 28).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
                                                         End If
                                                     Case "{SJ}"
                                                         If XHLJ(12) = "0.00" Then
@@ -1319,9 +1319,10 @@ Partial Public Class CGXT
                             ' The sum includes the Nowcols cell itself. The next line adds that
                             ' cell's value back, so only that one cell changes.
                             For k = Nowcols To .Cols - 2
-                                AmountRow = AmountRow + .Cell(i, k).DoubleValue
+                                If k <> n Then AmountRow = AmountRow + .Cell(i, k).DoubleValue
                             Next
-                            ' After this line the cells from Nowcols to Cols - 2 add up to the
+                            ' After this line the cells from Nowcols to Cols - 2, other than the
+                            ' {HJ} cell, add up to the
                             ' GridM column 17 figure, because the whole gap is put into the
                             ' Nowcols cell. Example: column 17 holds 1000, the cells sum to 998
                             ' and the Nowcols cell holds 300, so it becomes 1000 - 998 + 300 =
