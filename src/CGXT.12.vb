@@ -8,8 +8,7 @@ Partial Public Class CGXT
     Dim cf As Short
     ''' <summary>
     ''' Fills the report for the section at GridM row FB with one row per child item. Any exception
-    ''' ends the fill without a message, and the steps after the failing one do not run, including
-    ''' restoring redraw and hiding the progress bar.
+    ''' ends the fill with a message box, after redraw is restored and the progress bar is hidden.
     ''' </summary>
     Public Sub ZJXMFJB(ByVal FB As Double)
         Try
@@ -115,6 +114,9 @@ Partial Public Class CGXT
             Grid1.Refresh()
             FrmMAIN.ToolStripProgressBar1.Visible = False
         Catch ex As Exception
+            Grid1.AutoRedraw = True
+            FrmMAIN.ToolStripProgressBar1.Visible = False
+            MsgBox(ex.ToString)
         End Try
 
     End Sub
@@ -238,6 +240,9 @@ Partial Public Class CGXT
             Grid1.Refresh()
             FrmMAIN.ToolStripProgressBar1.Visible = False
         Catch ex As Exception
+            Grid1.AutoRedraw = True
+            FrmMAIN.ToolStripProgressBar1.Visible = False
+            MsgBox(ex.ToString)
         End Try
 
     End Sub
