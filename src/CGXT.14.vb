@@ -366,7 +366,7 @@ Partial Public Class CGXT
                                             clmc1 = JXBG(6)
                                             If clmc1 = "粉煤灰" Then
                                                 sysl1 = Val(sysl(k * 3 + 1)) * Val(sysl(k * 3 + 2))
-                                                Grid1.Cell(i + 5, 12).Text = FormatNumber(sysl1 * Bjz5, 2, TriState.True, TriState.False, TriState.False)
+                                                Grid1.Cell(i + 5, 12).Text = Grid1.Cell(i + 5, 12).DoubleValue + FormatNumber(sysl1 * Bjz5, 2, TriState.True, TriState.False, TriState.False)
                                             End If
                                         Next k
                                         Exit For
@@ -405,9 +405,9 @@ Partial Public Class CGXT
                             ' unlike machine hours.
                             Bjr = Val(gcl(x * 5 + 2)) * Val(gcl(x * 5 + 3)) * sBZ(0) * sBZ(2)
                             With FJXK.GRID1
-                                ' This search starts at row 2 and has no Exit For, so every row
+                                ' This search starts at row 1 and has no Exit For, so every row
                                 ' with the code adds. Field 3 is the factor read.
-                                For j = 2 To .Rows - 1
+                                For j = 1 To .Rows - 1
                                     If .Cell(j, 1).Text = gcl(x * 5) Then
                                         CLMC = Split(.Cell(j, 12).Text, ",")
                                         Bjr1 = Val(CLMC(3)) * Bjr '每个工程子项的工料表中的材料含量
