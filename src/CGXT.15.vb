@@ -73,14 +73,14 @@ Partial Public Class CGXT
                         If Val(Grid1.Cell(12 + f * 13, 7).Text) = 0 Then Grid1.Cell(12 + f * 13, 7).Text = ""
                     Next
                     f = f + 1
-                    ' Two blocks are 26 rows, so a page break follows every second block, up to
-                    ' six breaks.
+                    ' Two blocks are 26 rows, so a page break follows every second block.
                     If f = 2 Then Grid1.HPageBreaks.Add(26)
                     If f = 4 Then Grid1.HPageBreaks.Add(52)
                     If f = 6 Then Grid1.HPageBreaks.Add(78)
                     If f = 8 Then Grid1.HPageBreaks.Add(104)
                     If f = 10 Then Grid1.HPageBreaks.Add(130)
                     If f = 12 Then Grid1.HPageBreaks.Add(156)
+                    If f > 12 And f Mod 2 = 0 Then Grid1.HPageBreaks.Add(f * 13)
                     ' A fresh copy of the layout is pasted after every block, including the last,
                     ' so one unused block is always left at the end.
                     Grid1.Rows = Grid1.Rows + 13
@@ -164,7 +164,7 @@ Partial Public Class CGXT
             For m = 1 To FCGXT.Grid1.Rows - 1
                 For n = 1 To FCGXT.Grid1.Cols - 1
                     Select Case FCGXT.Grid1.Cell(m, n).Text
-                        Case "{SGDJ}" : FCGXT.Grid1.Cell(m, n).Text = Round(dj1xj + dj2xj, 2)
+                        Case "{SGDJ}" : FCGXT.Grid1.Cell(m, n).Text = Round(dj1xj + dj2xj + Round(.Cell(20, 3).DoubleValue * .Cell(20, 4).DoubleValue / 100, 3), 2)
                     End Select
                 Next
             Next
