@@ -125,8 +125,7 @@ Partial Public Class CGXT
                         Case "A3"
                             .PaperSize = 8 '.xlPaperA3
                     End Select
-                    ' With 8 columns and 41 rows this gives "A1:G40". The pl function only maps 1
-                    ' to 26 to letters; larger numbers come back as digits.
+                    ' With 8 columns and 41 rows this gives "A1:G40". pl maps 27 to "AA" and so on.
                     .PrintArea = "A1:" & pl(Grid1.Cols - 1) & (Grid1.Rows - 1)
                     If Grid1.PageSetup.PrintTitleRows > 0 Then
 
@@ -149,7 +148,9 @@ Partial Public Class CGXT
 
 
             myExcel.DisplayAlerts = True
+            Err.Clear()
             myBook.SaveAs(SaveFileDialog1.FileName, True)
+            Dim saveFailed As Boolean = (Err.Number <> 0)
 
 
             ' Excel is quit first, then the references are dropped and a collection is forced, so
@@ -159,11 +160,15 @@ Partial Public Class CGXT
             myBook = Nothing
             myExcel = Nothing
             GC.Collect()
-            If FYXZSZ.CheckBox2.Checked = True Then
+            If FYXZSZ.CheckBox2.Checked = True And Not saveFailed Then
 
                 System.Diagnostics.Process.Start(SaveFileDialog1.FileName)
             End If
-            MsgBox("导出EXCEL完成！请仔细核对。", MsgBoxStyle.Information)
+            If saveFailed Then
+                MsgBox("导出EXCEL失败！", MsgBoxStyle.Exclamation)
+            Else
+                MsgBox("导出EXCEL完成！请仔细核对。", MsgBoxStyle.Information)
+            End If
 
         Else
 
@@ -230,6 +235,8 @@ Partial Public Class CGXT
                 aa = "Y"
             Case 26
                 aa = "Z"
+            Case Else
+                If Val(aa) > 26 Then aa = pl(CStr(Int((Val(aa) - 1) / 26))) & pl(CStr((Val(aa) - 1) Mod 26 + 1))
         End Select
         Return aa
     End Function
@@ -247,6 +254,12 @@ Partial Public Class CGXT
         myExcel = CreateObject("Excel.Application")
         myExcel.DisplayAlerts = False
         myBook = myExcel.Workbooks.Open(Application.StartupPath & "\TEMP\" & m_Tree.FindNode(Grid2.ActiveCell.Row + 1).Text & ss & ".xls")
+        myBook.Close(False)
+        myExcel.Quit()
+        mysheet = Nothing
+        myBook = Nothing
+        myExcel = Nothing
+        GC.Collect()
 
     End Sub
 
