@@ -13,15 +13,15 @@ Partial Public Class CGXT
         ' and that field keeps its value between calls.
         Dim STR = ComboBox2.Text
         ' Items are built as "row-text" by NumericUpDown2_ValueChanged, so STRSZ(0) is the GridM
-        ' row number and STRSZ(1) the item text. A dash inside the item text cuts STRSZ(1) short
-        ' at that dash. The placeholder "请下拉选择" has no dash, so STRSZ(1) fails, and On Error
-        ' Resume Next moves on to the next line.
-        Dim STRSZ() As String = STR.Split("-")
+        ' row number and STRSZ(1) the item text. A dash inside the item text stays in STRSZ(1).
+        ' The placeholder "请下拉选择" has no dash, so STRSZ holds a single element.
+        Dim STRSZ() As String = STR.Split(New Char() {"-"c}, 2)
         Dim mnode As Node
         ' The tree node is looked up at the active Grid2 row plus one.
         mnode = m_Tree.FindNode(Grid2.ActiveCell.Row + 1)
         If mnode.Text = "(3)概算工程量清单" Then
             With FXMQD.GridM
+                If STRSZ.Length < 2 Then Exit Sub
                 ' A row counts as an independent-cost item if column 6 reads "独立费用" or the column
                 ' 19 tag is "15". This check wins over the install/building split.
                 If .Cell(STRSZ(0), 6).Text = "独立费用" Or .Cell(STRSZ(0), 19).Tag = "15" Then
@@ -109,9 +109,8 @@ Partial Public Class CGXT
         Dim WJ As String
         For Each WJ In My.Computer.FileSystem.GetFiles(Application.StartupPath & "\FLEXGRID\" & Label5.Text & "\")
             WJM = WJ.Split("\"c, "/"c)
-            ' Only the last character is tested, so any file name ending in "x" is listed, not
-            ' just .flx files.
-            If Strings.Right(WJM(WJM.Length - 1), 1) = "x" Then
+            ' Only file names ending in ".flx" are listed.
+            If Strings.Right(WJM(WJM.Length - 1), 4) = ".flx" Then
                 ComboBox1.Items().Add(Replace(WJM(WJM.Length - 1), ".flx", ""))
             End If
         Next
@@ -139,6 +138,10 @@ Partial Public Class CGXT
         Dim b As New SolidBrush(Color.Black)
         g.DrawRectangle(p, tabArea)
         g.DrawString(CType(sender, TabControl).TabPages(e.Index).Text, f, b, tabTextArea, sf)
+        sf.Dispose()
+        p.Dispose()
+        f.Dispose()
+        b.Dispose()
     End Sub
 
 
@@ -215,7 +218,7 @@ Partial Public Class CGXT
                 Else
                     With FHNTK.BG_HNT
                         For i = 1 To .Rows - 1
-                            SSBN = CGHNTFY(.Cell(i, 3).Text).Split("┆")
+                            SSBN = CGHNTFY(.Cell(i, 1).Text).Split("┆")
                             Grid4.AddItem("1" & Chr(9) & .Cell(i, 1).Text & Chr(9) & .Cell(i, 3).Text & Chr(9) & Chr(9) & SSBN(12), False)
                         Next
                     End With
