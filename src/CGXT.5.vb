@@ -309,6 +309,7 @@ Partial Public Class CGXT
             ' The same one-row offset applies here, between Grid5 and m_BZTree.
             findnode = m_BZTree.FindNode(Grid5.ActiveCell.Row + 1)
             nodeText = findnode.Text
+            nodeText = (nodeText & "").PadRight(4)
             Dim parentText As String
             parentText = findnode.Parent.Text
             Dim grandText As String
