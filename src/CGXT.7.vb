@@ -66,7 +66,7 @@ Partial Public Class CGXT
                     ' three columns.
                     Grid1.Cell(9, 5).Text = MyGrid.Cell(i, 17).Text
                     Grid1.Cell(9, 6).Text = Grid1.Cell(9, 3).DoubleValue + Grid1.Cell(9, 4).DoubleValue + Grid1.Cell(9, 5).DoubleValue
-                    If Grid1.Cell(9, 3).Text = "0" Then Grid1.Cell(9, 3).Text = ""
+                    If Grid1.Cell(9, 5).Text = "0" Then Grid1.Cell(9, 5).Text = ""
                     If Grid1.Cell(9, 6).Text = "0" Then Grid1.Cell(9, 6).Text = ""
                 ElseIf MyGrid.Cell(i, 19).Tag = "16" Then
                     Grid1.Cell(11, 6).Text = MyGrid.Cell(i, 17).Text
@@ -136,7 +136,7 @@ Partial Public Class CGXT
                 ElseIf MyGrid.Cell(i, 6).Text = "独立费用" Then
                     Grid1.Cell(9, 5).Text = MyGrid.Cell(i, 17).Text
                     Grid1.Cell(9, 6).Text = Grid1.Cell(9, 3).DoubleValue + Grid1.Cell(9, 4).DoubleValue + Grid1.Cell(9, 5).DoubleValue
-                    If Grid1.Cell(9, 3).Text = "0" Then Grid1.Cell(9, 3).Text = ""
+                    If Grid1.Cell(9, 5).Text = "0" Then Grid1.Cell(9, 5).Text = ""
                     If Grid1.Cell(9, 6).Text = "0" Then Grid1.Cell(9, 6).Text = ""
                 ElseIf MyGrid.Cell(i, 6).Text = "预备费(工程部分)" Then
                     Grid1.Cell(11, 6).Text = MyGrid.Cell(i, 17).Text
