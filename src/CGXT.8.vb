@@ -108,6 +108,7 @@ Partial Public Class CGXT
                     Grid1.Cell(5, 8).Text = .Cell(FB, 17).Text
                 Else
                     Grid1.Cell(5, 1).Text = .Cell(FB, 3).Text
+                    Grid1.Cell(5, 2).Text = .Cell(FB, 5).Text
                     Grid1.Cell(5, 3).Text = .Cell(FB, 6).Text
                     Grid1.Cell(5, 4).Text = .Cell(FB, 10).Text
                     Grid1.Cell(5, 5).Text = .Cell(FB, 12).Text
@@ -249,7 +250,7 @@ Partial Public Class CGXT
                                 Grid1.Cell(j, 10).Text = .Cell(FB + k, 20).Text
                             End If
 
-                            If Grid1.Cell(j, 9).Text <> "" Then
+                            If Grid1.Cell(j, 10).Text <> "" Then
                                 Grid1.Row(j).AutoFit()
                                 If Grid1.Row(j).Height < 28 Then
                                     Grid1.Row(j).Height = 28
@@ -301,7 +302,7 @@ Partial Public Class CGXT
                                     Grid1.Cell(j, 7).Text = .Cell(FB + k, 20).Text
                                 End If
 
-                                If Grid1.Cell(j, 9).Text <> "" Then
+                                If Grid1.Cell(j, 7).Text <> "" Then
                                     Grid1.Row(j).AutoFit()
                                     If Grid1.Row(j).Height < 28 Then
                                         Grid1.Row(j).Height = 28
@@ -331,7 +332,7 @@ Partial Public Class CGXT
                                     Grid1.Cell(j, 8).Text = .Cell(FB + k, 20).Text
                                 End If
 
-                                If Grid1.Cell(j, 9).Text <> "" Then
+                                If Grid1.Cell(j, 8).Text <> "" Then
                                     Grid1.Row(j).AutoFit()
                                     If Grid1.Row(j).Height < 28 Then
                                         Grid1.Row(j).Height = 28
@@ -366,7 +367,7 @@ Partial Public Class CGXT
                                 Grid1.Cell(j, 7).Text = .Cell(FB + k, 20).Text
                             End If
 
-                            If Grid1.Cell(j, 9).Text <> "" Then
+                            If Grid1.Cell(j, 7).Text <> "" Then
                                 Grid1.Row(j).AutoFit()
                                 If Grid1.Row(j).Height < 28 Then
                                     Grid1.Row(j).Height = 28
@@ -396,7 +397,7 @@ Partial Public Class CGXT
                                 Grid1.Cell(j, 8).Text = .Cell(FB + k, 20).Text
                             End If
 
-                            If Grid1.Cell(j, 9).Text <> "" Then
+                            If Grid1.Cell(j, 8).Text <> "" Then
                                 Grid1.Row(j).AutoFit()
                                 If Grid1.Row(j).Height < 28 Then
                                     Grid1.Row(j).Height = 28
