@@ -15,6 +15,7 @@ Partial Public Class CG_QD
                 If pd = True Then Exit For
             Next
             LSH = 0
+            If pd = True Then
             With FJXK.GRID1
                 For i = 1 To (.Rows - 1)
                     ' Only rows with a positive quantity in column 15 and for which DM.gljfl
@@ -71,6 +72,7 @@ Partial Public Class CG_QD
             End With
             ' Remove the template. With no rows added (LSH=0), this deletes row m itself.
             .Row(m + LSH).Delete()
+            End If
             For m = 1 To (.Rows - 1)
                 For n = 1 To (.Cols - 1)
                     .Cell(m, n).Text = CGXTR(.Cell(m, n).Text)
