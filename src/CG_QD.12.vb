@@ -79,6 +79,7 @@ Partial Public Class CG_QD
                         SGJX = gf1.Split("┆")
                         Dim gf2 As String = CGJXFY(.Cell(i, 3).Text)
                         JZSGGF = gf2.Split("┆")
+                        JZSGLF = Nothing : T1 = Nothing
                         JZSGLF = JZSGGF(2).Split(",")
                         T1 = JZSGGF(3).Split(",")
                         LSH = LSH + 1
@@ -87,10 +88,10 @@ Partial Public Class CG_QD
                         ' For example, with m = 5 and jxhs = 1, the first block takes rows 5-6 and
                         ' pushes the template to 7. The second block then takes rows 7-8.
                         FCGXT.Grid1.InsertRow(m + (jxhs + 1) * (LSH - 1), 1 + jxhs)
-                        ' Only the template's first row is copied into the new block's first row.
-                        FCGXT.Grid1.Range(m + (jxhs + 1) * LSH, 1, m + (jxhs + 1) * LSH, FCGXT.Grid1.Cols - 1).CopyData()
+                        ' All of the template's rows are copied into the new block's rows.
+                        FCGXT.Grid1.Range(m + (jxhs + 1) * LSH, 1, m + (jxhs + 1) * LSH + jxhs, FCGXT.Grid1.Cols - 1).CopyData()
                         For cf = 1 To 2
-                            FCGXT.Grid1.Range(m + (jxhs + 1) * (LSH - 1), 1, m + (jxhs + 1) * (LSH - 1), FCGXT.Grid1.Cols - 1).PasteData()
+                            FCGXT.Grid1.Range(m + (jxhs + 1) * (LSH - 1), 1, m + (jxhs + 1) * (LSH - 1) + jxhs, FCGXT.Grid1.Cols - 1).PasteData()
                         Next
                         For n = 1 To FCGXT.Grid1.Cols - 1
                             Select Case FCGXT.Grid1.Cell(m + (jxhs + 1) * (LSH - 1), n).Text
@@ -193,9 +194,9 @@ Partial Public Class CG_QD
                         Next
                     End If
                 Next
-                ' This removes the template row, which now lies just below the last block. With no
-                ' qualifying machine, LSH is 0 and row m itself is deleted.
-                FCGXT.Grid1.Range(m + (jxhs + 1) * LSH, 1, m + (jxhs + 1) * LSH, FCGXT.Grid1.Cols - 1).DeleteByRow()
+                ' This removes the template rows, which now lie just below the last block. With no
+                ' qualifying machine, LSH is 0 and the rows from m itself are deleted.
+                FCGXT.Grid1.Range(m + (jxhs + 1) * LSH, 1, m + (jxhs + 1) * LSH + jxhs, FCGXT.Grid1.Cols - 1).DeleteByRow()
             End With
             ' This pass runs over every cell, including the ones just filled, so it has to come
             ' last.
