@@ -269,6 +269,7 @@ Partial Public Class CG_QD
 						bazzl = 0
 						bmjl = 0
 						bazhlj2 = 0
+						bachl = 0
                         ' Only complete triples are read, so an empty column 12 runs no iteration.
                         ' The material's category is field 6 of its CGCLCX record.
                         For j = 0 To qdz.Length / 3 - 1
@@ -569,6 +570,7 @@ Partial Public Class CG_QD
                     bazzl = 0
                     bmjl = 0
                     bazhlj2 = 0
+                    bachl = 0
                     For j = 0 To qdz.Length / 3 - 1
                         qdjsfy = Split(CGCLCX(qdz(3 * j)), "┆")
                         Select Case qdjsfy(6)
