@@ -37,6 +37,7 @@ Partial Public Class CG_QD
         With FCGXT.Grid1
             .AutoRedraw = False
             FGC1 = FJGCL.Grid1
+            If pd = True Then
             ' Source row 0 is skipped, and data rows run from 1 to Rows - 1 in order, so the
             ' report keeps the source order.
             For i = 1 To FGC1.Rows - 1
@@ -68,6 +69,7 @@ Partial Public Class CG_QD
             ' source nothing is inserted and LSH stays 0, so this deletes the template row itself
             ' and the section disappears from the report.
             .Row(m + LSH).Delete()
+            End If
             ' This pass covers every cell of the grid, including the rows just filled, so source
             ' values also go through CGXTR.
             For m = 1 To FCGXT.Grid1.Rows - 1
@@ -92,6 +94,7 @@ Partial Public Class CG_QD
                 If pd = True Then Exit For
             Next
             LSH = 0
+            If pd = True Then
             With FJGJX.Grid1
                 For i = 1 To .Rows - 1
                     LSH = LSH + 1
@@ -123,6 +126,7 @@ Partial Public Class CG_QD
                 Next
             End With
             .Row(m + LSH).Delete()
+            End If
 
             For m = 1 To FCGXT.Grid1.Rows - 1
                 For n = 1 To FCGXT.Grid1.Cols - 1
@@ -145,6 +149,7 @@ Partial Public Class CG_QD
                 If pd = True Then Exit For
             Next
             LSH = 0
+            If pd = True Then
             ' This reads FJGJX.Grid1 like Jgjx, but with a five-column layout keyed on {XMMC}.
             With FJGJX.Grid1
                 For i = 1 To .Rows - 1
@@ -167,6 +172,7 @@ Partial Public Class CG_QD
             End With
 
             .Row(m + LSH).Delete()
+            End If
 
             For m = 1 To FCGXT.Grid1.Rows - 1
                 For n = 1 To FCGXT.Grid1.Cols - 1
@@ -190,6 +196,7 @@ Partial Public Class CG_QD
                 If pd = True Then Exit For
             Next
             LSH = 0
+            If pd = True Then
             With FJRG.Grid1
                 For i = 1 To .Rows - 1
                     LSH = LSH + 1
@@ -212,6 +219,7 @@ Partial Public Class CG_QD
             End With
 
             .Row(m + LSH).Delete()
+            End If
 
             For m = 1 To FCGXT.Grid1.Rows - 1
                 For n = 1 To FCGXT.Grid1.Cols - 1
@@ -235,6 +243,7 @@ Partial Public Class CG_QD
                 If pd = True Then Exit For
             Next
             LSH = 0
+            If pd = True Then
             Dim FM As Grid = FXMQD.GridM
             With FM
                 For i = 1 To .Rows - 1
@@ -273,6 +282,7 @@ Partial Public Class CG_QD
             FM = Nothing
 
             .Row(m + LSH).Delete()
+            End If
 
             For m = 1 To FCGXT.Grid1.Rows - 1
                 For n = 1 To FCGXT.Grid1.Cols - 1
