@@ -92,10 +92,10 @@ Partial Public Class CG_QD
                 If .Cell(bd, 23).Text = "暂列金额" Or .Cell(bd, 23).Text = "备用金" Then
                     ' Only the last 暂列金额 or 备用金 row is kept, as each match overwrites the one
                     ' before.
-                    yhjehj = .Cell(bd, 17).DoubleValue
+                    yhjehj = FormatNumber(.Cell(bd, 17).DoubleValue / zt, FCGXT.NumericUpDown3.Value, VB.TriState.True, VB.TriState.False, VB.TriState.False)
                 ElseIf .Cell(bd, 23).Text = "优惠金额" Then
                     ' The discount row may hold a negative amount, so its absolute value is used.
-                    yhje = Math.Abs(.Cell(bd, 17).DoubleValue)
+                    yhje = Math.Abs(.Cell(bd, 17).DoubleValue) / zt
                 End If
             Next
             ' When the template has no {JE} cell, ygssj stays 0 and the overall total is built
@@ -119,9 +119,9 @@ Partial Public Class CG_QD
                         Case "{JATBZBJDX}" : FCGXT.Grid1.Cell(m, n).Text = CLDX.DaXie(fj * zt)
                         Case "{SBTBZBJDX}" : FCGXT.Grid1.Cell(m, n).Text = CLDX.DaXie(xz * zt)
                         Case "{TBRHJ}" : FCGXT.Grid1.Cell(m, n).Text = sss - yhjehj
-                        ' bd still holds the last child row from the loop above. The rate is the
-                        ' discount over the total before discount, less the provisional sum.
-                        Case "{ZHYHL}" : FCGXT.Grid1.Cell(m, n).Text = FormatNumber((yhje / (FXMQD.GridM.Cell(bd, 17).DoubleValue + FXMQD.GridM.Cell(bd, 18).DoubleValue - yhjehj + yhje)) * 100, 2, , , ) & "%"
+                        ' The rate is the discount over row le's total before discount, less the
+                        ' provisional sum.
+                        Case "{ZHYHL}" : FCGXT.Grid1.Cell(m, n).Text = FormatNumber((yhje / ((FXMQD.GridM.Cell(le, 17).DoubleValue + FXMQD.GridM.Cell(le, 18).DoubleValue) / zt - yhjehj + yhje)) * 100, 2, , , ) & "%"
                     End Select
                 Next
             Next
@@ -150,7 +150,7 @@ Partial Public Class CG_QD
                 If .Cell(ic, 47).Text = "1" Then
                     tje = tje - .Cell(ic, 46).DoubleValue
                     zt = zt - .Cell(ic, 17).DoubleValue - .Cell(ic, 18).DoubleValue
-                    tj = tj - .Cell(ic, 17).DoubleValue - .Cell(ic, 18).DoubleValue
+                    tj = tj - .Cell(ic, 46).DoubleValue
                 End If
             Next
         End With
