@@ -223,11 +223,11 @@ Partial Public Class CG_QD
                             dezcbhsj = "" '把它设为空
                             DEZCBH = gscz1(22).Split(","c)
                             ' Element 0 is skipped, so ",A,B" prints as "A+B".
-                            For k = 1 To DEZCBH.Length - 1
-                                If k = 1 Then
-                                    dezcbhsj = DEZCBH(k)
+                            For kz As Integer = 1 To DEZCBH.Length - 1
+                                If kz = 1 Then
+                                    dezcbhsj = DEZCBH(kz)
                                 Else
-                                    dezcbhsj = dezcbhsj & "+" & DEZCBH(k)
+                                    dezcbhsj = dezcbhsj & "+" & DEZCBH(kz)
                                 End If
                             Next
                             FCGXT.Grid1.Cell(m + LSH - 1, n).Text = dezcbhsj
