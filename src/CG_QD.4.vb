@@ -63,12 +63,13 @@ Partial Public Class CG_QD
                     Next
 
                     ' A 引用单价 row takes its labour and machine figures from the row whose column 2
-                    ' Tag equals this row's column 15 Tag. SRR is declared outside the loop, so if
-                    ' no row matches it keeps the previous item's values.
+                    ' Tag equals this row's column 15 Tag. SRR is emptied before the search, so if
+                    ' no row matches the labour and machine figures print blank.
                     If g1.Cell(FB + i, 23).Text = "引用单价" Then
                         Dim INDEX As Integer = g1.Cell(FB + i, 15).Tag '定额的序号
+                        SRR = New String() {"", "", ""}
                         For aa = 1 To g1.Rows - 1
-                            If g1.Cell(aa, 2).Tag = INDEX Then
+                            If IsNumeric(g1.Cell(aa, 2).Tag) AndAlso g1.Cell(aa, 2).Tag = INDEX Then
                                 SRR = FXMQD.GridM.Cell(aa, 25).Text.Split(",")
                                 Exit For
                             End If
@@ -272,8 +273,9 @@ Partial Public Class CG_QD
                     Next
                     If g1.Cell(FB + i, 23).Text = "引用单价" Then
                         Dim INDEX As Integer = g1.Cell(FB + i, 15).Tag '定额的序号
+                        SRR = New String() {"", "", ""}
                         For aa = 1 To g1.Rows - 1
-                            If g1.Cell(aa, 2).Tag = INDEX Then
+                            If IsNumeric(g1.Cell(aa, 2).Tag) AndAlso g1.Cell(aa, 2).Tag = INDEX Then
                                 SRR = FXMQD.GridM.Cell(aa, 25).Text.Split(",")
                                 Exit For
                             End If
