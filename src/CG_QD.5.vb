@@ -323,6 +323,9 @@ Partial Public Class CG_QD
             FCGXT.Grid1.Refresh()
             FrmMAIN.ToolStripProgressBar1.Visible = False
         Catch ex As Exception
+            FCGXT.Grid1.AutoRedraw = True
+            FCGXT.Grid1.Refresh()
+            FrmMAIN.ToolStripProgressBar1.Visible = False
             MsgBox(ex.ToString)
         End Try
     End Sub
