@@ -21,7 +21,7 @@ Partial Public Class CG_QD
                 '标准预算单价分析-分析第一行
                 If .Cell(i, 1).Text = "1" And pd Then
                     LSH = LSH + 1
-                    Dim AR() As String
+                    Dim AR() As String = {"", "", "", "", ""}
                     '查找该单价下的材料行
                     For j = 1 To FCLK.GRID1.Rows - 1
                         If FCLK.GRID1.Cell(j, 1).Text = .Cell(i, 2).Text Then Exit For
