@@ -139,6 +139,9 @@ Partial Public Class CG_QD
                                 If .Cell(e, 5).Tag = le Then
                                     o = o + a
                                 End If
+                                If jcsz = 1 Then
+                                    FCGXT.Grid1.Cell(m + LSH - 1, n).FontSize = FCGXT.Grid1.Cell(m + LSH - 1, n).FontSize - 2
+                                End If
                             Case Is = "{SBJE}"
 
                                 f = FormatNumber((.Cell(e, 18).DoubleValue / t), FCGXT.NumericUpDown3.Value, vbTrue, vbFalse, vbFalse)
@@ -146,6 +149,9 @@ Partial Public Class CG_QD
                                 FCGXT.Grid1.Cell(m + LSH - 1, n).Text = f
                                 If .Cell(e, 5).Tag = le Then
                                     s = s + f
+                                End If
+                                If jcsz = 1 Then
+                                    FCGXT.Grid1.Cell(m + LSH - 1, n).FontSize = FCGXT.Grid1.Cell(m + LSH - 1, n).FontSize - 2
                                 End If
                             Case Is = "{BZ}" '条件为备注
                                 Dim bz1 As String
@@ -199,13 +205,13 @@ Partial Public Class CG_QD
                             FCGXT.Grid1.Cell(m, n).Text = FCGXT.ComboBox8.Text '金额单位
                         Case Is = "{ZLJE}"
 
-                            ' z is written exactly as read from column 17, without division by t.
-                            FCGXT.Grid1.Cell(m, n).Text = z
+                            ' z is read from column 17 and written after division by t.
+                            FCGXT.Grid1.Cell(m, n).Text = z / t
                         Case Is = "{TBZBJ}"
 
-                            ' Here the bid total is rounded to whole units. bjhzb0 writes it
+                            ' Here the bid total is rounded to the chosen decimals. bjhzb0 writes it
                             ' unformatted.
-                            FCGXT.Grid1.Cell(m, n).Text = FormatNumber(y, 0, vbTrue, vbFalse, vbFalse) '投标合计
+                            FCGXT.Grid1.Cell(m, n).Text = FormatNumber(y, FCGXT.NumericUpDown3.Value, vbTrue, vbFalse, vbFalse) '投标合计
                         Case Is = "{JATBZBJ}"
 
                             FCGXT.Grid1.Cell(m, n).Text = o '投标合计
@@ -224,8 +230,8 @@ Partial Public Class CG_QD
                             FCGXT.Grid1.Cell(m, n).Text = CLDX.DaXie(s * t)
                         Case Is = "{TBRHJ}" '投标比暂列增加
 
-                            ' y is in the selected unit, while z is the raw column 17 value.
-                            FCGXT.Grid1.Cell(m, n).Text = y - z
+                            ' y is in the selected unit, so z from column 17 is divided by t too.
+                            FCGXT.Grid1.Cell(m, n).Text = y - z / t
 
                         Case Is = "{ZHYHL}" '综合优惠率
 
@@ -399,7 +405,7 @@ Partial Public Class CG_QD
                             FCGXT.Grid1.Cell(m, n).Text = FCGXT.ComboBox8.Text '金额单位
                         Case Is = "{ZLJE}"
 
-                            FCGXT.Grid1.Cell(m, n).Text = z
+                            FCGXT.Grid1.Cell(m, n).Text = z / t
                         Case Is = "{TBZBJ}"
 
                             FCGXT.Grid1.Cell(m, n).Text = y '投标合计
@@ -418,7 +424,7 @@ Partial Public Class CG_QD
                             FCGXT.Grid1.Cell(m, n).Text = CLDX.DaXie(s * t)
                         Case Is = "{TBRHJ}" '投标比暂列增加
 
-                            FCGXT.Grid1.Cell(m, n).Text = y - z
+                            FCGXT.Grid1.Cell(m, n).Text = y - z / t
 
                         Case Is = "{ZHYHL}" '综合优惠率
 
