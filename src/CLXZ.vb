@@ -549,7 +549,10 @@ Public Class CLXZ
             Grid2.Refresh()
             Exit Sub
         Catch ex As Exception
-
+            Grid2.AutoRedraw = True
+            Grid2.Refresh()
+            If CNN.State = ADODB.ObjectStateEnum.adStateOpen Then CNN.Close()
+            MsgBox(ex.Message)
         End Try
     End Sub
     ''' <summary>
@@ -631,6 +634,11 @@ Public Class CLXZ
 
         If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         rs.Open(cmd)
+        If rs.State <> ADODB.ObjectStateEnum.adStateOpen Then
+            Grid4.AutoRedraw = True
+            Grid4.Refresh()
+            Exit Sub
+        End If
         k = 1
         Do While Not rs.EOF
             Grid4.Cell(k, 1).Text = rs.Fields("电算号").Value
