@@ -98,6 +98,7 @@ Partial Public Class CXJS
                     ' Column 12 holds triples of code, quantity and factor.
                     For j = 0 To sk.Length / 3 - 1
                         vdlh = sk(j * 3)
+                        HNTJFDJS = 0 : HNTCBDJS = 0
                         For k = 1 To FCLK.GRID1.Rows - 1
                             If FCLK.GRID1.Cell(k, 1).Text = vdlh Then
                                 HNTJFDJS = FCLK.GRID1.Cell(k, 5).DoubleValue
@@ -188,6 +189,7 @@ Partial Public Class CXJS
                     .Cell(i, 9).Text = jxzffy
                     jxfy = 0
                     vjxdm = 0
+                    jxzffyjj = 0
                     If .Cell(i, 12).Text <> "" Then
                         jjs = Split(.Cell(i, 12).Text, ",")
                         ' Column 12 holds pairs of code and quantity.
