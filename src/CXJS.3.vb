@@ -354,12 +354,9 @@ Partial Public Class CXJS
                         ' the other fee variables keep only the last one.
                         DECLF += Val(LJF)
                         FBLXSM = FBLXSM & "," & ZZM & "," & FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)), r) & "," & LJJS
-                        ' Round here is Math.Round, which rounds a half to even, while the fee
-                        ' beside it uses FormatNumber, which rounds a half away from zero. It also
-                        ' uses the unrounded rate. So Round(0.125, 2) gives 0.12 where
-                        ' FormatNumber gives 0.13, and this C0030 amount can differ from LJF by
-                        ' 0.01.
-                        FBLXSM_CL = FBLXSM_CL & ",C0030," & Round(LJJS * Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, 2) & ",1"
+                        ' The C0030 amount is LJF itself, so it uses the same rounded rate and
+                        ' the same rounding as the fee.
+                        FBLXSM_CL = FBLXSM_CL & ",C0030," & LJF & ",1"
                     Case 22
                         Select Case BZCS
                             Case "浙江水利安装"
@@ -374,13 +371,13 @@ Partial Public Class CXJS
                                 DECLF += Val(ASF)
                         End Select
                         FBLXSM = FBLXSM & "," & ZZM & "," & FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)), r) & "," & ASJS
-                        FBLXSM_CL = FBLXSM_CL & ",C0030," & Round(ASJS * Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, 2) & ",1"
+                        FBLXSM_CL = FBLXSM_CL & ",C0030," & ASF & ",1"
                     Case 23
                         JXJS = RGF
                         JXFY = FormatNumber(RGF * CDbl(FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, r)), 2, TriState.True, TriState.False, TriState.False)
                         DECLF += Val(JXFY)
                         FBLXSM = FBLXSM & "," & ZZM & "," & FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)), r) & "," & JXJS
-                        FBLXSM_CL = FBLXSM_CL & ",C0030," & Round(JXJS * Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, 2) & ",1"
+                        FBLXSM_CL = FBLXSM_CL & ",C0030," & JXFY & ",1"
                     ' WJF is not added to the DE totals. It enters ZJGCF and ZJF directly, and a
                     ' later class-26 or class-27 item overwrites an earlier one.
                     Case 26
@@ -388,7 +385,7 @@ Partial Public Class CXJS
                         WJF = FormatNumber(WJJS * CDbl(FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, r)), 2, TriState.True, TriState.False, TriState.False)
                         QTJS = WJJS
                         FBLXSM = FBLXSM & "," & ZZM & "," & FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)), r) & "," & WJJS
-                        FBLXSM_CL = FBLXSM_CL & ",C0030," & Round(WJJS * Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, 2) & ",1"
+                        FBLXSM_CL = FBLXSM_CL & ",C0030," & WJF & ",1"
                     ' Class 27 adds no C0030 entry to FBLXSM_CL.
                     Case 27
                         WJJS = RGF + CLF + JXF - JXY_HNT
@@ -400,19 +397,19 @@ Partial Public Class CXJS
                         RGFY = FormatNumber(Val(RGJS) * CDbl(FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, r)), 2, TriState.True, TriState.False, TriState.False)
                         DEJXF += Val(RGFY)
                         FBLXSM = FBLXSM & "," & ZZM & "," & FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)), r) & "," & RGJS
-                        FBLXSM_CL = FBLXSM_CL & ",J0005," & Round(RGJS * Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, 2) & ",1"
+                        FBLXSM_CL = FBLXSM_CL & ",J0005," & RGFY & ",1"
                     Case 32
                         CLJS = Val(RGF)
                         CLFY = FormatNumber(Val(CLJS) * CDbl(FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, r)), 2, TriState.True, TriState.False, TriState.False)
                         DEJXF += CLFY
                         FBLXSM = FBLXSM & "," & ZZM & "," & FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)), r) & "," & CLJS
-                        FBLXSM_CL = FBLXSM_CL & ",J0005," & Round(CLJS * Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, 2) & ",1"
+                        FBLXSM_CL = FBLXSM_CL & ",J0005," & CLFY & ",1"
                     Case 33
                         QTJS = CLF + Val(JXF) - Val(JXY_HNT)
                         QTFY = FormatNumber(Val(QTJS) * CDbl(FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, r)), 2, TriState.True, TriState.False, TriState.False)
                         DEJXF += QTFY
                         FBLXSM = FBLXSM & "," & ZZM & "," & FormatNumber(Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)), r) & "," & QTJS
-                        FBLXSM_CL = FBLXSM_CL & ",J0005," & Round(QTJS * Val(CCM(x * 5 + 2)) * Val(CCM(x * 5 + 3)) / 100, 2) & ",1"
+                        FBLXSM_CL = FBLXSM_CL & ",J0005," & QTFY & ",1"
                 End Select
             Next
 
@@ -486,12 +483,11 @@ Partial Public Class CXJS
                     JGF = RGFFL & "," & RGFHJJSFL & "," & JXFHJJSFL & "," & JSJBCS & "," & JXYZJFL & "," & QJYTJZCSFL & "," & JYJSKZXSJZJXCSFL & "," & XW1 & "," & XW2
                 End If
                 FLZ = Split(JGF, ",") '分部费率
-                ' CSng narrows the sum to Single before rounding, so large totals lose cents. For
-                ' example, 1234567.89 becomes 1234567.875 as Single and is written as 1234567.88.
-                ZJGCF = FormatNumber(CSng(Val(RGF) + Val(CLF) + Val(JXF) + WJF), 2, TriState.True, TriState.False, TriState.False)
+                ' The sum is kept as Double before rounding, so large totals keep their cents.
+                ZJGCF = FormatNumber(CDbl(Val(RGF) + Val(CLF) + Val(JXF) + WJF), 2, TriState.True, TriState.False, TriState.False)
                 ' ZJF is built from quota prices (the DE* sums) and ZJGCF from actual prices. FY1
                 ' uses ZJF, while the later bases start from ZJGCF.
-                ZJF = FormatNumber(CSng(Val(DERGF) + Val(DECLF) + Val(DEJXF) + WJF), 2, TriState.True, TriState.False, TriState.False)
+                ZJF = FormatNumber(CDbl(Val(DERGF) + Val(DECLF) + Val(DEJXF) + WJF), 2, TriState.True, TriState.False, TriState.False)
                 FY1 = FormatNumber(CSng(FormatNumber(Val(ZJF) * Val(FLZ(0)) / 100, 2)), 2, TriState.True, TriState.False, TriState.False)
 
                 If BZCS = "浙江水利安装" Or BZCS = "03水电安装预算" Or BZCS = "浙江安装" Then
@@ -527,14 +523,14 @@ Partial Public Class CXJS
                 JS5 = Val(ZJGCF) + Val(FY1) + Val(FY2) + Val(FY3) + Val(YF) + Val(FY4)
                 FY5 = FormatNumber(JS5 * Val(FLZ(4)) / 100, 2, TriState.True, TriState.False, TriState.False)
                 If FFLK.CheckBox8.Checked Then
-                    JS6 = Val(ZJGCF) + Val(FY1) + Val(FY2) + Val(FY3) + Val(YF) + Val(FY4) + Val(JXYZJFL)
+                    JS6 = Val(ZJGCF) + Val(FY1) + Val(FY2) + Val(FY3) + Val(YF) + Val(FY4) + Val(FY5)
                     FY6 = FormatNumber(JS6 * Val(FLZ(5)) / 100, 2, TriState.True, TriState.False, TriState.False)
                 Else
                     JS6 = Val(ZJGCF) + Val(FY1) + Val(FY2) + Val(FY3) + Val(YF) + Val(FY4)
                     FY6 = FormatNumber(JS6 * Val(FLZ(5)) / 100, 2, TriState.True, TriState.False, TriState.False)
                 End If
                 If FFLK.CheckBox9.Checked Then
-                    JS7 = Val(ZJGCF) + Val(FY1) + Val(FY2) + Val(FY3) + Val(YF) + Val(FY4) + Val(JXYZJFL) + Val(QJYTJZCSFL)
+                    JS7 = Val(ZJGCF) + Val(FY1) + Val(FY2) + Val(FY3) + Val(YF) + Val(FY4) + Val(FY5) + Val(FY6)
                     FY7 = FormatNumber(JS7 * Val(FLZ(6)) / 100, 2, TriState.True, TriState.False, TriState.False)
                 Else
                     JS7 = Val(ZJGCF) + Val(FY1) + Val(FY2) + Val(FY3) + Val(YF) + Val(FY4)
@@ -586,7 +582,7 @@ Partial Public Class CXJS
                 Dim FYZ(9) As Double
                 Dim JSZ(7) As Double
                 FLZ2 = Split(JGF, ",")
-                FYZ(0) = FormatNumber(CSng(Val(RGF) + Val(CLF) + Val(JXF) + WJF), 2, TriState.True, TriState.False, TriState.False)
+                FYZ(0) = FormatNumber(CDbl(Val(RGF) + Val(CLF) + Val(JXF) + WJF), 2, TriState.True, TriState.False, TriState.False)
                 ' Unlike ZJF, JSZ(0) is not rounded.
                 JSZ(0) = Val(DERGF) + Val(DECLF) + Val(DEJXF) + WJF
                 FYZ(1) = FormatNumber(CSng(JSZ(0) * Val(FLZ2(0)) / 100), 2, TriState.True, TriState.False, TriState.False)
@@ -656,11 +652,11 @@ Partial Public Class CXJS
                     ' The amount in column 17 is quantity times the new unit price, so it must
                     ' come after column 15 is written.
                     .Cell(i, 17).Text = .Cell(i, 12).DoubleValue * .Cell(i, 15).DoubleValue
-                    ' Remove(0, 1) strips the leading comma. With an empty list it raises an
-                    ' error, which is skipped, and the cell keeps its old text.
-                    .Cell(i, 41).Text = FBLXSM.Remove(0, 1)
+                    ' Mid(..., 2) strips the leading comma. An empty list gives an empty
+                    ' cell.
+                    .Cell(i, 41).Text = Mid(FBLXSM, 2)
                     ' Only the lx=1 grid keeps FBLXSM_CL in the Tag.
-                    .Cell(i, 41).Tag = FBLXSM_CL.Remove(0, 1)
+                    .Cell(i, 41).Tag = Mid(FBLXSM_CL, 2)
                 End With
             ElseIf lx = 2 Then
                 With FJCDJ.GridM
@@ -669,7 +665,7 @@ Partial Public Class CXJS
                     .Cell(i, 26).Text = JZF
                     .Cell(i, 27).Text = GDQS
                     .Cell(i, 17).Text = .Cell(i, 12).DoubleValue * .Cell(i, 15).DoubleValue
-                    .Cell(i, 41).Text = FBLXSM.Remove(0, 1)
+                    .Cell(i, 41).Text = Mid(FBLXSM, 2)
                 End With
             End If
         End If
