@@ -59,15 +59,15 @@ Partial Public Class CXJS
                 End If
             Next
 
-            For row = 1 To .Rows - 1
+            For row = .Rows - 1 To 1 Step -1
                 SUMA = 0
                 SUMB = 0
                 ' Tree node numbers run one above grid rows: grid row 5 is node 6. A child's grid
                 ' row is therefore AbsIndex - 1.
                 newnode = m_Root.FindNode(row + 1)
                 count = newnode.Nodes.Count()
-                ' Only parents with a nonzero quantity are rolled up in this pass.
-                If count > 0 And .Cell(row, 12).DoubleValue <> 0 Then
+                ' A parent with a single child is rolled up only when its quantity is nonzero.
+                If count > 1 Or (count > 0 And .Cell(row, 12).DoubleValue <> 0) Then
                     If count = 1 Then
                         ' A single child is read from the next grid row, row + 1.
                         If .Cell(row, 12).DoubleValue = .Cell(row + 1, 12).DoubleValue Then
@@ -105,6 +105,8 @@ Partial Public Class CXJS
                         ' A zero equipment sum clears column 18 and leaves column 16 as it was.
                         If SUMB = 0 Then
                             .Cell(row, 18).Text = ""
+                        ElseIf .Cell(row, 12).DoubleValue = 0 Then
+                            .Cell(row, 18).Text = SUMB
                         Else
                             .Cell(row, 18).Text = SUMB
                             .Cell(row, 16).Text = FormatNumber(SUMB / .Cell(row, 12).DoubleValue, 2, TriState.True, TriState.False, TriState.False)
@@ -260,11 +262,13 @@ Partial Public Class CXJS
 
             End If
             If count > 0 Then
-                ' With one child of equal, nonzero quantity, only columns 15 and 17 are copied
-                ' from the next row. Columns 16 and 18 keep their values.
+                ' With one child of equal, nonzero quantity, columns 15 to 18 are copied
+                ' from the next row.
                 If count = 1 And .Cell(depth, 12).DoubleValue = .Cell(depth + 1, 12).DoubleValue And .Cell(depth, 12).DoubleValue <> 0 Then
                     .Cell(depth, 15).Text = .Cell(depth + 1, 15).Text
+                    .Cell(depth, 16).Text = .Cell(depth + 1, 16).Text
                     .Cell(depth, 17).Text = .Cell(depth + 1, 17).Text
+                    .Cell(depth, 18).Text = .Cell(depth + 1, 18).Text
                 Else
                     SUMA = 0
                     SUMB = 0
