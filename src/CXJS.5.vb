@@ -71,6 +71,7 @@ Partial Public Class CXJS
                         Dim splitstr() As String
                         splitstr = splitCell(0).Split("┆")
                         If splitstr(0) <> "" Then
+                            secnum = 0
                             secnum = SimpleRPN.ComputeRPN(EXCEL_JCDJ(WZFZ(splitstr(0))))
                             Dim dec As Short
                             dec = Val(splitstr(1))
@@ -123,7 +124,7 @@ Partial Public Class CXJS
                                     ' Amount = base × rate, rounded to DomainUpDown4 places, e.g.
                                     ' 5000 × 0.02 = 100.00.
                                     .Cell(K2, 9).Text = FormatNumber(.Cell(K2, 6).DoubleValue * .Cell(K2, 7).DoubleValue, FrmMAIN.DomainUpDown4.Text, TriState.True, TriState.False, TriState.False)
-                                ElseIf .Cell(j1, 15).Text = "引用单价" Then
+                                ElseIf .Cell(K2, 15).Text = "引用单价" Then
                                     JSYYDJ()
                                 Else
                                     For n1 = 1 To arrdata1.Length - 1
