@@ -14,6 +14,8 @@ Partial Public Class CXJS
         With FXMQD.GridM
             For i = 1 To .Rows - 1
                 .Cell(i, 40).Text = ""
+            Next
+            For i = 1 To .Rows - 1
                 ' Node indices run one ahead of grid rows, so cells are read at AbsIndex - 1.
                 nd = m_Root.FindNode(i + 1)
                 If nd.ChildrenCount > 0 Then
@@ -33,7 +35,9 @@ Partial Public Class CXJS
                                 End If
                             End If
                         Next
-                        .Cell(i, 40).Text = .Cell(i, 3).Text & "┆" & gch & "┆" & .Cell(i, 5).Text
+                        ' Labels written here earlier by 引用单价 rows above are kept after this
+                        ' row's own.
+                        .Cell(i, 40).Text = .Cell(i, 3).Text & "┆" & gch & "┆" & .Cell(i, 5).Text & IIf(.Cell(i, 40).Text = "", "", "┆" & .Cell(i, 40).Text)
                     End If
                 Else
                     If .Cell(i, 23).Text = "引用单价" Then
