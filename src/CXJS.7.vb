@@ -159,9 +159,10 @@ Partial Public Class CXJS
             ' This sums the code-50 resources, priced from FCLK.GRID1 column 5. The total is taken
             ' out of the bases for items 21, 27, 31 and 33, and out of the machinery figure in the
             ' mode-5 breakdown.
-            For x = 0 To (shuzu1.Length) / 5 - 1
-                SJ = shuzu1(x * 5)
+            For x = 0 To (shuzu1.Length) / 2 - 1
+                SJ = shuzu1(x * 2)
                 If DM.gljfl(SJ) = 50 Then
+                    sl = 0
                     For k = 1 To FCLK.GRID1.Rows - 1
                         If FCLK.GRID1.Cell(k, 1).Text = SJ Then
                             sl = FCLK.GRID1.Cell(k, 5).DoubleValue
@@ -182,8 +183,8 @@ Partial Public Class CXJS
             ' percent/100 is rounded to 3 decimals before use, so 1.26 is applied as 0.013. Bases
             ' use the accumulators as they stand at that point in the list, so item order can
             ' change results.
-            For x = 0 To (shuzu1.Length) / 5 - 1
-                SJ = shuzu1(x * 5)
+            For x = 0 To (shuzu1.Length) / 2 - 1
+                SJ = shuzu1(x * 2)
                 Select Case DM.gljfl(SJ)
                     Case 21  '不含设备费
                         yj10 = Val(zcj1) + Val(zcj2) - Val(BHCDHJ1)
@@ -428,14 +429,14 @@ Partial Public Class CXJS
                 tt = FormatNumber(ttjs * Val(jiax(4)) / 100, 2, True, False, False)
                 ' CheckBox8 and CheckBox9 on FFLK change the bases of the last two fees.
                 If FFLK.CheckBox8.Checked Then
-                    jsjs6 = Val(zjfhj) + Val(jx) + Val(yclj) + Val(jhje) + Val(zcj6) + Val(tzje) + Val(fl4)
+                    jsjs6 = Val(zjfhj) + Val(jx) + Val(yclj) + Val(jhje) + Val(zcj6) + Val(tzje) + Val(tt)
                     fy6 = FormatNumber(jsjs6 * Val(jiax(5)) / 100, 2, True, False, False)
                 Else
                     jsjs6 = Val(zjfhj) + Val(jx) + Val(yclj) + Val(jhje) + Val(zcj6) + Val(tzje)
                     fy6 = FormatNumber(jsjs6 * Val(jiax(5)) / 100, 2, True, False, False)
                 End If
                 If FFLK.CheckBox9.Checked Then
-                    jsjs7 = Val(zjfhj) + Val(jx) + Val(yclj) + Val(jhje) + Val(zcj6) + Val(tzje) + Val(fl4) + Val(fl5)
+                    jsjs7 = Val(zjfhj) + Val(jx) + Val(yclj) + Val(jhje) + Val(zcj6) + Val(tzje) + Val(fy6)
                     fy7 = FormatNumber(jsjs7 * Val(jiax(6)) / 100, 2, True, False, False)
                 Else
                     jsjs7 = Val(zjfhj) + Val(jx) + Val(yclj) + Val(jhje) + Val(zcj6) + Val(tzje)
