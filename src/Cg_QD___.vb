@@ -35,6 +35,7 @@ Partial Public Class CG_QD
                 ' Shares use the referenced row's total, but the checks above use ARow. A child of
                 ' 250 in a total of 1000 rounds to 0.250 and prints as "*0.25".
                 dTmp = .Cell(iCurRow, 12).DoubleValue '根据总金额
+                If dTmp = 0 Then Return sTmp
                 For i = 1 To pNode.ChildrenCount
                     pNode1 = pNode.Nodes.Item(i)
                     If pNode1 Is Nothing = False Then
