@@ -449,7 +449,7 @@ Public Class Check
                                 intNum = 1
                             End If
                             If Not Appear Then
-                                Grid1.AddItem(2 & vbTab & k & vbTab & .Cell(k, 1).Text & vbTab & .Cell(k, 2).Text & .Cell(k, 3).Text, True)
+                                Grid1.AddItem(2 & vbTab & 0 & vbTab & .Cell(k, 1).Text & vbTab & .Cell(k, 2).Text & .Cell(k, 3).Text, True)
                             End If
                         End If
                     Next
@@ -565,6 +565,8 @@ Public Class Check
         ' never keep Button1 hidden. Button1 also stays hidden when ZT_PType is 1.
         If DZCHECKED = 0 And ZT_PType > 1 Then
             Button1.Visible = True
+        Else
+            Button1.Visible = False
         End If
     End Sub
 
