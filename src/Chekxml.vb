@@ -38,6 +38,9 @@ Public Class Chekxml
 
             ' An exception replaces any errors already collected and leaves CHECKXML unchanged.
             txt = e.Message & ":" & e.Source
+        Finally
+            objReadOnly.Close()
+            objReader.Close()
         End Try
 
         Return txt
