@@ -93,17 +93,18 @@ Public Class DATA_OUT
 
     '杭州导出
     Private Sub OUT_XML_HZ()
+        Dim xw As System.Xml.XmlTextWriter = Nothing
         Try
             SAVEFile.Title = "选定导出路径"
             SAVEFile.Filter = "电子投标格式(*.xml)|*.xml|all files(*.*)|*.*"
             SAVEFile.FilterIndex = 1
             SAVEFile.OverwritePrompt = True
-            SAVEFile.DefaultExt = "电子投标格式(*.xml)|*.xml|all files(*.*)|*.*"
+            SAVEFile.DefaultExt = "xml"
             If SAVEFile.ShowDialog = DialogResult.OK Then
                 Stpath8 = SAVEFile.FileName
                 ' The writer is created with GB2312, so the XML declaration and the file bytes
                 ' both use that encoding.
-                Dim xw As New System.Xml.XmlTextWriter(Stpath8, System.Text.Encoding.GetEncoding("GB2312"))
+                xw = New System.Xml.XmlTextWriter(Stpath8, System.Text.Encoding.GetEncoding("GB2312"))
                 xw.Formatting = Xml.Formatting.Indented
                 ' Passing True writes standalone="yes" into the declaration.
                 xw.WriteStartDocument(True)
@@ -150,7 +151,7 @@ Public Class DATA_OUT
                     xw.WriteStartElement("JobList")
                     xw.WriteAttributeString("JobID", "1")
                     xw.WriteStartElement("SpecList")
-                    xw.WriteAttributeString("SpecID", CStr(i + 1))
+                    xw.WriteAttributeString("SpecID", CStr(node.Nodes.Count + 1))
                     xw.WriteStartElement("BQTable")
                     node = m_Root.FindNode(2)
                     For i = 1 To node.Nodes.Count
@@ -188,6 +189,7 @@ Public Class DATA_OUT
 
             End If
         Catch ex As Exception
+            If xw IsNot Nothing Then xw.Close()
             MsgBox(ex.ToString)
         End Try
     End Sub
@@ -201,6 +203,7 @@ Public Class DATA_OUT
         OpenFD.DefaultExt = "garvidor(*.xml)|*.xml|all files(*.*)|*.*"
         If OpenFD.ShowDialog = DialogResult.OK Then
             If Len(OpenFD.FileName) > 0 Then
+                Try
                 ' With no resolver, DTDs and external entities referenced by the file are not
                 ' fetched while loading.
                 xmldoc.XmlResolver = Nothing
@@ -255,6 +258,14 @@ Public Class DATA_OUT
                     .AutoRedraw = True
                     .Refresh()
                 End With
+                Catch ex As Exception
+                    YNCX = True
+                    cxjsing = False
+                    YNsrdeh = True
+                    FXMQD.GridM.AutoRedraw = True
+                    FXMQD.GridM.Refresh()
+                    MsgBox(ex.ToString)
+                End Try
             End If
         End If
     End Sub
@@ -273,7 +284,7 @@ Public Class DATA_OUT
                     Dim tmp() As String
                     Dim fo As Module_qzzip.ZipOption_t
                     Dim cb As Module_qzzip.StepFunc_t
-                    Dim str As String
+                    Dim str As String = ""
                     With fo
                         .src = lj
                         .dst = lj & ".mdb"
@@ -358,6 +369,8 @@ Public Class DATA_OUT
                 End If
             End If
         Catch ex As Exception
+            If RST.State = 1 Then RST.Close()
+            If CNN.State = 1 Then CNN.Close()
             MsgBox(ex.ToString)
         End Try
     End Sub
