@@ -56,7 +56,7 @@ Public Class DCHYQD
             SAVEFile.Filter = "擎洲水利清单交换格式(*.擎洲水利清单)|*.擎洲水利清单|all files(*.*)|*.*"
             SAVEFile.FilterIndex = 1
             SAVEFile.OverwritePrompt = True
-            SAVEFile.DefaultExt = "擎洲水利清单交换格式(*.擎洲水利清单)|*.擎洲水利清单|all files(*.*)|*.*"
+            SAVEFile.DefaultExt = "擎洲水利清单"
             If SAVEFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Stpath8 = SAVEFile.FileName
                 Dim XMLWriter As XmlTextWriter
