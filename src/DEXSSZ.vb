@@ -77,30 +77,36 @@ Public Class DEXSSZ
                             Case "DE"
                                 ' The current text, the operator and the value are joined into one
                                 ' expression, such as "100*1.1", for SimpleRPN.ComputeRPN.
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox6.Text & tempstr1(1) & tempstr1(2))
                                 ' Each result is rounded to two decimals before the next entry
                                 ' uses it, so coefficients compound on rounded values: 10.33*1.05
                                 ' gives 10.85, not 10.8465.
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox6.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox6.Text = CStr(tempnum)
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox8.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox8.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox8.Text = CStr(tempnum)
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox9.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox9.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox9.Text = CStr(tempnum)
                             Case "RG"
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox6.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox6.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox6.Text = CStr(tempnum)
                             Case "CL"
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox8.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox8.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox8.Text = CStr(tempnum)
                             Case "JX"
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox9.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox9.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox9.Text = CStr(tempnum)
                             Case Else
                                 ' Every F_TQDE.Grid1 row whose column 1 equals the target is
                                 ' changed, not only the first; "*" works on column 7, "+" and "="
@@ -109,13 +115,15 @@ Public Class DEXSSZ
                                     If F_TQDE.Grid1.Cell(l, 1).Text = tempstr1(0) Then
                                         Select Case tempstr1(1)
                                             Case "*"
+                                                Err.Clear()
                                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.Grid1.Cell(l, 7).Text & tempstr1(1) & tempstr1(2))
                                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                                F_TQDE.Grid1.Cell(l, 7).Text = CStr(tempnum)
+                                                If Err.Number = 0 Then F_TQDE.Grid1.Cell(l, 7).Text = CStr(tempnum)
                                             Case "+"
+                                                Err.Clear()
                                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.Grid1.Cell(l, 6).Text & tempstr1(1) & tempstr1(2))
                                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                                F_TQDE.Grid1.Cell(l, 6).Text = CStr(tempnum)
+                                                If Err.Number = 0 Then F_TQDE.Grid1.Cell(l, 6).Text = CStr(tempnum)
                                             Case "="
                                                 F_TQDE.Grid1.Cell(l, 6).Text = tempstr1(2)
                                             Case "T"
@@ -149,39 +157,47 @@ Public Class DEXSSZ
                         tempstr1 = tempstr(j).Split(",")
                         Select Case tempstr1(0)
                             Case "DE"
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox6.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox6.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox6.Text = CStr(tempnum)
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox8.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox8.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox8.Text = CStr(tempnum)
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox9.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox9.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox9.Text = CStr(tempnum)
                             Case "RG"
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox6.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox6.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox6.Text = CStr(tempnum)
                             Case "CL"
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox8.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox8.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox8.Text = CStr(tempnum)
                             Case "JX"
+                                Err.Clear()
                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.TextBox9.Text & tempstr1(1) & tempstr1(2))
                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                F_TQDE.TextBox9.Text = CStr(tempnum)
+                                If Err.Number = 0 Then F_TQDE.TextBox9.Text = CStr(tempnum)
                             Case Else
                                 For l = 1 To F_TQDE.Grid1.Rows - 1
                                     If F_TQDE.Grid1.Cell(l, 1).Text = tempstr1(0) Then
                                         Select Case tempstr1(1)
                                             Case "*"
+                                                Err.Clear()
                                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.Grid1.Cell(l, 7).Text & tempstr1(1) & tempstr1(2))
                                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                                F_TQDE.Grid1.Cell(l, 7).Text = CStr(tempnum)
+                                                If Err.Number = 0 Then F_TQDE.Grid1.Cell(l, 7).Text = CStr(tempnum)
                                             Case "+"
+                                                Err.Clear()
                                                 tempnum = SimpleRPN.ComputeRPN(F_TQDE.Grid1.Cell(l, 6).Text & tempstr1(1) & tempstr1(2))
                                                 tempnum = FormatNumber(tempnum, 2, TriState.True, TriState.False, TriState.False)
-                                                F_TQDE.Grid1.Cell(l, 6).Text = CStr(tempnum)
+                                                If Err.Number = 0 Then F_TQDE.Grid1.Cell(l, 6).Text = CStr(tempnum)
                                             Case "="
                                                 F_TQDE.Grid1.Cell(l, 6).Text = tempstr1(2)
                                             Case "T"
