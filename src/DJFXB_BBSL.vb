@@ -91,6 +91,7 @@ Public Class DJFXB_BBSL
                         deg8 = .Cell(objNode.Parent.AbsIndex - 1, 5).Text & Replace(objNode.Key, "N", "@")
                         deg12 = .Cell(objNode.Parent.AbsIndex - 1, 6).Text & .Cell(objNode.Parent.AbsIndex - 1, 7).Text
                         xmxhbm = .Cell(objNode.Parent.AbsIndex - 1, 40).Text.Split("┆"c)
+                        deg9 = ""
                         If xmxhbm.Length - 1 > 0 Then
                             ' Column 40 is read in triples, and the middle field of each triple
                             ' gets the node key appended. Example: 6 elements give k = 0 and 1.
@@ -150,6 +151,9 @@ Public Class DJFXB_BBSL
                         ' Column 40 holds triples separated by "┆". The three joined strings take
                         ' one field from each triple, separated by "、".
                         xmxhbm = .Cell(i, 40).Text.Split("┆"c)
+                        deg1 = ""
+                        deg9 = ""
+                        deg8 = ""
                         If xmxhbm.Length - 1 > 0 Then
                             For k = 0 To xmxhbm.Length / 3 - 1
                                 If k = 0 Then
@@ -393,6 +397,8 @@ Public Class DJFXB_BBSL
                                             Else
                                                 clylb = ""
                                             End If
+                                        Case Else
+                                            clylb = ""
                                     End Select
                                     Select Case CGSCDELX
                                         Case 1, 2
@@ -486,7 +492,7 @@ Public Class DJFXB_BBSL
                                                     ' 4 as unit, 5 as price difference, 6 as quantity
                                                     ' and 7 as total, so the field order must stay in
                                                     ' step with those reads.
-                                                    My.Forms.FrmMAIN.bg_cg1.AddItem(adsh & vbTab & BB(0) & vbTab & vbTab & BB(1) & vbTab & BB(4) & vbTab & mg & vbTab & Format(CSng(FormatNumber(mg * Val(BB(4)), 2)), "0.00"), True)
+                                                    My.Forms.FrmMAIN.bg_cg1.AddItem(adsh & vbTab & BB(0) & vbTab & vbTab & BB(2) & vbTab & BB(4) & vbTab & mg & vbTab & Format(CSng(FormatNumber(mg * Val(BB(4)), 2)), "0.00"), True)
 
                                                 End If
                                             Next
@@ -505,7 +511,7 @@ Public Class DJFXB_BBSL
                                                     Case "不显示"
                                                         adsh = ""
                                                 End Select
-                                                My.Forms.FrmMAIN.bg_cg1.AddItem(adsh & vbTab & AA(0) & vbTab & vbTab & AA(1) & vbTab & AA(4) & vbTab & DEXHL & vbTab & DEXHL * Val(AA(4)), True)
+                                                My.Forms.FrmMAIN.bg_cg1.AddItem(adsh & vbTab & AA(0) & vbTab & vbTab & AA(2) & vbTab & AA(4) & vbTab & DEXHL & vbTab & DEXHL * Val(AA(4)), True)
                                             End If
 
                                         End If
@@ -911,7 +917,7 @@ Public Class DJFXB_BBSL
                                 m = m + 1
                                 Select Case FCGXT.ComboBox7.Text
                                     Case "显示电算号"
-                                        dxh = FL(x * szgs)
+                                        dxh = My.Forms.FrmMAIN.bg_cg1.Cell(x, 1).Text
                                     Case "显示分类序号"
                                         dxh = "(" & m & ")"
                                     Case "显示总序号"
@@ -960,9 +966,9 @@ Public Class DJFXB_BBSL
 
                                 Select Case FCGXT.ComboBox7.Text
                                     Case "显示电算号"
-                                        adsh = "C101"
+                                        dxh = "C101"
                                     Case "显示分类序号"
-                                        adsh = "(" & m + 1 & ")"
+                                        dxh = "(" & m & ")"
                                     Case "显示总序号"
                                         dxh = "(" & HS & ")"
                                     Case "不显示"
@@ -976,7 +982,7 @@ Public Class DJFXB_BBSL
                                         Case "{BCMC}"
                                             FCGXT.Grid1.Cell(j + m - 1, t).Text = BB(0)
                                         Case "{DW}"
-                                            FCGXT.Grid1.Cell(j + m - 1, t).Text = BB(1)
+                                            FCGXT.Grid1.Cell(j + m - 1, t).Text = BB(2)
                                         Case "{DJ}"
                                             FCGXT.Grid1.Cell(j + m - 1, t).Text = BB(4)
                                         Case "{XHL}"
