@@ -101,8 +101,9 @@ Public Class DJFXB_CQSL
                         deg1 = .Cell(objNode.Parent.AbsIndex - 1, 3).Text & Replace(objNode.Key, "N", "@")
                         deg8 = .Cell(objNode.Parent.AbsIndex - 1, 5).Text & Replace(objNode.Key, "N", "@")
                         xmxhbm = .Cell(objNode.Parent.AbsIndex - 1, 40).Text.Split("┆")
-                        ' With no separator in column 40 this is skipped, and deg9 keeps the value
-                        ' it had for an earlier item.
+                        ' With no separator in column 40 this is skipped, and deg9 stays empty
+                        ' for this item.
+                        deg9 = ""
                         If xmxhbm.Length - 1 > 0 Then '判断项目序号列表长度
                             For k = 0 To xmxhbm.Length / 3 - 1
                                 If k = 0 Then
@@ -161,6 +162,9 @@ Public Class DJFXB_CQSL
                         ' are joined with 、 into deg1, deg9 and deg8, so six fields give two
                         ' entries in each.
                         xmxhbm = .Cell(i, 40).Text.Split("┆")
+                        deg1 = ""
+                        deg9 = ""
+                        deg8 = ""
                         If xmxhbm.Length - 1 > 0 Then '判断项目序号列表长度
                             For k = 0 To xmxhbm.Length / 3 - 1
                                 If k = 0 Then
@@ -367,11 +371,11 @@ Public Class DJFXB_CQSL
                                     DSHFL = DM.gljfl(SZ(x * szgs))
 
                                     If DSHFL = 20 Or DSHFL = 40 Or DSHFL = 24 Then
+                                        TS = ""
                                         Select Case DEG
                                             ' TS is assigned only for these two DEG values; for
-                                            ' any other DEG it keeps the text from an earlier line
-                                            ' or item, and that text is still appended to the note
-                                            ' column below.
+                                            ' any other DEG it stays empty, and nothing is
+                                            ' appended to the note column below.
                                             Case "02水利安装预算", "02水利安装概算"
                                                 If SZ(x * szgs + 4) = "0" Then
                                                     TS = "装置性材料"
@@ -459,9 +463,9 @@ Public Class DJFXB_CQSL
                                                     If Val(BB(4)) > 0 Then
                                                         Dim C As Double = FormatNumber(DEXHL * FormatNumber(Val(A3(KK * 3 + 1)) * Val(A3(KK * 3 + 2)), 3), 3)
                                                         ' The difference section reads this row back from
-                                                        ' columns 2, 4, 5, 6 and 7, so the field order here
+                                                        ' columns 1, 2, 4, 5, 6 and 7, so the field order here
                                                         ' must stay in step with it.
-                                                        FrmMAIN.bg_cg1.AddItem(adsh & vbTab & BB(0) & vbTab & vbTab & BB(1) & vbTab & BB(4) & vbTab & C & vbTab & Format(CSng(FormatNumber(C * Val(BB(4)), 2)), "0.00"), True)
+                                                        FrmMAIN.bg_cg1.AddItem(adsh & vbTab & BB(0) & vbTab & vbTab & BB(2) & vbTab & BB(4) & vbTab & C & vbTab & Format(CSng(FormatNumber(C * Val(BB(4)), 2)), "0.00"), True)
                                                     End If
                                                 Next
                                                 '-------------------------------
@@ -478,7 +482,7 @@ Public Class DJFXB_CQSL
                                                     End Select
                                                     ' For plain materials only lines with a positive
                                                     ' AA(4) are added, with amount DEXHL × AA(4).
-                                                    FrmMAIN.bg_cg1.AddItem(adsh & vbTab & AA(0) & vbTab & vbTab & AA(1) & vbTab & AA(4) & vbTab & DEXHL & vbTab & DEXHL * Val(AA(4)), True)
+                                                    FrmMAIN.bg_cg1.AddItem(adsh & vbTab & AA(0) & vbTab & vbTab & AA(2) & vbTab & AA(4) & vbTab & DEXHL & vbTab & DEXHL * Val(AA(4)), True)
                                                 End If
                                             End If
 
@@ -986,7 +990,7 @@ Public Class DJFXB_CQSL
                                     m = m + 1
                                     Select Case FCGXT.ComboBox7.Text
                                         Case "显示电算号"
-                                            dxh = SZ(x * szgs)
+                                            dxh = FrmMAIN.bg_cg1.Cell(x, 1).text
                                         Case "显示分类序号"
                                             dxh = "(" & m & ")"
                                         Case "显示总序号"
@@ -1036,9 +1040,9 @@ Public Class DJFXB_CQSL
                                     BB = CGCLCX("C101").Split("┆")
                                     Select Case FCGXT.ComboBox7.Text
                                         Case "显示电算号"
-                                            adsh = "C101"
+                                            dxh = "C101"
                                         Case "显示分类序号"
-                                            adsh = "(" & m + 1 & ")"
+                                            dxh = "(" & m & ")"
                                         Case "显示总序号"
                                             dxh = "(" & HS & ")"
                                         Case "不显示"
@@ -1051,7 +1055,7 @@ Public Class DJFXB_CQSL
                                             Case "{BCMC}"
                                                 .Cell(j + m - 1, t).text = BB(0)
                                             Case "{DW}"
-                                                .Cell(j + m - 1, t).text = BB(1)
+                                                .Cell(j + m - 1, t).text = BB(2)
                                             Case "{DJ}"
                                                 .Cell(j + m - 1, t).text = BB(4)
                                             Case "{XHL}"
