@@ -118,6 +118,7 @@ Public Class DJK
             ' Rows 9 and 21 pick a generator. The list shows only FJXK rows marked "D" in column
             ' 14.
             Case 9, 21
+                BG_DJJS.ComboBox(0).Items.Clear()
                 For i = 1 To FJXK.GRID1.Rows - 1
                     If FJXK.GRID1.Cell(i, 14).Text = "D" Then
                         BG_DJJS.ComboBox(0).Items.Add(FJXK.GRID1.Cell(i, 2).Text & FJXK.GRID1.Cell(i, 3).Text)
