@@ -171,9 +171,9 @@ Public Class DKGC
                 XMLupdate.A240to241()
                 yesup = True
             ElseIf bbh <= 233 Then
-                sjbb233up()
                 XMLupdate.lj = Stpath
                 My.Computer.FileSystem.CopyFile(Stpath, su, True)
+                sjbb233up()
                 XMLupdate.A234to235()
                 XMLupdate.A236to237()
                 XMLupdate.A237to238()
@@ -217,6 +217,7 @@ Public Class DKGC
                 yesup = True
             ElseIf bbh <= 239 Then
                 XMLupdate.lj = Stpath
+                My.Computer.FileSystem.CopyFile(Stpath, su, True)
                 XMLupdate.A239to240()
                 XMLupdate.A240to241()
                 yesup = True
@@ -572,8 +573,9 @@ Public Class DKGC
         F_TQDE.Dispose()
         With F_TQDE.ComboBox1
             .Items.Clear()
-            For i = 0 To xta.Length - 1
-                .Items.Add(xta(i))
+            Dim dekpx() As String = nd.SelectSingleNode("软件设置").SelectSingleNode("定额库排序").InnerText.Split("|")
+            For i = 0 To dekpx.Length - 1
+                .Items.Add(dekpx(i))
             Next
         End With
     End Sub
@@ -832,7 +834,7 @@ Public Class DKGC
 
                 .CheckBox8.Enabled = True
                 .TextBox3.Enabled = True
-                .CheckBox6.Enabled = False
+                .CheckBox6.Enabled = True
             End If
 
             If .CheckBox6.Checked = False Then
@@ -1601,8 +1603,8 @@ Public Class DKGC
         With FrmMAIN.Grid9
             .AutoRedraw = False
             .Refresh()
-            ' With one record or none, the grid keeps its current rows.
-            If nd.SelectSingleNode("附表").SelectSingleNode("融资利息").ChildNodes.Count > 1 Then
+            ' With no records, the grid keeps its current rows.
+            If nd.SelectSingleNode("附表").SelectSingleNode("融资利息").ChildNodes.Count > 0 Then
                 .Rows = 1
                 For i = 1 To nd.SelectSingleNode("附表").SelectSingleNode("融资利息").ChildNodes.Count
                     ZJSJ = nd.SelectSingleNode("附表").SelectSingleNode("融资利息").SelectSingleNode("R" & i).InnerText.ToString()
