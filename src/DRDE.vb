@@ -72,15 +72,25 @@ Public Class DRDE
         xmldoc.Load(lj)
         '-----------------------验证文件版本,2.4.1为第1的个修改版本必须最新----------------
         bbh = xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("软件版本").InnerText
+        If Err.Number <> 0 Then
+            MsgBox("文件格式不正确，无法导入!")
+            YNsrdeh = True
+            Exit Sub
+        End If
         ' An older file is refused before drrl is set, so Button2 keeps reloading the last
         ' accepted file. This exit leaves YNsrdeh False.
         If (bbh < 241) Then '版本号
             MsgBox("当前文件版本太低，请用软件打开并保存后，重新导入!")
             Exit Sub
         End If
-        drrl = lj
         ''-------------------------------------载入成果文件----------------------------
         nd = xmldoc.DocumentElement.SelectSingleNode("一般模式")
+        If nd Is Nothing OrElse nd.SelectSingleNode("项目清单") Is Nothing Then
+            MsgBox("文件格式不正确，无法导入!")
+            YNsrdeh = True
+            Exit Sub
+        End If
+        drrl = lj
 
         With Me.BG_DRWBDJ
             .AutoRedraw = False
@@ -331,12 +341,17 @@ Public Class DRDE
             Button2.PerformClick()
         End If
         ' lx is the bill column compared: 3 for serial number, 5 for code. ComboBox1 is editable,
-        ' so any other text leaves lx at 0.
+        ' so any other text stops the import with a message.
         Select Case ComboBox1.Text
             Case "按清单序号匹配"
                 lx = 3
             Case "按清单编码匹配"
                 lx = 5
+            Case Else
+                MsgBox("请选择匹配方式!")
+                YNCX = True
+                YNsrdeh = True
+                Exit Sub
         End Select
         '-------------------------填充土类数据-------------------------------
         Call ppdrde(1, lx)
@@ -389,16 +404,15 @@ Public Class DRDE
                                 For p = 1 To BG_DRWBDJ.Rows - 1 - l
                                     If .Cell(k, lx).Text = BG_DRWBDJ.Cell(l + p, lx).Text And GridQD(k) Then
                                         ''为编号
-                                        For m = 1 To 10
+                                        For m = 1 To Math.Min(10, BG_DRWBDJ.Rows - 1 - l - p)
                                             ' Of up to 10 source rows after the matched item, a
                                             ' row whose Level is exactly one deeper than the bill
                                             ' row is copied as a quota line. Deeper rows are
                                             ' skipped, and the first row at the same or a higher
                                             ' level ends the item. Example: bill level 2 with
                                             ' source levels 3, 4, 3, 2 copies the first and third
-                                            ' rows. Past the last source row the Level is empty,
-                                            ' which Val reads as 0, so the end of the file ends the
-                                            ' item too.
+                                            ' rows. The scan stops at the last source row, so the
+                                            ' end of the file ends the item too.
                                             If Val(BG_DRWBDJ.Cell(l + p + m, 5).Tag) = Val(.Cell(k, 5).Tag) + 1 Then
                                                 cljd(1, 0)
                                                 DQNode = m_Root.FindNode(k + 1)
