@@ -162,13 +162,13 @@ Public Class DRYYXM
             End If
         End If
         With Grid1
-            ' Ticking a parent row writes "1" into the checkbox of each of its following
-            ' ChildrenCount rows.
+            ' Ticking or unticking a parent row copies its checkbox value into each of its
+            ' following ChildrenCount rows.
             If .ActiveCell.Col = 1 Then
                 odlk = YYXM_tree.FindNode(.ActiveCell.Row + 1)
                 If odlk.ChildrenCount > 0 Then
                     For i = 1 To odlk.ChildrenCount
-                        .Cell(.ActiveCell.Row + i, 1).Text = "1"
+                        .Cell(.ActiveCell.Row + i, 1).Text = .Cell(.ActiveCell.Row, 1).Text
                     Next
                 End If
             End If
@@ -235,9 +235,15 @@ Public Class DRYYXM
         ' A file whose 软件版本 is below 234 is rejected before anything is loaded, and drrl keeps its
         ' old value.
         bbh = xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("软件版本").InnerText
+        If Err.Number <> 0 OrElse xmldoc.DocumentElement.SelectSingleNode("一般模式") Is Nothing OrElse xmldoc.DocumentElement.SelectSingleNode("一般模式").SelectSingleNode("项目清单") Is Nothing OrElse xmldoc.DocumentElement.SelectSingleNode("一般模式").SelectSingleNode("价格库") Is Nothing OrElse xmldoc.DocumentElement.SelectSingleNode("一般模式").SelectSingleNode("价格库").SelectSingleNode("材料库") Is Nothing OrElse xmldoc.DocumentElement.SelectSingleNode("一般模式").SelectSingleNode("价格库").SelectSingleNode("混凝土库") Is Nothing Then
+            MsgBox("文件无法读取或格式不正确，无法导入!")
+            YNsrdeh = True
+            Exit Sub
+        End If
         If bbh < 234 Then
 
             MsgBox("当前文件版本太低，请用软件打开并保存后，重新导入!")
+            YNsrdeh = True
             Exit Sub
         End If
 
@@ -351,6 +357,8 @@ Public Class DRYYXM
             End If
         Next
         If DMK = 0 Or ggg = 0 Then
+            YNCX = True
+            YNsrdeh = True
             Exit Sub
         End If
 
@@ -408,7 +416,7 @@ Public Class DCDRCLJG
             d.Filter = "材料库(*.clk)|*.clk|garvidor(*.qzp)|*.qzp|all files(*.*)|*.*"
             d.FilterIndex = 1
             d.ShowReadOnly = True
-            d.DefaultExt = "材料库(*.clk)|*.clk|garvidor(*.qzp)|*.qzp|all files(*.*)|*.*"
+            d.DefaultExt = "clk"
 
             d.InitialDirectory = Application.StartupPath & "\材料库文件\"
             If d.ShowDialog = Windows.Forms.DialogResult.OK Then
