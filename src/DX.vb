@@ -92,7 +92,7 @@ Public Class DX
             Next
         End If
         If Right(Trim(unit), 1) <> "分" Then
-            DaXie = unit
+            DaXie = unit & "整"
             Exit Function
         End If
         DaXie = unit
