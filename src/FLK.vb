@@ -183,6 +183,8 @@ Public Class FLK
             Call xmldoc.Load(Application.StartupPath + "\DATA\费率库\浙江水利费率库.flk")
         ElseIf XTGZMS = 2 Then
             Call xmldoc.Load(Application.StartupPath + "\DATA\费率库\部颁水利费率库.flk")
+        Else
+            Exit Sub
         End If
 
         nd = xmldoc.SelectSingleNode("费率库")
