@@ -59,7 +59,7 @@ Public Class FSLCJ
         End If
     End Sub
     Sub slbgdj()
-        ' Any error leaves column 7 as it was, and numbering still runs afterwards.
+        ' Any error leaves column 7 of a computed row empty, and numbering still runs afterwards.
         On Error Resume Next
         Dim Str As String
         Str = ""
@@ -68,6 +68,7 @@ Public Class FSLCJ
             If .Cell(.ActiveCell.Row, 6).Text <> "" And .ActiveCell.Row > 0 And .Cell(.ActiveCell.Row, 13).Text = "" Then
                 ' Brace comments are stripped before names are substituted, so a <name> inside
                 ' braces is never looked up. For example, "<L>*2{note}" with L = 5 becomes "5*2".
+                .Cell(.ActiveCell.Row, 7).Text = ""
                 Str = myReplace(myReplace1(.Cell(.ActiveCell.Row, 6).Text))
                 ' The decimal places come from DomainUpDown6. Leading zeros are kept, and
                 ' negatives get no parentheses and no digit grouping.
@@ -180,6 +181,8 @@ Public Class FSLCJ
             Case Is = 6
                 ' The context menu is attached when the active column is the formula column.
                 Grid1.ContextMenuStrip = ContextMenuStrip1
+            Case Else
+                Grid1.ContextMenuStrip = Nothing
         End Select
         ptClick = Grid1.PointToClient(Cursor.Position)
         cel = Grid1.HitTest(ptClick.X, ptClick.Y)
