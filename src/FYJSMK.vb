@@ -64,7 +64,7 @@ Public Class FYJSMK
         Dim jicheng As Double
         ' Finds the first row whose investment reaches the input. Column 1 must be ascending for
         ' this to work.
-        For i = 1 To Grid1.Rows - 1
+        For i = 1 To Grid1.Rows - 2
             If Grid1.Cell(CShort(i), 1).DoubleValue >= Val(ToolStripTextBox1.Text) Then
                 Exit For
             End If
@@ -116,6 +116,7 @@ Public Class FYJSMK
 
     Private Sub ToolStripButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click
         '勘察设计费打印2
+        PrintDialog1.Document = PrintDocument1
         If PrintDialog1.ShowDialog() = DialogResult.OK Then
             PrintDocument1.Print()
         End If
@@ -128,7 +129,7 @@ Public Class FYJSMK
         Dim jisuanji As Double
         ' Finds the band whose upper bound (column 2) covers the base. A base of 100 or less uses
         ' only the first band.
-        For i = 1 To Grid2.Rows - 1
+        For i = 1 To Grid2.Rows - 2
             If Val(ToolStripTextBox2.Text) <= 100 Then
                 i = 1
                 Exit For
@@ -240,7 +241,7 @@ Public Class FYJSMK
         End Select
 
         Dim jicheng As Double
-        For i = 1 To Grid3.Rows - 1
+        For i = 1 To Grid3.Rows - 2
             If Grid3.Cell(CShort(i), 1).DoubleValue >= Val(ToolStripTextBox4.Text) Then
                 Exit For
             End If
