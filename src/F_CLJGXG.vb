@@ -126,13 +126,13 @@ Public Class F_CLJGXG
                     CNN.Close()
                 End If
             End If
-            ' For a new material the last row is the one just appended. Both cases pass its code
-            ' on through xzcldsh.
+            ' Row i is the matched row, or for a new material the row just appended. Both cases
+            ' pass its code on through xzcldsh.
             Select Case lx
                 Case 1 '定额换材
-                    xzcldsh = .Cell(.Rows - 1, 1).Text
+                    xzcldsh = .Cell(i, 1).Text
                 Case 2 '修改材料
-                    xzcldsh = .Cell(.Rows - 1, 1).Text
+                    xzcldsh = .Cell(i, 1).Text
             End Select
             .AutoRedraw = True
             .Refresh()
