@@ -103,7 +103,7 @@ Public Class F_CLXZXT
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do Until RST.EOF
+                    Do Until RST.State <> 1 OrElse RST.EOF
                         .AddItem("", True)
                         .Cell(k, 0).Text = RST!电算号
                         .Cell(k, 1).Text = RST!名称
@@ -123,7 +123,7 @@ Public Class F_CLXZXT
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do Until RST.EOF
+                    Do Until RST.State <> 1 OrElse RST.EOF
                         .AddItem("", True)
                         .Cell(k, 0).Text = RST!电算号
                         .Cell(k, 1).Text = RST!名称
@@ -141,7 +141,7 @@ Public Class F_CLXZXT
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do Until RST.EOF
+                    Do Until RST.State <> 1 OrElse RST.EOF
                         .AddItem("", True)
                         .Cell(k, 0).Text = RST!电算号
                         .Cell(k, 1).Text = RST!名称
@@ -159,7 +159,7 @@ Public Class F_CLXZXT
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do Until RST.EOF
+                    Do Until RST.State <> 1 OrElse RST.EOF
                         .AddItem("", True)
                         .Cell(k, 0).Text = RST!电算号
                         .Cell(k, 1).Text = RST!名称
@@ -180,7 +180,7 @@ Public Class F_CLXZXT
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do Until RST.EOF
+                    Do Until RST.State <> 1 OrElse RST.EOF
                         .AddItem("", True)
                         .Cell(k, 0).Text = RST!电算号
                         .Cell(k, 1).Text = RST!名称
@@ -226,11 +226,10 @@ Public Class F_CLXZXT
         F_HNTZJ.ShowDialog()
         With Grid1
             .Rows = 1
-            .Rows = 2
             If LX = "混凝土" Then
                 Me.Text = "混凝土选择"
                 k = 1
-                For i = 2 To FHNTK.BG_HNT.Rows - 1
+                For i = 1 To FHNTK.BG_HNT.Rows - 1
                     If FHNTK.BG_HNT.Cell(i, 3).Text <> "砌筑砂浆" And FHNTK.BG_HNT.Cell(i, 3).Text <> "接缝砂浆" Then
                         .AddItem("", True)
                         .Cell(k, 0).Text = FHNTK.BG_HNT.Cell(i, 1).Text
@@ -244,7 +243,7 @@ Public Class F_CLXZXT
             ElseIf LX = "砂浆" Then
                 Text = "砂浆选择"
                 k = 1
-                For i = 2 To FHNTK.BG_HNT.Rows - 1
+                For i = 1 To FHNTK.BG_HNT.Rows - 1
                     If FHNTK.BG_HNT.Cell(i, 3).Text = "砌筑砂浆" Or FHNTK.BG_HNT.Cell(i, 3).Text = "接缝砂浆" Then
                         .AddItem("", True)
                         .Cell(k, 0).Text = FHNTK.BG_HNT.Cell(i, 1).Text
