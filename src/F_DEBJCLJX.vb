@@ -129,10 +129,12 @@ Public Class F_DEBJCLJX
             End With
         Catch ex As Exception
             MsgBox(ex.ToString())
+        Finally
+            Grid1.AutoRedraw = True
         End Try
     End Sub
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        On Error Resume Next
+        Try
         With Grid2
             .AutoRedraw = False
             .Rows = 2
@@ -161,6 +163,11 @@ Public Class F_DEBJCLJX
             .Refresh()
             .AutoRedraw = True
         End With
+        Catch ex As Exception
+            MsgBox(ex.ToString())
+        Finally
+            Grid2.AutoRedraw = True
+        End Try
     End Sub
 
     Private Sub Grid1_DoubleClick(ByVal Sender As Object, ByVal e As System.EventArgs) Handles Grid1.DoubleClick
