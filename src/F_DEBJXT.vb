@@ -107,7 +107,7 @@ Public Class F_DEBJXT
         If ComboBox1.Text = "补充定额" Then
             Me.Button3.Enabled = True
         Else
-            Me.Button3.Enabled = True
+            Me.Button3.Enabled = False
         End If
     End Sub
     ''' <summary>
@@ -379,9 +379,9 @@ Public Class F_DEBJXT
                 MsgBox("请输入定额计量", MsgBoxStyle.Information)
                 Exit Sub
             End If
-            ' Stops at Rows - 2 to skip the trailing blank row kept by cx and Grid1_Click.
-            For i = 1 To Grid1.Rows - 2
-                strcl = strcl & "," & Grid1.Cell(i, 1).Text & "," & Grid1.Cell(i, 4).Text
+            ' Rows with no code, such as the trailing blank row kept by cx and Grid1_Click, are skipped.
+            For i = 1 To Grid1.Rows - 1
+                If Grid1.Cell(i, 1).Text <> "" Then strcl = strcl & "," & Grid1.Cell(i, 1).Text & "," & Grid1.Cell(i, 4).Text
             Next
             strcl = Microsoft.VisualBasic.Right(strcl, Len(strcl) - 1)
             strcl = Safer(strcl, mGetString_NMM)
