@@ -36,6 +36,8 @@ Public Class F_DENC
         CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & TextBox4.Text & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst())
         If RS.State = 1 Then RS.Close()
         RS.Open(strSQL, CNN)
+        Me.Label7.Text = ""
+        Grid1.Rows = 1
         If Not RS.EOF = True Or Not RS.BOF = True Then
             Me.Label7.Text = RS.Fields("名称").Value
             Grid1.AutoRedraw = False
@@ -51,7 +53,7 @@ Public Class F_DENC
                 Me.Grid1.Cell(x + 1, 0).Text = ars(x * 2)
                 ' Quantities from these two libraries are scaled by 100 before display.
                 If TextBox4.Text = "浙江市政" Or TextBox4.Text = "浙江建筑" Then
-                    Me.Grid1.Cell(x + 1, 3).Text = Format(CSng(Val(ars(x * 2 + 1)) * 100), "#.##")
+                    Me.Grid1.Cell(x + 1, 3).Text = Format(Math.Round(Val(ars(x * 2 + 1)) * 100, 3), "0.00#")
                 Else
                     Me.Grid1.Cell(x + 1, 3).Text = ars(x * 2 + 1)
                 End If
@@ -108,6 +110,7 @@ Public Class F_DENC
         CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & TextBox4.Text & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst())
         If RS.State = 1 Then RS.Close()
         RS.Open(strSQL, CNN)
+        Me.Label8.Text = ""
         Me.Label8.Text = RS.Fields("名称").Value
         Dim ars() As Object
         ars = Split(Lglp(RS.Fields("工料机1").Value & RS.Fields("工料机2").Value, mGetString_NMM), ",")
@@ -135,7 +138,7 @@ Public Class F_DENC
                 If Not .Cell(i, 0).Text = "" Then
                     ' Square brackets carry through only when both B and C are bracketed. They are
                     ' stripped in place first so DoubleValue reads the number, then put back
-                    ' around A. A second run finds no brackets and leaves A unbracketed.
+                    ' around B, C and A, so a second run brackets A again.
                     If InStr(1, .Cell(i, 3).Text, "[", CompareMethod.Binary) > 0 And InStr(1, .Cell(i, 4).Text, "[", CompareMethod.Binary) > 0 Then
                         .Cell(i, 3).Text = Replace(.Cell(i, 3).Text, "[", "", 1, -1, CompareMethod.Binary)
                         .Cell(i, 3).Text = Replace(.Cell(i, 3).Text, "]", "", 1, -1, CompareMethod.Binary)
@@ -144,8 +147,10 @@ Public Class F_DENC
                         ' A = B + (C − B) × (a − b) / (c − b), rounded to 3 places. Example: b=10,
                         ' c=20, a=15, B=2, C=4 gives 3. b and c must differ.
                         .Cell(i, 5).Text = Math.Round(.Cell(i, 3).DoubleValue + ((.Cell(i, 4).DoubleValue - .Cell(i, 3).DoubleValue) * (Val(TextBox1.Text) - Val(TextBox2.Text)) / (Val(TextBox3.Text) - Val(TextBox2.Text))), 3) : .Cell(i, 5).Text = "[" & .Cell(i, 5).Text & "]"
+                        .Cell(i, 3).Text = "[" & .Cell(i, 3).Text & "]"
+                        .Cell(i, 4).Text = "[" & .Cell(i, 4).Text & "]"
                     Else
-                        .Cell(i, 5).Text = Math.Round(.Cell(i, 3).DoubleValue + ((.Cell(i, 4).DoubleValue - .Cell(i, 3).DoubleValue) * (Val(TextBox1.Text) - Val(TextBox2.Text)) / (Val(TextBox3.Text) - Val(TextBox2.Text))), 3)
+                        .Cell(i, 5).Text = Math.Round(Val(Replace(Replace(.Cell(i, 3).Text, "[", ""), "]", "")) + ((Val(Replace(Replace(.Cell(i, 4).Text, "[", ""), "]", "")) - Val(Replace(Replace(.Cell(i, 3).Text, "[", ""), "]", ""))) * (Val(TextBox1.Text) - Val(TextBox2.Text)) / (Val(TextBox3.Text) - Val(TextBox2.Text))), 3)
                     End If
                 End If
             Next
@@ -184,7 +189,7 @@ Public Class F_DENC
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' a, b and c must all be filled in. Val reads non-numeric text as 0.
-        If Me.TextBox1.Text = "" Or Me.TextBox2.Text = "" Or Me.TextBox3.Text = "" Then MsgBox("请查看abc值输入是否正确", 64) : Exit Sub
+        If Me.TextBox1.Text = "" Or Me.TextBox2.Text = "" Or Me.TextBox3.Text = "" Or Val(Me.TextBox2.Text) = Val(Me.TextBox3.Text) Then MsgBox("请查看abc值输入是否正确", 64) : Exit Sub
         js()
     End Sub
 
