@@ -202,7 +202,7 @@ Public Class F_DEXZ
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Call demhsh()
-        cs = True
+        If TextBox1.Text <> "" Then cs = True
     End Sub
 
     Sub demhsh()
@@ -292,6 +292,8 @@ Public Class F_DEXZ
                     RST.Open(strSQL, CNN)
                     ' A null note shows the placeholder text instead.
                     RichTextBoxPrintCtrl2.Text = IIf(IsDBNull(RST.Fields("备注").Value), "该节没有说明", RST.Fields("备注").Value)
+                    RST.Close()
+                    CNN.Close()
                     TabControl1.SelectTab(1)
                     Label2.Text = e.Node.Text
                 Case 2
@@ -305,6 +307,8 @@ Public Class F_DEXZ
                     If RST.State = ADODB.ObjectStateEnum.adStateOpen Then RST.Close()
                     RST.Open(strSQL, CNN)
                     RichTextBoxPrintCtrl2.Text = IIf(IsDBNull(RST.Fields("备注").Value), "该节没有说明", RST.Fields("备注").Value)
+                    RST.Close()
+                    CNN.Close()
                     Label2.Text = e.Node.Text
             End Select
         End If
@@ -344,8 +348,8 @@ Public Class F_DEXZ
                 End If
 
             Next
-            ' Appends the divisor and unit to whatever Label2 already holds.
-            Label2.Text = Label2.Text & "   计量：" & RST.Fields("除数").Value & RST.Fields("单位").Value
+            ' Appends the divisor and unit to Label2, replacing any earlier measurement text.
+            Label2.Text = Split(Label2.Text, "   计量：")(0) & "   计量：" & RST.Fields("除数").Value & RST.Fields("单位").Value
 
         End With
         RST.Close()
