@@ -216,7 +216,6 @@ Public Class F_HNTSJXZ
         F_HNTZJ.ShowDialog()
         With Grid1
             .Rows = 1
-            .Rows = 2
 
 
             If LX = "混凝土" Then
@@ -269,9 +268,11 @@ Public Class F_HNTSJXZ
         On Error Resume Next
         Dim F_hntsjx As New F_HNTZJ
         ' The node text is split on "-" and parts 1 to 4 are used, so a node needs at least five
-        ' parts. Parts 2 and 3 go to Combo3 and Combo2, crossed over. Any failure is swallowed by
-        ' On Error Resume Next, and the later statements still run.
+        ' parts; with no node selected or fewer parts nothing is done. Parts 2 and 3 go to Combo3
+        ' and Combo2, crossed over.
+        If TreeView1.SelectedNode Is Nothing Then Exit Sub
         Dim str() As String = TreeView1.SelectedNode.Text.Split("-")
+        If str.Length < 5 Then Exit Sub
 
         F_HNTZJ.Show()
         F_HNTZJ.qdlx = 1
