@@ -62,7 +62,7 @@ Public Class F_JXBZ
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh" & ";Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do While RST.EOF = False
+                    Do While RST.State = 1 AndAlso RST.EOF = False
                         .AddItem("", True)
                         .Cell(k, 0).Text = RST("电算号").Value
                         .Cell(k, 1).Text = RST("名称").Value
@@ -84,7 +84,7 @@ Public Class F_JXBZ
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh" & ";Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do While RST.EOF = False
+                    Do While RST.State = 1 AndAlso RST.EOF = False
                         .AddItem("", True)
                         .Cell(k, 0).Text = RST("电算号").Value
                         .Cell(k, 1).Text = RST("名称").Value
@@ -103,7 +103,7 @@ Public Class F_JXBZ
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh" & ";Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do While RST.EOF = False
+                    Do While RST.State = 1 AndAlso RST.EOF = False
                         .AddItem("", True)
                         .Cell(k, 0).Text = RST("电算号").Value
                         .Cell(k, 1).Text = RST("名称").Value
@@ -123,7 +123,7 @@ Public Class F_JXBZ
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh" & ";Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do While RST.EOF = False
+                    Do While RST.State = 1 AndAlso RST.EOF = False
                         .AddItem("", True)
                         .Cell(k, 0).Text = RST("电算号").Value
                         .Cell(k, 1).Text = RST("名称").Value
@@ -144,7 +144,7 @@ Public Class F_JXBZ
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & de & ".xdh" & ";Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = 1 Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    Do While RST.EOF = False
+                    Do While RST.State = 1 AndAlso RST.EOF = False
                         ' Records with a null 章节 are skipped. k only advances for added rows, so
                         ' the grid rows stay contiguous.
                         If IsDBNull(RST("章节").Value) = False Then
@@ -168,6 +168,7 @@ Public Class F_JXBZ
 
         On Error Resume Next
 
+        Dim n As Integer = F_TQDE.Grid1.Rows
         With Grid1
             ' Row 0 is the header, so scanning starts at row 1.
             For i = 1 To .Rows - 1
@@ -185,7 +186,7 @@ Public Class F_JXBZ
 
         ' This runs after the loop because every added row copies columns 5 and 6 from the active
         ' row. Deleting it first would make later rows copy from a different row.
-        F_TQDE.Grid1.Row(F_TQDE.Grid1.ActiveCell.Row).Delete()
+        If F_TQDE.Grid1.Rows > n Then F_TQDE.Grid1.Row(F_TQDE.Grid1.ActiveCell.Row).Delete()
 
         Me.Close()
         ' Close alone does not dispose a form shown with ShowDialog.
