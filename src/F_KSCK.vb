@@ -158,7 +158,10 @@ Public Class F_KSCK
                 If Len(Stpath) > 0 Then
                     dk.h()
 
-                    If GCBBH = 0 Then Exit Sub
+                    If GCBBH = 0 Then
+                        .Dispose()
+                        Exit Sub
+                    End If
                     Dim dijis As Double
                     dijis = InRecentFiles(.FileName)
                     If dijis > 5 Then
@@ -187,7 +190,7 @@ Public Class F_KSCK
                 .Filter = "浙江水利(*.qzp)|*.qzp|all files(*.*)|*.*"
                 .FilterIndex = 1
                 .OverwritePrompt = True '覆盖提示
-                .DefaultExt = "浙江水利(*.qzp)|*.qzp|all files(*.*)|*.*" '默认的扩展名
+                .DefaultExt = "qzp" '默认的扩展名
                 If .ShowDialog = Windows.Forms.DialogResult.OK Then
                     Stpath = .FileName
                     ' The new project is a copy of the selected template re-saved under the chosen
@@ -195,6 +198,7 @@ Public Class F_KSCK
                     xmldoc.Load(Application.StartupPath & "\SYSTEM\" & TreeView1.SelectedNode.Text & "\新建工程\" & Grid1.Cell(Grid1.ActiveCell.Row, 1).Text)
                     xmldoc.Save(Stpath)
                     dk.h()
+                    If GCBBH = 0 Then Exit Sub
                     dijis = InRecentFiles(Stpath)
                     If dijis > 5 Then
                         WriteRecentFiles(Stpath)
@@ -210,6 +214,7 @@ Public Class F_KSCK
                 Me.Dispose()
             End With
         Catch ex As Exception
+            MsgBox(ex.Message)
             Err.Clear()
         End Try
 
