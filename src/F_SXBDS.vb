@@ -153,7 +153,7 @@ Public Class F_SXBDS
                         Else
                             .Cell(dqrow, 38).Text = EXCELDQ(TextBox1.Text, "SAVE", 1) & "┆" & NumericUpDown1.Value & "┊" & parts(1) & "┊" & parts(2)
                             .Cell(dqrow, 12).Text = FormatNumber(SimpleRPN.ComputeRPN(EXCELDQ( _
-                                            QBL(WZFZ(TextBox1.Text), dqrow), "JS", 1)), _
+                                            QBL(WZFZ(TextBox1.Text.Replace("RGF", SZJ_RG).Replace("CLF", SZJ_CL).Replace("JXF", SZJ_JX)), dqrow), "JS", 1)), _
                                             Convert.ToInt32(NumericUpDown1.Value), TriState.True, TriState.False, TriState.False)
                         End If
                         .Cell(dqrow, 12).SetFocus()
