@@ -38,6 +38,9 @@ Partial Public Class F_TQDE
             rst.Close()
         End If
         rst.Open(STR, CNN, CursorTypeEnum.adOpenUnspecified, LockTypeEnum.adLockUnspecified)
+        If Err.Number <> 0 Then
+            Exit Sub
+        End If
         ' This is true when the recordset holds at least one matching row.
         If (Not rst.EOF) Or (Not rst.BOF) Then
             Me.TextBox2.Text = CStr(rst.Fields("名称").Value)
@@ -194,6 +197,9 @@ Partial Public Class F_TQDE
             rst.Close()
         End If
         rst.Open(STR, CNN, CursorTypeEnum.adOpenUnspecified, LockTypeEnum.adLockUnspecified)
+        If Err.Number <> 0 Then
+            Exit Sub
+        End If
         If (Not rst.EOF) Or (Not rst.BOF) Then
             ' Each part is joined with "+". For example, "A" followed by "B" gives "A+B".
             TextBox2.Text = TextBox2.Text & "+" & rst.Fields("名称").Value
@@ -239,7 +245,11 @@ Partial Public Class F_TQDE
                 Grid1.Cell(Grid1.Rows - 1, 5).Text = tmpstr(x * 2 + 1)
                 Select Case DM.gljfl(tmpstr(x * 2))
                     Case 21, 22, 23, 27, 31, 32, 33
-                        Grid1.Cell(Grid1.Rows - 1, 6).Text = Format(CSng(FormatNumber(Val(tmpstr(x * 2 + 1)), 3, TriState.True, TriState.False, TriState.False)), "0.00#")
+                        If InStr(1, tmpstr(x * 2 + 1), "[") > 0 Then
+                            Grid1.Cell(Grid1.Rows - 1, 6).Text = "[" & Format(CSng(FormatNumber(Val(Replace(Replace(tmpstr(x * 2 + 1), "[", ""), "]", "")), 3, TriState.True, TriState.False, TriState.False)), "0.00#") & "]"
+                        Else
+                            Grid1.Cell(Grid1.Rows - 1, 6).Text = Format(CSng(FormatNumber(Val(tmpstr(x * 2 + 1)), 3, TriState.True, TriState.False, TriState.False)), "0.00#")
+                        End If
                     Case Else
                         If InStr(1, tmpstr(x * 2 + 1), "[") > 0 Then
                             Grid1.Cell(Grid1.Rows - 1, 6).Text = "[" & Format(CSng(FormatNumber(Val(Replace(Replace(tmpstr(x * 2 + 1), "[", ""), "]", "")) * Val(DEXS), 3, TriState.True, TriState.False, TriState.False)), "0.00#") & "]"
