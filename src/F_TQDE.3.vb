@@ -80,7 +80,13 @@ Partial Public Class F_TQDE
 
             If RST.State = 1 Then RST.Close()
             RST.Open(strSQL, CNN)
-            RichTextBox1.Text = IIf(IsDBNull(RST!备注.Value), "该节没有说明", RST!备注.Value)
+            If RST.EOF Then
+                RichTextBox1.Text = "该节没有说明"
+            Else
+                RichTextBox1.Text = IIf(IsDBNull(RST!备注.Value), "该节没有说明", RST!备注.Value)
+            End If
+            RST.Close()
+            CNN.Close()
         End If
     End Sub
     '计算定额系数
@@ -152,6 +158,8 @@ Partial Public Class F_TQDE
                                 ZJJX(Trim(B), ComboBox1.Text)
                             End If
                             JGSLT = CGJXCX(B).Split("┆")
+                        Case Else
+                            JGSLT = New String() {"", ""}
                     End Select
 
                     For j = 1 To Grid1.Rows - 1
@@ -293,6 +301,8 @@ Partial Public Class F_TQDE
                             F_HNTZJ.TextBox2.Text = tempz
                             F_HNTZJ.qdlx = 1
                             F_HNTZJ.ShowDialog()
+                            .AutoRedraw = True
+                            .Refresh()
                             Exit Sub
                         End If
                         ZCLT = CGHNTCX(tempz).Split("┆")
