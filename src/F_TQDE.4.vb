@@ -245,6 +245,7 @@ Partial Public Class F_TQDE
             '其他费用要单计在其中
 
             If XTGZMS = 4 Then
+                TJ_QTFY = 0
                 For I = 1 To .Rows - 1
                     Select Case DM.gljfl(.Cell(I, 1).Text)
                         Case 26
