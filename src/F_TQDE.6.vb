@@ -110,7 +110,7 @@ Partial Public Class F_TQDE
             ' digits gives "301.00".
             .Cell(TQDErow, 17).Text = FormatNumber(.Cell(TQDErow, 12).DoubleValue * .Cell(TQDErow, 15).DoubleValue, FrmMAIN.DomainUpDown4.Text, TriState.True, TriState.False, TriState.False)
             ' Drops the leading comma added by the first loop pass.
-            .Cell(TQDErow, 31).Text = Strings.Right(Xtzhi, Len(Xtzhi) - 1)
+            .Cell(TQDErow, 31).Text = Mid(Xtzhi, 2)
             YNCX = True
             .AutoRedraw = True
             .Refresh()
@@ -140,7 +140,7 @@ Partial Public Class F_TQDE
         TextBox3.Text = ROWCELL(5)
         TextBox1.Text = ROWCELL(5)
         ComboBox4.Text = ROWCELL(24)
-        TextBox13.Text = ROWCELL(38)
+        TextBox13.Text = ROWCELL(33)
 
         '定额数量
         Select Case XTGZMS
@@ -258,7 +258,7 @@ Partial Public Class F_TQDE
                             .Cell(i, 4).Locked = False
                         End If
                     Next
-                    For i = 6 To 9
+                    For i = 7 To 10
                         If .Cell(i, 3).Text = "1" Then
                             .Cell(i, 4).Locked = True
                         Else
@@ -270,7 +270,7 @@ Partial Public Class F_TQDE
             Case 5, 2 '类建筑安装
                 Grid4 = Me.Grid2
                 With Grid4
-                    ' This mode locks rows 2 to 5 and 8 to 10, not 2 to 4 and 6 to 9.
+                    ' This mode locks rows 2 to 5 and 8 to 10, not 2 to 4 and 7 to 10.
                     For i = 2 To 5
                         If .Cell(i, 3).Text = "1" Then
                             .Cell(i, 4).Locked = True
