@@ -25,10 +25,9 @@ Partial Public Class F_TQDE
     Private xg As Boolean = False
 
     Public Sub New()
-        ' Errors are ignored for the whole constructor. A failed step, such as a missing grid file
-        ' or an empty source grid, is skipped silently and the later setup still runs, so the form
-        ' can open part-configured.
-        On Error Resume Next
+        ' Errors are not trapped in the constructor. A failed step, such as a missing grid file,
+        ' is raised to the caller, so the form does not open part-configured.
+        On Error GoTo 0
         InitializeComponent()
 
         DEXS = 1
@@ -67,7 +66,7 @@ Partial Public Class F_TQDE
         End With
 
         With FrmMAIN.Grid3
-            ComboBox1.Text = .Cell(1, 1).Text
+            If .Rows > 1 Then ComboBox1.Text = .Cell(1, 1).Text
             ' Row 0 is the header, so the loop starts at 1. If the grid has only a header row, no
             ' items are added.
             For i = 1 To .Rows - 1
