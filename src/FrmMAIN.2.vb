@@ -377,7 +377,7 @@ Partial Public Class FrmMAIN
         myxml_css1.Load(xml_url11)
         crej = myxml_css1.SelectSingleNode("擎洲水利软件")
         If myxml_css1.DocumentElement.SelectSingleNode("补充定额升级NEW") Is Nothing Then '主要用于显示补充定额,，直接新加一个字段
-            Dim lt As String
+            Dim lt As String = "SELECT * FROM 定额库"
             Dim newel11 As XmlElement
             Call RST.Open(lt, CNNBC, 3, 3)
             For i = 0 To RST.Fields.Count - 1
@@ -390,7 +390,9 @@ Partial Public Class FrmMAIN
             lt = "ALTER TABLE 定额库 ADD 工料机3 VARCHAR(250) NULL"
             If CNNBC.State = 1 Then CNNBC.Close()
             CNNBC.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & BCDEStpath & ";Jet OLEDB:Database Password=" & mGetString_mSst())
+            Err.Clear()
             CNNBC.Execute(lt)
+            If Err.Number <> 0 Then Exit Sub
             newel11 = myxml_css1.CreateElement("补充定额升级NEW")
             newel11.InnerText = "1"
             crej.AppendChild(newel11)
@@ -399,7 +401,9 @@ Partial Public Class FrmMAIN
             b1 = "ALTER TABLE 材料库 ADD 税率 VARCHAR(250) NULL"
             If CNNBC.State = 1 Then CNNBC.Close()
             CNNBC.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & BCDEStpath & ";Jet OLEDB:Database Password=" & mGetString_mSst())
+            Err.Clear()
             CNNBC.Execute(b1)
+            If Err.Number <> 0 Then Exit Sub
             myxml_css1.DocumentElement.SelectSingleNode("补充定额升级NEW").InnerText = "2"
         End If
         myxml_css1.Save(xml_url11)
@@ -410,20 +414,29 @@ Partial Public Class FrmMAIN
         Dim ver As String
         Dim lgs As Double
         Dim arrT1() As String
-        Dim arrT2() As String
-        Dim nvb, word As String
+        Dim nvb As String
         Dim uo As New System.Uri("http://www.vendor.example/download/水利/VER.txt")
         Dim wrs As System.Net.WebRequest
         wrs = System.Net.WebRequest.Create(uo)
         Dim ck As System.Net.WebResponse = wrs.GetResponse
         lgs = ck.ContentLength
+        ck.Close()
         If lgs > 0 Then
             ver = My.Application.Info.Version.ToString
             wClient.Encoding = System.Text.Encoding.UTF8
             nvb = wClient.DownloadString("http://www.vendor.example/download/水利/VER.txt")
             arrT1 = nvb.Split("│"c)
             NOID = arrT1(3).Split(","c)
+        End If
+        Me.Invoke(New Action(Of Double, String, String(), String)(AddressOf xsgx), lgs, ver, arrT1, nvb)
+    End Sub
 
+    ' Shows jcgx's result. jcgx runs on its own thread, so this runs through Me.Invoke on the UI thread.
+    Private Sub xsgx(ByVal lgs As Double, ByVal ver As String, ByVal arrT1() As String, ByVal nvb As String)
+        On Error Resume Next
+        Dim arrT2() As String
+        Dim word As String
+        If lgs > 0 Then
             If arrT1(0).Trim <> ver And arrT1(0) <> "" And nvb <> "" Then
                 ToolStripStatusLabel9.Visible = True
                 ToolStripStatusLabel9.Text = "有新版本请下载！"
@@ -464,6 +477,7 @@ Partial Public Class FrmMAIN
             ElseIf GBLX = 2 Then
             ElseIf GBLX = 0 Then
                 e.Cancel = True
+                Exit Sub
             End If
         End If
         Kill(Application.StartupPath & "\TEMP\*.xls") '删除xls临时文件
