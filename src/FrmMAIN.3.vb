@@ -75,8 +75,7 @@ Partial Public Class FrmMAIN
         '打开工程
         Dim X As Int16
 
-        ' Any error jumps to the empty label, so a failed save or open ends quietly with no
-        ' message.
+        ' Any error jumps to the empty label, so a failed save ends quietly with no message.
         On Error GoTo ERR1000
         ' The user is asked about saving only when a project path is set. Either answer still goes
         ' on to the open dialog.
@@ -153,6 +152,8 @@ ERR1000:
         End If
         Exit Sub
 ERR1000:
+        Stpath = Stpath1
+        MsgBox("打开工程失败：" & Err.Description, MsgBoxStyle.Exclamation, "系统提示")
     End Sub
     '打开工程在APP起动时起动
     Sub DKGC_zj()
@@ -233,7 +234,8 @@ ERR1000:
         End If
         Exit Sub
 ERR1000:
-
+        Stpath = Stpath1
+        MsgBox("另存工程失败：" & Err.Description, MsgBoxStyle.Exclamation, "系统提示")
 
     End Sub
 #End Region
@@ -703,9 +705,9 @@ Err1000:
         Dim X As Int16, MSSTR As String = ""
 
         If TabControl3.SelectedIndex = 2 Then
-            If TabStripButton2.Selected Then
+            If TabStripButton2.Checked = True Then
                 MSSTR = "确认要删除当前的机械台班吗？"
-            ElseIf TabStripButton3.Selected Then
+            ElseIf TabStripButton3.Checked = True Then
                 MSSTR = "确认要删除当前的混凝土吗？"
             Else
                 MSSTR = "确认要删除当前行吗?"
