@@ -204,7 +204,11 @@ Partial Public Class FrmMAIN
                         tnode = m_Tree9.FindNode(arow + 1)
                         zjsnodcout = tnode.ChildrenCount
 
-                        Me.Grid9.InsertRow(Me.Grid9.ActiveCell.Row + zjsnodcout + 1, 1)
+                        If Me.Grid9.ActiveCell.Row + zjsnodcout = Me.Grid9.Rows - 1 Then
+                            Me.Grid9.Rows = Me.Grid9.Rows + 1
+                        Else
+                            Me.Grid9.InsertRow(Me.Grid9.ActiveCell.Row + zjsnodcout + 1, 1)
+                        End If
 
                         tnode.Parent.Nodes.InsertAfter(tnode.Key, "", "")
                         Me.Grid9.Row(Me.Grid9.ActiveCell.Row + zjsnodcout + 1).Visible = True
@@ -242,6 +246,7 @@ Partial Public Class FrmMAIN
                 Case 7 '删减配符
             End Select
         Catch ex As Exception
+            YNCX = True
             MsgBox(ex.ToString)
         End Try
 
@@ -270,7 +275,9 @@ Partial Public Class FrmMAIN
                     Module4.FCLK.GRID1.Cell(Module4.FCLK.GRID1.ActiveCell.Row - 1, 1).SetFocus()
                 ElseIf Me.TabStripButton2.Checked = True Then
                     '其它表
-                    Module4.FJXK.GRID1.Row(Module4.FJXK.GRID1.ActiveCell.Row).Position = Module4.FJXK.GRID1.ActiveCell.Row - 1
+                    If Module4.FJXK.GRID1.ActiveCell.Row > 1 Then
+                        Module4.FJXK.GRID1.Row(Module4.FJXK.GRID1.ActiveCell.Row).Position = Module4.FJXK.GRID1.ActiveCell.Row - 1
+                    End If
                 ElseIf Me.TabStripButton6.Checked = True Then
                     '辅件库
                     If Module4.FFJK.BG_FJJS.ActiveCell.Row > 1 Then
@@ -342,16 +349,16 @@ Partial Public Class FrmMAIN
             Case 2
 
                 If Me.TabStripButton1.Checked = True Then
-                    If Module4.FCLK.GRID1.ActiveCell.Row > 1 Then
+                    If Module4.FCLK.GRID1.ActiveCell.Row < Module4.FCLK.GRID1.Rows - 1 Then
                         Module4.FCLK.GRID1.Row(Module4.FCLK.GRID1.ActiveCell.Row).Position = Module4.FCLK.GRID1.ActiveCell.Row + 1
                     End If
                     Module4.FCLK.GRID1.Cell(Module4.FCLK.GRID1.ActiveCell.Row + 1, 1).SetFocus()
                 ElseIf Me.TabStripButton6.Checked = True Then
-                    If Module4.FFJK.BG_FJJS.ActiveCell.Row > 1 Then
+                    If Module4.FFJK.BG_FJJS.ActiveCell.Row < Module4.FFJK.BG_FJJS.Rows - 1 Then
                         Module4.FFJK.BG_FJJS.Row(Module4.FFJK.BG_FJJS.ActiveCell.Row).Position = Module4.FFJK.BG_FJJS.ActiveCell.Row + 1
                     End If
                 ElseIf Me.TabStripButton7.Checked = True Then
-                    If Module4.FSJK.BG_SJJS.ActiveCell.Row > 1 Then
+                    If Module4.FSJK.BG_SJJS.ActiveCell.Row < Module4.FSJK.BG_SJJS.Rows - 1 Then
                         Module4.FSJK.BG_SJJS.Row(Module4.FSJK.BG_SJJS.ActiveCell.Row).Position = Module4.FSJK.BG_SJJS.ActiveCell.Row + 1
                     End If
                 End If
@@ -618,7 +625,9 @@ Partial Public Class FrmMAIN
         filesh.ShowReadOnly = True '"提供只读选项"　选择显示为选中状态时的对话框返回 FALSE 
         filesh.DefaultExt = "garvidor(*.qzp)|*.qzp|all files(*.*)|*.*"
         If filesh.ShowDialog = Windows.Forms.DialogResult.OK Then
+            Err.Clear()
             xmldoc.Load(filesh.FileName)
+            If Err.Number <> 0 Then Exit Sub
             mmxg = xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("密码").InnerText() '得到打开工程的密码．
 
             ' SoKEY is saved here and put back on every way out below: cancelled password check,
