@@ -397,6 +397,7 @@ Partial Public Class FrmMAIN
 
             CLstsx.Sxym()
         Catch ex As Exception
+            MsgBox(ex.ToString)
 
         End Try
 
@@ -536,12 +537,6 @@ Partial Public Class FrmMAIN
         '导入清单
         Dim xmldoc As New XmlDocument
         xmldoc.XmlResolver = Nothing
-        ' The three flags hold their loading values while rows are filled. They are restored only
-        ' after the last row, just before XMQDJLS runs.
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
-
         Dim ofg As New OpenFileDialog()
         ofg.Title = "选择导入的清单格式"
         ofg.Filter = "garvidor(*.擎洲水利清单)|*.擎洲水利清单|all files(*.*)|*.*"
@@ -550,6 +545,11 @@ Partial Public Class FrmMAIN
         ofg.DefaultExt = "garvidor(*.擎洲水利清单)|*.擎洲水利清单|all files(*.*)|*.*"
         If ofg.ShowDialog = DialogResult.OK Then
             xmldoc.Load(ofg.FileName)
+            ' The three flags hold their loading values while rows are filled. They are restored only
+            ' after the last row, just before XMQDJLS runs.
+            YNCX = False
+            cxjsing = True
+            YNsrdeh = False
             With FXMQD.GridM
                 ' Setting Rows to 2 drops every bill row below row 1 before reloading. AddItem
                 ' then appends, so child k (counted from 0) fills row k + 2. i is the form-level
@@ -680,11 +680,13 @@ Partial Public Class FrmMAIN
 
     Private Sub ToolStripMenuItem60_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem60.Click
 
+        On Error Resume Next
         Dim SHELL1 As Object
 
 
         SHELL1 = Shell("C:\Program Files\Internet Explorer\Iexplore.exe http://www.support-portal.example/helpdoc/index.html")
-        ' When the launch under C: returns 0, the same browser path under D: is tried.
+        ' When the launch under C: fails, SHELL1 stays empty, which equals 0, and the same browser
+        ' path under D: is tried.
         If SHELL1 = 0 Then
             SHELL1 = Shell("D:\Program Files\Internet Explorer\Iexplore.exe http://www.support-portal.example/helpdoc/index.html")
         End If
@@ -694,6 +696,7 @@ Partial Public Class FrmMAIN
 
     Private Sub ToolStripMenuItem43_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem43.Click
 
+        On Error Resume Next
         Dim SHELL1 As Object
 
 
