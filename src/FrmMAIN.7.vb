@@ -156,8 +156,8 @@ Partial Public Class FrmMAIN
                                 End Select
                             Next
                         End With
-                        ' With no level-2 row, Items(0) raises and the Catch shows the exception.
-                        FCGXT.ComboBox4.Text = FCGXT.ComboBox4.Items(0)
+                        ' With no level-2 row, the combo box text is left unset.
+                        If FCGXT.ComboBox4.Items.Count > 0 Then FCGXT.ComboBox4.Text = FCGXT.ComboBox4.Items(0)
                     Else
                         FCGXT.SplitContainer5.Panel1Collapsed = True
                     End If
@@ -353,13 +353,17 @@ Partial Public Class FrmMAIN
         sfd.Filter = "浙江水利(*.qzp)|*.qzp|all files(*.*)|*.*"
         sfd.FilterIndex = 1   '指定第几个指定类型为默认 
         sfd.OverwritePrompt = True '询问是否覆盖同名文件 
-        sfd.DefaultExt = "浙江水利(*.qzp)|*.qzp|all files(*.*)|*.*"
+        sfd.DefaultExt = "qzp"
         If sfd.ShowDialog() = DialogResult.OK Then
             Stpath = sfd.FileName
             If Len(Stpath) > 0 Then
                 ' Loads the current file from disk at its old path, so the copy holds what was
                 ' last saved there, not unsaved grid edits.
                 xmldoc.Load(Stpath1)
+                If xmldoc.DocumentElement Is Nothing Then
+                    Stpath = Stpath1
+                    Exit Sub
+                End If
                 ' Each missing node or attribute raises, and On Error Resume Next skips only that
                 ' assignment.
                 xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("软件版本").Attributes("AreaID").Value = ""
