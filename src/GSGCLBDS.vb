@@ -16,11 +16,11 @@ Public Class GSGCLBDS
                 ElseIf ComboBox2.Text = "混凝土10-20万m3" Then
                     ' Scales the factor by the design quantity in TextBox2, so TextBox2 must
                     ' already hold the current quantity.
-                    TextBox3.Text = Math.Round(1.03 + (1.1 - 1.03) * (Val(TextBox2.Text) - 100000) / 100000, 2)
+                    TextBox3.Text = Math.Round(1.1 - (1.1 - 1.03) * (Val(TextBox2.Text) - 100000) / 100000, 2)
                 ElseIf ComboBox2.Text = "混凝土10万m3以下" Or ComboBox2.Text = "土石方开挖20万m3以下" Or ComboBox2.Text = "土石方填筑20万m3以下" Then
                     TextBox3.Text = "1.10"
                 ElseIf ComboBox2.Text = "土石方开挖20-50万m3" Or ComboBox2.Text = "土石方填筑20-50万m3" Then
-                    TextBox3.Text = Math.Round(1.03 + (1.1 - 1.03) * (Val(TextBox2.Text) - 200000) / 300000, 2)
+                    TextBox3.Text = Math.Round(1.1 - (1.1 - 1.03) * (Val(TextBox2.Text) - 200000) / 300000, 2)
                 ElseIf ComboBox2.Text = "钢筋" Or ComboBox2.Text = "钢材" Then
                     TextBox3.Text = "1.05"
                 ElseIf ComboBox2.Text = "灌浆" Then
@@ -32,11 +32,11 @@ Public Class GSGCLBDS
                 ElseIf ComboBox2.Text = "混凝土20万m3以上" Or ComboBox2.Text = "土石方开挖50万m3以上" Or ComboBox2.Text = "土石方填筑50万m3以上" Then
                     TextBox3.Text = "1.01"
                 ElseIf ComboBox2.Text = "混凝土10-20万m3" Then
-                    TextBox3.Text = Math.Round(1.01 + (1.05 - 1.01) * (Val(TextBox2.Text) - 100000) / 100000, 2)
+                    TextBox3.Text = Math.Round(1.05 - (1.05 - 1.01) * (Val(TextBox2.Text) - 100000) / 100000, 2)
                 ElseIf ComboBox2.Text = "混凝土10万m3以下" Or ComboBox2.Text = "土石方开挖20万m3以下" Or ComboBox2.Text = "土石方填筑20万m3以下" Then
                     TextBox3.Text = "1.05"
                 ElseIf ComboBox2.Text = "土石方开挖20-50万m3" Or ComboBox2.Text = "土石方填筑20-50万m3" Then
-                    TextBox3.Text = Math.Round(1.01 + (1.05 - 1.01) * (Val(TextBox2.Text) - 200000) / 300000, 2)
+                    TextBox3.Text = Math.Round(1.05 - (1.05 - 1.01) * (Val(TextBox2.Text) - 200000) / 300000, 2)
                 ElseIf ComboBox2.Text = "钢筋" Or ComboBox2.Text = "钢材" Then
                     TextBox3.Text = "1.03"
                 ElseIf ComboBox2.Text = "灌浆" Then
@@ -50,11 +50,11 @@ Public Class GSGCLBDS
                 ElseIf ComboBox2.Text = "混凝土20万m3以上" Or ComboBox2.Text = "土石方开挖50万m3以上" Or ComboBox2.Text = "土石方填筑50万m3以上" Then
                     TextBox3.Text = "1.05"
                 ElseIf ComboBox2.Text = "混凝土10-20万m3" Then
-                    TextBox3.Text = Math.Round(1.05 + (1.15 - 1.05) * (Val(TextBox2.Text) - 100000) / 100000, 2)
+                    TextBox3.Text = Math.Round(1.15 - (1.15 - 1.05) * (Val(TextBox2.Text) - 100000) / 100000, 2)
                 ElseIf ComboBox2.Text = "混凝土10万m3以下" Or ComboBox2.Text = "土石方开挖20万m3以下" Or ComboBox2.Text = "土石方填筑20万m3以下" Then
                     TextBox3.Text = "1.15"
                 ElseIf ComboBox2.Text = "土石方开挖20-50万m3" Or ComboBox2.Text = "土石方填筑20-50万m3" Then
-                    TextBox3.Text = Math.Round(1.05 + (1.15 - 1.05) * (Val(TextBox2.Text) - 200000) / 300000, 2)
+                    TextBox3.Text = Math.Round(1.15 - (1.15 - 1.05) * (Val(TextBox2.Text) - 200000) / 300000, 2)
                 ElseIf ComboBox2.Text = "钢筋" Or ComboBox2.Text = "钢材" Then
                     TextBox3.Text = "1.10"
                 ElseIf ComboBox2.Text = "灌浆" Then
@@ -66,11 +66,11 @@ Public Class GSGCLBDS
                 ElseIf ComboBox2.Text = "混凝土20万m3以上" Or ComboBox2.Text = "土石方开挖50万m3以上" Or ComboBox2.Text = "土石方填筑50万m3以上" Then
                     TextBox3.Text = "1.03"
                 ElseIf ComboBox2.Text = "混凝土10-20万m3" Then
-                    TextBox3.Text = Math.Round(1.03 + (1.1 - 1.03) * (Val(TextBox2.Text) - 100000) / 100000, 2)
+                    TextBox3.Text = Math.Round(1.1 - (1.1 - 1.03) * (Val(TextBox2.Text) - 100000) / 100000, 2)
                 ElseIf ComboBox2.Text = "混凝土10万m3以下" Or ComboBox2.Text = "土石方开挖20万m3以下" Or ComboBox2.Text = "土石方填筑20万m3以下" Then
                     TextBox3.Text = "1.10"
                 ElseIf ComboBox2.Text = "土石方开挖20-50万m3" Or ComboBox2.Text = "土石方填筑20-50万m3" Then
-                    TextBox3.Text = Math.Round(1.03 + (1.1 - 1.03) * (Val(TextBox2.Text) - 200000) / 300000, 2)
+                    TextBox3.Text = Math.Round(1.1 - (1.1 - 1.03) * (Val(TextBox2.Text) - 200000) / 300000, 2)
                 ElseIf ComboBox2.Text = "钢筋" Or ComboBox2.Text = "钢材" Then
                     TextBox3.Text = "1.05"
                 ElseIf ComboBox2.Text = "灌浆" Then
