@@ -149,8 +149,8 @@ Public Class HNTK
                     ' Each row is rounded before it is added to the total. Quantity × factor is
                     ' rounded to 3 places, then multiplied by the price and rounded to 2. For
                     ' example, 0.281 × 1.04 = 0.292, and 0.292 × 300 = 87.60.
-                    jl1 = jl1 + Val(FormatNumber(FormatNumber(.Cell(i, 3).DoubleValue * .Cell(i, 5).DoubleValue, 3) * .Cell(i, 4).DoubleValue, 2))
-                    jl2 = jl2 + Val(FormatNumber(FormatNumber(.Cell(i, 3).DoubleValue * .Cell(i, 5).DoubleValue, 3) * .Cell(i, 6).DoubleValue, 2))
+                    jl1 = jl1 + Val(FormatNumber(FormatNumber(.Cell(i, 3).DoubleValue * .Cell(i, 5).DoubleValue, 3) * .Cell(i, 4).DoubleValue, 2, , , TriState.False))
+                    jl2 = jl2 + Val(FormatNumber(FormatNumber(.Cell(i, 3).DoubleValue * .Cell(i, 5).DoubleValue, 3) * .Cell(i, 6).DoubleValue, 2, , , TriState.False))
                 End If
             Next i
             .AutoRedraw = True   '继续自动画表
@@ -175,7 +175,7 @@ Public Class HNTK
         Next x
         ' This drops the leading comma, leaving the same triple layout that the grid's click
         ' parses. Only rows up to the first empty code are saved.
-        BG_HNT.Cell(i, 12).Text = Strings.Right(str_hnt, Len(str_hnt) - 1)
+        BG_HNT.Cell(i, 12).Text = Mid(str_hnt, 2)
         BG_HNT.Cell(i, 9).Text = Label25.Text
         BG_HNT.Cell(i, 10).Text = Label26.Text
         ' The total is the budget price plus the price difference.
