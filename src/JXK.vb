@@ -164,7 +164,7 @@ Public Class JXK
                         .Cell(3, 1).Text = "安装拆卸费"
                         .Cell(3, 2).Text = F1HJLB(2)
                     Case Is = 4
-                        .Rows = 5
+                        .Rows = 6
                         .Cell(1, 1).Text = "基本折旧费"
                         .Cell(1, 2).Text = F1HJLB(0)
                         .Cell(2, 1).Text = "大修理费"
