@@ -54,8 +54,8 @@ Public Class KSDRG
         save()
     End Sub
     ''' <summary>
-    ''' Rows 1 to 4 map to 高级熟练工, 熟练工, 半熟练工 and 普工. The first three update every matching row in 1
-    ''' to 100, but 普工 updates only the first.
+    ''' Rows 1 to 4 map to 高级熟练工, 熟练工, 半熟练工 and 普工. All four update every matching row in 1
+    ''' to 100.
     ''' </summary>
     Sub save()
         On Error Resume Next
@@ -71,7 +71,7 @@ Public Class KSDRG
                     If .Cell(i, GRID_COL("材料分类")).Text = "半熟练工" Then .Cell(i, 8).Text = Grid1.Cell(3, 5).Text
                 Next
                 For i = 1 To 100
-                    If .Cell(i, GRID_COL("材料分类")).Text = "普工" Then .Cell(i, 8).Text = Grid1.Cell(4, 5).Text : Exit For
+                    If .Cell(i, GRID_COL("材料分类")).Text = "普工" Then .Cell(i, 8).Text = Grid1.Cell(4, 5).Text
                 Next
             End With
         End If
