@@ -78,7 +78,7 @@ Partial Public Class KZJ
                     ' least 30 fields. Fields from index 26 on are appended after the rebuilt
                     ' prefix.
                     If xtjc.Length > 29 Then xtjc(29) = Grid3.Cell(5, 6).Text
-                    For j = 26 To xtjc.Length
+                    For j = 26 To xtjc.Length - 1
                         tjmj = tjmj & "," & xtjc(j)
                     Next
                     ' The order is labour, material and machinery totals, then the Grid3 values,
@@ -246,6 +246,7 @@ Partial Public Class KZJ
         fv.Grid1.Cell(1, 1).Text = Grid1.Cell(Grid1.ActiveCell.Row, 1).Text
         fv.chaxun()
         fv.ShowDialog()
+        fv.Dispose()
         jsdedj()
         baocun(Grid1.TopRow, Grid1.ActiveCell.Row, Grid1.ActiveCell.Col)
     End Sub
@@ -273,12 +274,12 @@ Partial Public Class KZJ
             End If
             fv.lx = 2
             With FCLK.GRID1
-                ' The loop runs upward over entries of the form code_n, so the match nearest the
-                ' top sets sx. The new name uses sx + 1, for example code_2 becomes code_3.
+                ' The loop runs upward over entries of the form code_n, and the largest suffix
+                ' found sets sx. The new name uses sx + 1, for example code_2 becomes code_3.
                 For i = .Rows - 1 To 1 Step -1
                     Dim tem() As String = .Cell(i, 1).Text.Split("_"c)
                     If tem(0) = Grid1.Cell(Grid1.ActiveCell.Row, 1).Text Then
-                        sx = CShort(tem(1))
+                        sx = Math.Max(sx, CShort(tem(1)))
                     End If
                 Next
             End With
@@ -286,6 +287,7 @@ Partial Public Class KZJ
             fv.chaxun()
             fv.Grid1.Cell(1, 1).Text = Grid1.Cell(Grid1.ActiveCell.Row, 1).Text & "_" & sx + 1
             fv.ShowDialog()
+            fv.Dispose()
             ' The row takes the code left in xzcldsh after the dialog closes.
             Grid1.Cell(Grid1.ActiveCell.Row, 1).Text = xzcldsh
             jsdedj()
