@@ -21,6 +21,9 @@ Partial Public Class KZJ
                             .Cell(3, 4).Text = 0
                             .Cell(4, 4).Text = 0
                             .Cell(7, 4).Text = 0
+                            .Cell(8, 4).Text = 0
+                            .Cell(9, 4).Text = 0
+                            .Cell(10, 4).Text = 0
                         Else
                             For j = 1 To FFLK.BG_FL.Rows - 1
                                 If FFLK.BG_FL.Cell(j, 1).Text = Grid4.Cell(1, 2).Text Then
@@ -168,12 +171,14 @@ Partial Public Class KZJ
         Select Case e.Row
             Case 1
                 sg1.ComboBox(0).DropDownWidth = 170
+                sg1.ComboBox(0).Items.Clear()
                 sg1.ComboBox(0).Items.Add("不计费")
                 ' The drop-down lists BG_FL names from row 3, after the fixed 不计费 entry.
                 For i = 3 To FFLK.BG_FL.Rows - 1
                     sg1.ComboBox(0).Items.Add(FFLK.BG_FL.Cell(i, 1).Text)
                 Next
             Case 6 '专项
+                sg1.ComboBox(0).Items.Clear()
                 sg1.ComboBox(0).Items.Add("不计入")
                 sg1.ComboBox(0).Items.Add("强涌潮地区")
                 sg1.ComboBox(0).Items.Add("一般涌潮地区")
@@ -238,11 +243,15 @@ Partial Public Class KZJ
                 Call save(Grid1.TopRow, Grid1.ActiveCell.Row, Grid1.ActiveCell.Col)
             End If
         End If
+        xsbd = True
     End Sub
 
     Private Sub Grid7_CellChange(ByVal Sender As Object, _
                                  ByVal e As FlexCell.Grid.CellChangeEventArgs) Handles Grid7.CellChange
         On Error Resume Next
+        ' A change raised while the other rows are cleared (DJ and xsbd both False) is skipped.
+        ' DJ alone is also False until Grid5 or Grid7 is first used.
+        If DJ = False And xsbd = False Then Exit Sub
         Dim CS() As String, csz, csj() As String
         Dim z As Double, qe As String = ""
         xsbd = False
@@ -267,6 +276,7 @@ Partial Public Class KZJ
                     ' parts.
                     CS = Grid7.Cell(k, 3).Text.Split("┆")
                     For j = 0 To CS.Length - 1
+                        Err.Clear()
                         csj = CS(j).Split(",")
                         '读取系数
                         Select Case csj(0)
@@ -277,41 +287,44 @@ Partial Public Class KZJ
                                 ' The result is rounded at each step, to 3 places for DE and 2
                                 ' places for the rest, so chained segments work on rounded values.
                                 z = FormatNumber(z, 3, TriState.True, TriState.False, TriState.False)
-                                ' If ComputeRPN fails, the error is skipped and the earlier z is
-                                ' written instead.
-                                Grid4.Cell(3, 2).Text = z
+                                ' If ComputeRPN fails, the error is skipped and that cell keeps
+                                ' its value.
+                                If Err.Number = 0 Then Grid4.Cell(3, 2).Text = z
+                                Err.Clear()
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(4, 2).Text & XFHS(csj(1)) & csj(2))
                                 z = FormatNumber(z, 3, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(4, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(4, 2).Text = z
+                                Err.Clear()
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(5, 2).Text & XFHS(csj(1)) & csj(2))
                                 z = FormatNumber(z, 3, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(5, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(5, 2).Text = z
                             Case "RG"
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(3, 2).Text & XFHS(csj(1)) & csj(2))
                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(3, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(3, 2).Text = z
                             Case "CL"
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(4, 2).Text & XFHS(csj(1)) & csj(2))
                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(4, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(4, 2).Text = z
                             Case "JX"
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(5, 2).Text & XFHS(csj(1)) & csj(2))
                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(5, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(5, 2).Text = z
                             Case Else
                                 ' Any other target is a Grid1 code: * scales column 7, + adds to
                                 ' column 6, and = replaces column 6.
                                 For l = 1 To Grid1.Rows - 1
                                     If Grid1.Cell(l, 1).Text = csj(0) Then '定额运算
+                                        Err.Clear()
                                         Select Case csj(1)
                                             Case "*"
                                                 z = SimpleRPN.ComputeRPN(Grid1.Cell(l, 7).Text & XFHS(csj(1)) & csj(2))
                                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                                Grid1.Cell(l, 7).Text = z
+                                                If Err.Number = 0 Then Grid1.Cell(l, 7).Text = z
                                             Case "+"
                                                 z = SimpleRPN.ComputeRPN(Grid1.Cell(l, 6).Text & XFHS(csj(1)) & csj(2))
                                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                                Grid1.Cell(l, 6).Text = z
+                                                If Err.Number = 0 Then Grid1.Cell(l, 6).Text = z
                                             Case "="
                                                 ' In this loop, = copies column 5 back into column
                                                 ' 6.
@@ -328,43 +341,47 @@ Partial Public Class KZJ
                 If Grid7.Cell(k, 1).DoubleValue = 1 And Grid7.Cell(k, 2).DoubleValue = 0 Then '选择-
                     CS = Grid7.Cell(k, 3).Text.Split("┆")
                     For j = 0 To CS.Length - 1
+                        Err.Clear()
                         csj = CS(j).Split(",")
                         '读取系数
                         Select Case csj(0)
                             Case "DE"
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(3, 2).Text & csj(1) & csj(2))
                                 z = FormatNumber(z, 3, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(3, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(3, 2).Text = z
+                                Err.Clear()
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(4, 2).Text & csj(1) & csj(2))
                                 z = FormatNumber(z, 3, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(4, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(4, 2).Text = z
+                                Err.Clear()
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(5, 2).Text & csj(1) & csj(2))
                                 z = FormatNumber(z, 3, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(5, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(5, 2).Text = z
                             Case "RG"
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(3, 2).Text & csj(1) & csj(2))
                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(3, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(3, 2).Text = z
                             Case "CL"
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(4, 2).Text & csj(1) & csj(2))
                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(4, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(4, 2).Text = z
                             Case "JX"
                                 z = SimpleRPN.ComputeRPN(Grid4.Cell(5, 2).Text & csj(1) & csj(2))
                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                Grid4.Cell(5, 2).Text = z
+                                If Err.Number = 0 Then Grid4.Cell(5, 2).Text = z
                             Case Else
                                 For l = 1 To Grid1.Rows - 1
                                     If Grid1.Cell(l, 1).Text = csj(0) Then '定额运算
+                                        Err.Clear()
                                         Select Case csj(1)
                                             Case "*"
                                                 z = SimpleRPN.ComputeRPN(Grid1.Cell(l, 7).Text & csj(1) & csj(2))
                                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                                Grid1.Cell(l, 7).Text = z
+                                                If Err.Number = 0 Then Grid1.Cell(l, 7).Text = z
                                             Case "+"
                                                 z = SimpleRPN.ComputeRPN(Grid1.Cell(l, 6).Text & csj(1) & csj(2))
                                                 z = FormatNumber(z, 2, TriState.True, TriState.False, TriState.False)
-                                                Grid1.Cell(l, 6).Text = z
+                                                If Err.Number = 0 Then Grid1.Cell(l, 6).Text = z
                                             Case "="
                                                 ' In this loop, = writes the segment's own value
                                                 ' into column 6.
