@@ -50,32 +50,38 @@ Partial Public Class KZJ
                                     ' "100*1.1". The result is rounded to 2 decimals with digit
                                     ' grouping off, then goes back through a Double before being
                                     ' written.
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(3, 2).Text & XFHS(fxarray1(1)) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(3, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(3, 2).Text = dqnum
 
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(4, 2).Text & XFHS(fxarray1(1)) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(4, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(4, 2).Text = dqnum
 
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(5, 2).Text & XFHS(fxarray1(1)) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(5, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(5, 2).Text = dqnum
 
                                 Case "RG"
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(3, 2).Text & XFHS(fxarray1(1)) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(3, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(3, 2).Text = dqnum
 
                                 Case "CL"
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(4, 2).Text & XFHS(fxarray1(1)) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(4, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(4, 2).Text = dqnum
 
                                 Case "JX"
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(5, 2).Text & XFHS(fxarray1(1)) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(5, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(5, 2).Text = dqnum
 
                                 Case Else
                                     For l = 1 To Grid1.Rows - 1
@@ -85,13 +91,15 @@ Partial Public Class KZJ
                                             ' operand.
                                             Select Case fxarray1(1)
                                                 Case "*"
+                                                    Err.Clear()
                                                     dqnum = SimpleRPN.ComputeRPN(Grid1.Cell(l, 7).Text & XFHS(fxarray1(1)) & fxarray1(2))
                                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                                    Grid1.Cell(l, 7).Text = dqnum
+                                                    If Err.Number = 0 Then Grid1.Cell(l, 7).Text = dqnum
                                                 Case "+"
+                                                    Err.Clear()
                                                     dqnum = SimpleRPN.ComputeRPN(Grid1.Cell(l, 6).Text & XFHS(fxarray1(1)) & fxarray1(2))
                                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                                    Grid1.Cell(l, 6).Text = dqnum
+                                                    If Err.Number = 0 Then Grid1.Cell(l, 6).Text = dqnum
                                                 Case "="
                                                     Grid1.Cell(l, 6).Text = Grid1.Cell(l, 5).Text
 
@@ -110,32 +118,38 @@ Partial Public Class KZJ
                             fxarray1 = fxarray(m).Split(","c)
                             Select Case fxarray1(0)
                                 Case "DE"
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(3, 2).Text & fxarray1(1) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(3, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(3, 2).Text = dqnum
 
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(4, 2).Text & fxarray1(1) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(4, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(4, 2).Text = dqnum
 
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(5, 2).Text & fxarray1(1) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(5, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(5, 2).Text = dqnum
 
                                 Case "RG"
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(3, 2).Text & fxarray1(1) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(3, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(3, 2).Text = dqnum
 
                                 Case "CL"
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(4, 2).Text & fxarray1(1) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(4, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(4, 2).Text = dqnum
 
                                 Case "JX"
+                                    Err.Clear()
                                     dqnum = SimpleRPN.ComputeRPN(Grid4.Cell(5, 2).Text & fxarray1(1) & fxarray1(2))
                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                    Grid4.Cell(5, 2).Text = dqnum
+                                    If Err.Number = 0 Then Grid4.Cell(5, 2).Text = dqnum
 
 
                                 Case Else
@@ -143,13 +157,15 @@ Partial Public Class KZJ
                                         If Grid1.Cell(l, 1).Text = fxarray1(0) Then
                                             Select Case fxarray1(1)
                                                 Case "*"
+                                                    Err.Clear()
                                                     dqnum = SimpleRPN.ComputeRPN(Grid1.Cell(l, 7).Text & fxarray1(1) & fxarray1(2))
                                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                                    Grid1.Cell(l, 7).Text = dqnum
+                                                    If Err.Number = 0 Then Grid1.Cell(l, 7).Text = dqnum
                                                 Case "+"
+                                                    Err.Clear()
                                                     dqnum = SimpleRPN.ComputeRPN(Grid1.Cell(l, 6).Text & fxarray1(1) & fxarray1(2))
                                                     dqnum = FormatNumber(dqnum, 2, TriState.True, TriState.False, TriState.False)
-                                                    Grid1.Cell(l, 6).Text = dqnum
+                                                    If Err.Number = 0 Then Grid1.Cell(l, 6).Text = dqnum
                                                 Case "="
                                                     ' In this branch "=" writes the stored operand into
                                                     ' column 6, while the other branch copies column 5.
@@ -365,7 +381,7 @@ Partial Public Class KZJ
                         strSQL = "Select 电算号,名称 from 定额库 where 章节='" & Replace(.Cell(i, 1).Text, "'", "''") & "'"
                         If adors.State = ADODB.ObjectStateEnum.adStateOpen Then adors.Close()
                         adors.Open(strSQL, CNN)
-                        Do While Not adors.EOF = True
+                        Do While adors.State = ADODB.ObjectStateEnum.adStateOpen AndAlso Not adors.EOF = True
                             nd5 = nd4.Nodes.Add(adors.Fields("电算号").Value & "→" & adors.Fields("名称").Value)
                             adors.MoveNext()
                         Loop
@@ -424,8 +440,9 @@ Partial Public Class KZJ
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & ComboBox1.Text & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst)
                     If adors.State = ADODB.ObjectStateEnum.adStateOpen Then adors.Close()
                     adors.Open(strSQL, CNN)
-                    ' If no 章节说明 row matches, reading the field fails and the box keeps its
-                    ' previous text.
+                    ' If no 章节说明 row matches, reading the field fails and the box shows
+                    ' 该节没有说明.
+                    RichTextBox3.Text = "该节没有说明"
                     RichTextBox3.Text = IIf(IsDBNull(adors.Fields("备注").Value), "该节没有说明", adors.Fields("备注").Value)
                     TabControl2.SelectTab(2)
                     adors.Close()
@@ -441,6 +458,7 @@ Partial Public Class KZJ
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & ComboBox1.Text & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst)
                     If adors.State = ADODB.ObjectStateEnum.adStateOpen Then adors.Close()
                     adors.Open(strSQL, CNN)
+                    RichTextBox3.Text = "该节没有说明"
                     RichTextBox3.Text = IIf(IsDBNull(adors.Fields("备注").Value), "该节没有说明", adors.Fields("备注").Value)
                     adors.Close()
                     CNN.Close()
