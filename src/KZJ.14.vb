@@ -28,7 +28,9 @@ Partial Public Class KZJ
         ' EOF and BOF are both True only for an empty recordset, so this runs only when the code
         ' matched a norm.
         If RST.EOF = False Or RST.BOF = False Then
-            RichTextBox4.Text = "(1)工作内容：" & IIf(IsDBNull(RST.Fields("工作内容").Value), "", RST.Fields("工作内容").Value) & Chr(13) & Chr(10) & "(2)适用范围：" & IIf(IsDBNull(RST.Fields("适用范围").Value), "", RST.Fields("适用范围").Value) & Chr(13) & Chr(10) & "(3)计量单位：" & RST.Fields("单位").Value & Chr(13) & Chr(10) & "(4)节说明：" & Chr(13) & Chr(10) & IIf(IsDBNull(RSTZJSM.Fields("备注").Value), "该节没有说明", RSTZJSM.Fields("备注").Value)
+            Dim zjsm As String = "该节没有说明"
+            If Not RSTZJSM.EOF AndAlso Not IsDBNull(RSTZJSM.Fields("备注").Value) Then zjsm = RSTZJSM.Fields("备注").Value
+            RichTextBox4.Text = "(1)工作内容：" & IIf(IsDBNull(RST.Fields("工作内容").Value), "", RST.Fields("工作内容").Value) & Chr(13) & Chr(10) & "(2)适用范围：" & IIf(IsDBNull(RST.Fields("适用范围").Value), "", RST.Fields("适用范围").Value) & Chr(13) & Chr(10) & "(3)计量单位：" & RST.Fields("单位").Value & Chr(13) & Chr(10) & "(4)节说明：" & Chr(13) & Chr(10) & zjsm
 
             With Grid0
                 ' Rows = 1 keeps only the header row, so data starts at row 1 and pair X goes to
@@ -61,6 +63,8 @@ Partial Public Class KZJ
             ' next call closes them before reopening.
             If CNN.State = 1 Then RST.Close() : CNN.Close()
         End If
+        If RSTZJSM.State = 1 Then RSTZJSM.Close()
+        If CNNZJSM.State = 1 Then CNNZJSM.Close()
     End Sub
 
     Private Sub TreeView2_NodeMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TreeView2.NodeMouseDoubleClick
@@ -102,8 +106,8 @@ Partial Public Class KZJ
                             For k = 1 To Node2.Nodes.Count()
                                 If Node2.Nodes(k).Nodes.Count() > 0 Then bx = True
                             Next k
-                            If bx = True Then MsgBox("当前行包含多个子节点和孙节点不能在当前行套取定额。") : Exit Sub
-                            If .Cell(.ActiveCell.Row, 23).Text = "引用单价" Then MsgBox("当前行引用了单价，不能套定额。" & "请取消引用后再套取。") : Exit Sub
+                            If bx = True Then MsgBox("当前行包含多个子节点和孙节点不能在当前行套取定额。") : YNsrdeh = True : Exit Sub
+                            If .Cell(.ActiveCell.Row, 23).Text = "引用单价" Then MsgBox("当前行引用了单价，不能套定额。" & "请取消引用后再套取。") : YNsrdeh = True : Exit Sub
                             ' And binds tighter than Or. The row qualifies if DEMC accepts column
                             ' 23, or if the row is entirely blank and has no children.
                             If DEMC(.Cell(.ActiveCell.Row, 23).Text) Or _
@@ -136,7 +140,7 @@ Partial Public Class KZJ
                         For k = 1 To Node2.Nodes.Count()
                             If Node2.Nodes(k).Nodes.Count() > 0 Then bx = True
                         Next k
-                        If bx = True Then MsgBox("当前行包含多个子节点和孙节点不能在当前行套取定额。") : Exit Sub
+                        If bx = True Then MsgBox("当前行包含多个子节点和孙节点不能在当前行套取定额。") : YNsrdeh = True : Exit Sub
                         ' On the last grid row there is no row + 1 to test, so that branch leaves
                         ' out the next-row DEMC check.
                         If .ActiveCell.Row = .Rows - 1 Then
