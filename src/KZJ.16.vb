@@ -55,7 +55,7 @@ Partial Public Class KZJ
                 For j = 1 To Addrows
                     Dim aRow As Xml.XmlNode = Nothing
                     aRow = xmlDoc.DocumentElement.ChildNodes(j - 1)
-                    Dim CRows As Short = Crow + j - 1
+                    Dim CRows As Short = Crow + rows + j - 1
                     Dim Reads1 As String
                     Reads1 = aRow.InnerText
                     Dim arr() As String = Reads1.Split(CChar("|"))
@@ -337,7 +337,11 @@ Partial Public Class KZJ
             Dim childV As Integer
             ActiveRow = .ActiveCell.Row
             c_Node = m_Root.FindNode(ActiveRow + 1)
-            If c_Node Is Nothing = True Then Exit Sub
+            If c_Node Is Nothing = True Then
+                .AutoRedraw = True
+                YNCX = True
+                Exit Sub
+            End If
             childV = c_Node.ChildrenCount
             c_Node.Parent.Nodes.Remove(c_Node.Key)
             ' A node's subtree occupies the rows right under it, so deleting ActiveRow to
@@ -521,6 +525,11 @@ Partial Public Class KZJ
             cxjsing = False
             YNsrdeh = True
         Catch ex As Exception
+            GridM.AutoRedraw = True
+            GridM.Refresh()
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
             MsgBox("从OFFICE粘贴数据出错了！", MsgBoxStyle.Exclamation)
         End Try
     End Sub
