@@ -270,7 +270,7 @@ Partial Public Class KZJ
                             ' Column 12 gets the evaluated formula, rounded to the spinner's
                             ' decimals, with a leading zero, no parentheses for negatives and no
                             ' digit grouping.
-                            .Cell(KROW, 12).Text = FormatNumber(SimpleRPN.ComputeRPN(EXCELDQ(WZFZ(TextBox8.Text), "JS")), NumericUpDown1.Value, TriState.True, TriState.False, TriState.False)
+                            .Cell(KROW, 12).Text = FormatNumber(SimpleRPN.ComputeRPN(EXCELDQ(WZFZ(TextBox8.Text).Replace("Q", GridM.Cell(m_Root.FindNode(GridM.ActiveCell.Row + 1).Parent.AbsIndex - 1, 12).DoubleValue), "JS")), NumericUpDown1.Value, TriState.True, TriState.False, TriState.False)
                         End If
                         .Cell(KROW, 12).SetFocus()
                     End With
@@ -301,7 +301,7 @@ Partial Public Class KZJ
                             ' Same layout as the estimate tab: formula from TextBox9, decimals
                             ' from NumericUpDown2, then the two kept parts of column 38.
                             .Cell(KROW, 38).Text = "" & EXCELDQ(TextBox9.Text, "SAVE") & "┆" & NumericUpDown2.Value & "┊" & kr(1) & "┊" & kr(2)
-                            .Cell(KROW, 12).Text = FormatNumber(SimpleRPN.ComputeRPN(EXCELDQ(WZFZ(TextBox9.Text), "JS")), NumericUpDown2.Value, TriState.True, TriState.False, TriState.False)
+                            .Cell(KROW, 12).Text = FormatNumber(SimpleRPN.ComputeRPN(EXCELDQ(WZFZ(TextBox9.Text).Replace("Q", GridM.Cell(m_Root.FindNode(GridM.ActiveCell.Row + 1).Parent.AbsIndex - 1, 12).DoubleValue), "JS")), NumericUpDown2.Value, TriState.True, TriState.False, TriState.False)
                         End If
                         .Cell(KROW, 12).SetFocus()
 
@@ -378,14 +378,14 @@ Partial Public Class KZJ
             jjb = TextBox8.Text
         End If
         If lx = "DE" Then
-            NumericUpDown2.Value = XTA(1)
+            If kr(0) <> "" AndAlso XTA.Length = 2 Then NumericUpDown2.Value = XTA(1)
             ' RGF, CLF and JXF are replaced by SZJ_RG, SZJ_CL and SZJ_JX, and Q by column 12 of
             ' the row found through m_Root, before evaluation. The label shows the formula without
             ' these replacements.
             xt = FormatNumber(SimpleRPN.ComputeRPN(EXCELDQ(WZFZ(jjb.Replace("RGF", SZJ_RG).Replace("CLF", SZJ_CL).Replace("JXF", SZJ_JX)).Replace("Q", GridM.Cell(m_Root.FindNode(GridM.ActiveCell.Row + 1).Parent.AbsIndex - 1, 12).DoubleValue), "JS")), NumericUpDown2.Value)
             Label2.Text = "计算式：" & EXCELDQ(WZFZ(jjb), "JS") & "=" & xt
         ElseIf lx = "QD" Then
-            NumericUpDown1.Value = XTA(1)
+            If kr(0) <> "" AndAlso XTA.Length = 2 Then NumericUpDown1.Value = XTA(1)
             xt = FormatNumber(SimpleRPN.ComputeRPN(EXCELDQ(WZFZ(jjb.Replace("RGF", SZJ_RG).Replace("CLF", SZJ_CL).Replace("JXF", SZJ_JX)).Replace("Q", GridM.Cell(m_Root.FindNode(GridM.ActiveCell.Row + 1).Parent.AbsIndex - 1, 12).DoubleValue), "JS")), NumericUpDown1.Value)
             Label3.Text = "计算式：" & EXCELDQ(WZFZ(jjb), "JS") & "=" & xt
         End If
@@ -430,8 +430,8 @@ Partial Public Class KZJ
         Dim SY1, SY2 As Short
         Try
             ZNYC = 0 : str = Clipboard.GetText.ToString
-            ' These flags are switched for the duration of the paste and restored after a
-            ' successful paste.
+            ' These flags are switched for the duration of the paste and restored when the
+            ' paste ends.
             YNCX = False : cxjsing = True : YNsrdeh = False
             With GridM
                 ' Redraw stays off during the paste so the grid repaints once at the end.
@@ -477,6 +477,11 @@ Partial Public Class KZJ
             cxjsing = False
             YNsrdeh = True
         Catch exc As Exception
+            GridM.AutoRedraw = True
+            GridM.Refresh()
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
             MsgBox("从OFFICE粘贴数据出错了！", vbExclamation + vbOKOnly)
         End Try
     End Sub
