@@ -52,7 +52,7 @@ Public Class CGMB
         fileDialogObj2.Filter = "单价分析表(*.flx)|*.flx|all files(*.*)|*.*"
         fileDialogObj2.FilterIndex = 1
         fileDialogObj2.ShowReadOnly = True
-        fileDialogObj2.DefaultExt = "单价分析表(*.flx)|*.flx|all files(*.*)|*.*"
+        fileDialogObj2.DefaultExt = "flx"
         If fileDialogObj2.ShowDialog() = DialogResult.OK Then
             ' Opening a file makes it the target of later saves.
             lj = fileDialogObj2.FileName
@@ -71,7 +71,7 @@ Public Class CGMB
             fileDialogObj1.Filter = "单价分析表(*.flx)|*.flx|all files(*.*)|*.*"
             fileDialogObj1.FilterIndex = 1
             fileDialogObj1.OverwritePrompt = True
-            fileDialogObj1.DefaultExt = "单价分析表(*.flx)|*.flx|all files(*.*)|*.*"
+            fileDialogObj1.DefaultExt = "flx"
             If fileDialogObj1.ShowDialog() = DialogResult.OK Then
                 lj = fileDialogObj1.FileName
                 Grid2.PageSetup.PrinterName = ""
@@ -105,7 +105,7 @@ Public Class CGMB
         fileDialogObj1.Filter = "单价分析表(*.flx)|*.flx|all files(*.*)|*.*"
         fileDialogObj1.FilterIndex = 1
         fileDialogObj1.OverwritePrompt = True
-        fileDialogObj1.DefaultExt = "单价分析表(*.flx)|*.flx|all files(*.*)|*.*"
+        fileDialogObj1.DefaultExt = "flx"
         If fileDialogObj1.ShowDialog() = DialogResult.OK Then
             ' Save As also redirects later plain saves to the newly chosen file.
             lj = fileDialogObj1.FileName
@@ -414,7 +414,7 @@ Public Class CGMB
         fileDialogObj2.Filter = "图片(*.jpg)|*.jpg|all files(*.*)|*.*"
         fileDialogObj2.FilterIndex = 1
         fileDialogObj2.ShowReadOnly = True
-        fileDialogObj2.DefaultExt = "图片(*.jpg)|*.jpg|all files(*.*)|*.*"
+        fileDialogObj2.DefaultExt = "jpg"
         If fileDialogObj2.ShowDialog() = DialogResult.OK Then
             ' The image is registered under that key before the cell refers to it by the same key.
             Grid2.Images.Add(fileDialogObj2.FileName, aa & bb & cc)
