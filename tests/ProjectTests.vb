@@ -179,6 +179,20 @@ Public Class ProjectTests
         Assert.True(IO.File.Exists(path & ".擎洲水利备份"))
     End Sub
 
+    ' J4: a project named with an upper-case extension (.QZP) is saved in place, its backup beside it.
+    <Fact>
+    Public Sub Save_KeepsAProjectWithAnUpperCaseExtension()
+        Dim path = UI.OpenSample()
+        Dim upper = IO.Path.ChangeExtension(path, ".QZP")
+        IO.File.Move(path, upper)
+        UI.Run(Sub()
+                   garvidor.Stpath = upper
+                   UI.Main().保存工程ToolStripMenuItem.PerformClick()
+               End Sub)
+        Assert.Equal("241", Node(upper, "文件保存说明/软件版本").InnerText)
+        Assert.True(IO.File.Exists(upper & ".擎洲水利备份"))
+    End Sub
+
     ' 工程属性: the 工程等级 combo offers the classes; picking 二类工程 offers the batch update of the bill's 取费类别.
     <Fact>
     Public Sub ProjectClass_PickedInItsComboUpdatesTheBillsFeeClass()

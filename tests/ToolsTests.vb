@@ -132,6 +132,10 @@ Public Class ToolsTests
                              b.ToolStripButton6.PerformClick()
                              UI.Answers.Enqueue(AddressOf Ok)
                              b.保存SToolStripButton.PerformClick()
+                             ' 新建 then 保存 asks for a path (cancelled here) instead of overwriting the opened file.
+                             b.新建NToolStripButton.PerformClick()
+                             UI.Answers.Enqueue(Sub(f) Top().Close())
+                             b.保存SToolStripButton.PerformClick()
                              b.Close()
                          End Sub)
             Dim g As New FlexCell.Grid
