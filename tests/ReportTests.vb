@@ -320,6 +320,24 @@ Public Class ReportTests
                End Sub)
     End Sub
 
+    ' J16/J19: 11.1 电价计算表's 电网与柴油发电合计 adds each source's weighted share, the second generator's too.
+    <Fact>
+    Public Sub PowerSheet_TotalAddsEverySourcesShare()
+        Dim m = ReportsOfSample()
+        UI.Run(Sub()
+                   With garvidor.FDJK.BG_DJJS
+                       .Cell(2, 3).Text = "0.8" : .Cell(2, 4).Text = "60"
+                       .Cell(8, 3).Text = "1.5" : .Cell(8, 4).Text = "30"
+                       .Cell(20, 3).Text = "2" : .Cell(20, 4).Text = "10"
+                   End With
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(1)
+                   PickReport(c.m_Tree, c.Grid2, "11.1-电价计算表")
+                   c.Button2.PerformClick()
+                   Assert.Contains("四|电网与柴油发电合计(元/kWh)|1.13|", String.Join(vbLf, Sheet(c.Grid1)))   ' 0.48 + 0.45 + 0.2
+               End Sub)
+    End Sub
+
     ' J21: the 辅助工具 plug-ins — 费用计算 (勘察设计费), 表格算量 (a formula naming another row), 造价审核 (读取 the bill), 档案存档 (生成数据 on the cover).
     <Fact>
     Public Sub PlugIns_ComputeAndFill()

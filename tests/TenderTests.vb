@@ -543,6 +543,9 @@ Public Class TenderTests
                         Return x.SelectNodes(xpath).Cast(Of Xml.XmlElement)().Select(Function(e) e.GetAttribute("Name") & ":" & e.GetAttribute("Quantity")).ToList()
                     End Function
         Assert.Equal({"场地平整:5000", "一般土方开挖:1000", "施工导流:1", "暂列金额:1"}, Items(hz, "//BQItem"))
+        Dim hzx As New Xml.XmlDocument
+        hzx.Load(hz)
+        Assert.NotNull(hzx.SelectSingleNode("//SpecStruct[@SpecID='" & hzx.SelectSingleNode("//SpecList/@SpecID").Value & "']"))   ' the bill names a declared spec
         Assert.Contains("场地平整:5000", Items(pm, "//ConstructList"))
         Assert.Contains("暂列金额:", Items(pm, "//OtherProjectsItem"))
         Assert.Equal({"场地平整:5000", "一般土方开挖:1000"}, Items(sj, "//ConstructBill"))
