@@ -126,7 +126,7 @@ Public Class ReportTests
         Next
         Assert.Contains("一|建筑工程|14280.00|||14280", sheets("成果表格/(2)总概算表"))
         Assert.Contains("2|一般土方开挖|m3|1000|14.28|14280.00|", sheets("成果表格/(3)概算工程量清单"))
-        Assert.Contains("|合计|14280|", sheets("成果表格/(4)报价汇总表"))
+        Assert.Contains("|合计|14280.00|", sheets("成果表格/(4)报价汇总表"))
         Assert.Contains("2|一般土方开挖|m3|14280.00|14280|", sheets("(7)组价分析/7.4-分部报价组成表"))
         Assert.Contains("一||建筑工程|||合计|14280.00|", sheets("(7)组价分析/7.5-总价项目分解表"))
         Assert.Contains("1|C0001|人工|工日|85|168|14280", sheets("(8)工料类/8.3-工料机用量统计汇总表"))
