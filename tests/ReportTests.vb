@@ -138,6 +138,26 @@ Public Class ReportTests
         Assert.Contains("工程名称：示例工程", sheets("(12)附表/12.10-造价审核表"))
     End Sub
 
+    ' J19: 报价汇总表 in 万元 with 2 decimals: the 合计 keeps its decimals, as its rows do.
+    <Fact>
+    Public Sub ReportSummary_InTenThousandsKeepsTheTotalsDecimals()
+        Dim m = SampleWithQuota()
+        Dim shown As String = Nothing
+        UI.Run(Sub()
+                   PriceLabour(m)
+                   m.TabControl3.SelectTab(8)
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(1)
+                   c.ComboBox8.Text = "万元"
+                   PickReport(c.m_Tree, c.Grid2, "(4)报价汇总表")
+                   c.Button2.PerformClick()
+                   shown = String.Join(vbLf, Sheet(c.Grid1))
+                   c.ComboBox8.Text = "元"
+               End Sub)
+        Assert.Contains("一|建筑工程|1.43|", shown)
+        Assert.Contains("|合计|1.43|", shown)
+    End Sub
+
     ' J19 in the 工作模式 部颁水利 (2) and 水电 (3): a new project from the mode's template, one quota priced, and the
     ' entries read from FLEXGRID\<专业>\ (7.3, 7.4, 10.2, (13)) load their templates and fill the mode's own fee places;
     ' the tender trees' 工程单价分析表 fill every variable, 按清单 and 按定额.
