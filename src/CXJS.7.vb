@@ -385,8 +385,8 @@ Partial Public Class CXJS
                 End If
                 ' Rates by index: 0 → jx, 1 → yclj, 2 → jhje, 3 → tzje, 4 → tt, 5 → fy6, 6 → fy7.
                 jiax = Split(rgcb, ",")
-                zjfhj = FormatNumber(CSng(Val(zcj2) + Val(zcj) + Val(zcj1) + qtfy), 2, True, False, False)
-                jsjs = FormatNumber(CSng(Val(zcj3) + Val(jxf) + Val(yjje) + qtfy), 2, True, False, False)
+                zjfhj = FormatNumber(CDbl(Val(zcj2) + Val(zcj) + Val(zcj1) + qtfy), 2, True, False, False)
+                jsjs = FormatNumber(CDbl(Val(zcj3) + Val(jxf) + Val(yjje) + qtfy), 2, True, False, False)
                 jx = FormatNumber(CSng(FormatNumber(Val(jsjs) * Val(jiax(0)) / 100, 2)), 2, True, False, False)
                 ' For these two project names the second fee is based on zcj2 alone, and cl and
                 ' rgcbje stay 0.
@@ -422,7 +422,7 @@ Partial Public Class CXJS
                 jhjs = Val(jsjs) + Val(jx) + Val(yclj)
                 jhje = FormatNumber(CSng(FormatNumber(jhjs * Val(jiax(2)) / 100, 2)), 2, True, False, False)
                 ' zcj6 is rounded once here so every later base adds the same 2-decimal figure.
-                zcj6 = FormatNumber(CSng(zcj6), 2, True, False, False)
+                zcj6 = FormatNumber(CDbl(zcj6), 2, True, False, False)
                 tzjs = Val(zjfhj) + Val(jx) + Val(yclj) + Val(jhje) + Val(zcj6)
                 tzje = FormatNumber(CSng(FormatNumber(tzjs * Val(jiax(3)) / 100, 2)), 2, True, False, False)
                 ttjs = Val(zjfhj) + Val(jx) + Val(yclj) + Val(jhje) + Val(zcj6) + Val(tzje)
@@ -515,7 +515,7 @@ Partial Public Class CXJS
                 ' holds the base each fee was taken from.
                 Dim yj4(9), bg(7) As Double
                 bgj = Split(rgcb, ",")
-                yj4(0) = FormatNumber(CSng(Val(zcj2) + Val(zcj) + Val(zcj1) + qtfy), 2, True, False, False)
+                yj4(0) = FormatNumber(CDbl(Val(zcj2) + Val(zcj) + Val(zcj1) + qtfy), 2, True, False, False)
                 bg(0) = Val(zcj3) + Val(jxf) + Val(yjje) + qtfy
                 yj4(1) = FormatNumber(CSng(bg(0) * Val(bgj(0)) / 100), 2, True, False, False)
 
@@ -536,7 +536,7 @@ Partial Public Class CXJS
                 End If
                 bg(2) = Val(bg(0)) + yj4(1) + yj4(2) + yj4(3)
                 yj4(4) = FormatNumber(CSng(FormatNumber(bg(2) * Val(bgj(3)) / 100, 2)), 2, True, False, False)
-                zcj6 = FormatNumber(CSng(zcj6), 2, True, False, False)
+                zcj6 = FormatNumber(CDbl(zcj6), 2, True, False, False)
                 bg(3) = Val(yj4(0)) + yj4(1) + yj4(2) + yj4(3) + yj4(4) + zcj6
                 yj4(5) = FormatNumber(CSng(FormatNumber(bg(3) * Val(bgj(4)) / 100, 2)), 2, True, False, False)
                 bg(4) = Val(yj4(0)) + yj4(1) + yj4(2) + yj4(3) + yj4(4) + zcj6 + yj4(5)
