@@ -7,7 +7,8 @@ Public Class ToolsTests
     <Fact>
     Public Sub DaXie_WritesYuanJiaoFenInCapitals()
         Dim dx As New DX()
-        Assert.Equal("壹仟贰佰叁拾肆元伍角", dx.DaXie(1234.5))
+        Assert.Equal("壹仟贰佰叁拾肆元伍角整", dx.DaXie(1234.5))
+        Assert.Equal("壹仟贰佰叁拾肆元整", dx.DaXie(1234))
         Assert.Equal("叁元零伍分", dx.DaXie(3.05))
         Assert.Equal("零元整", dx.DaXie(0))
     End Sub
