@@ -374,6 +374,9 @@ Public Class ReportTests
                        .ToolStripButton1.PerformClick()
                        ' 1000→38.8 and 3000→103.8 interpolate to 55.05 at 1500.
                        Assert.EndsWith("本工程勘察设计费=55.05×0.8×1×1=44.04万元", .RichTextBoxPrintCtrl1.Text)
+                       .ToolStripTextBox1.Text = "20000"                 ' past the last row: 5000→163.9 and 10000→304.8 extend to 586.6
+                       .ToolStripButton1.PerformClick()
+                       Assert.EndsWith("本工程勘察设计费=586.6×0.8×1×1=469.28万元", .RichTextBoxPrintCtrl1.Text)
                    End With
                    m.TabStripButton10.PerformClick()
                    With garvidor.FSL.Grid1
