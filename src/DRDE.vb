@@ -78,9 +78,10 @@ Public Class DRDE
             Exit Sub
         End If
         ' An older file is refused before drrl is set, so Button2 keeps reloading the last
-        ' accepted file. This exit leaves YNsrdeh False.
+        ' accepted file.
         If (bbh < 241) Then '版本号
             MsgBox("当前文件版本太低，请用软件打开并保存后，重新导入!")
+            YNsrdeh = True
             Exit Sub
         End If
         ''-------------------------------------载入成果文件----------------------------
