@@ -21,7 +21,7 @@ Module DZBS_OUT_PM
             saveFileDialog.Filter = "电子投标格式(*.xml)|*.xml|all files(*.*)|*.*"
             saveFileDialog.FilterIndex = 1
             saveFileDialog.OverwritePrompt = True
-            saveFileDialog.DefaultExt = "电子投标格式(*.xml)|*.xml|all files(*.*)|*.*"
+            saveFileDialog.DefaultExt = "xml"
             If saveFileDialog.ShowDialog() = DialogResult.OK Then
                 Dim FFN As String = saveFileDialog.FileName
                 Dim xmlw As New XmlTextWriter(FFN, System.Text.Encoding.GetEncoding("GB2312"))
