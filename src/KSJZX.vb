@@ -55,7 +55,7 @@ Public Class KSJZX
         dlg.Filter = "模板(*.flx)|*.flx|all files(*.*)|*.*"
         dlg.FilterIndex = 1
         dlg.ShowReadOnly = True
-        dlg.DefaultExt = "模板(*.flx)|*.flx|all files(*.*)|*.*"
+        dlg.DefaultExt = "flx"
         If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
             LJ = dlg.FileName
             Select Case TabControl1.SelectedIndex
