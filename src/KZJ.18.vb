@@ -125,7 +125,7 @@ Partial Public Class KZJ
         fd.Filter = "garvidor(*.qzp)|*.qzp|all files(*.*)|*.*"
         fd.FilterIndex = 1
         fd.ShowReadOnly = True
-        fd.DefaultExt = "garvidor(*.qzp)|*.qzp|all files(*.*)|*.*"
+        fd.DefaultExt = "qzp"
         If fd.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' With no resolver, external DTDs and entities named in the file are not fetched.
             xmldoc.XmlResolver = Nothing
