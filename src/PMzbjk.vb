@@ -32,7 +32,7 @@ Public Class PMzbjk
                 OpenFileDialog1.Filter = "招标文件(*.xml)|*.xml|all files(*.*)|*.*"
                 OpenFileDialog1.FilterIndex = 1
                 OpenFileDialog1.ShowReadOnly = True
-                OpenFileDialog1.DefaultExt = "招标文件(*.xml)|*.xml|all files(*.*)|*.*"
+                OpenFileDialog1.DefaultExt = "xml"
                 If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                     TextBox1.Text = OpenFileDialog1.FileName
                     ' With no resolver, external DTDs and entities named in the file are not
@@ -45,7 +45,7 @@ Public Class PMzbjk
                 SaveFileDialog1.Filter = "电子投标格式(*.组价文件)|*.组价文件|all files(*.*)|*.*"
                 SaveFileDialog1.FilterIndex = 1
                 SaveFileDialog1.OverwritePrompt = True
-                SaveFileDialog1.DefaultExt = "电子投标格式(*.组价文件)|*.组价文件|all files(*.*)|*.*"
+                SaveFileDialog1.DefaultExt = "组价文件"
                 If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                     TextBox1.Text = SaveFileDialog1.FileName
                 End If
