@@ -159,7 +159,7 @@ Public Class QDDRGX
             filedialog.Filter = "擎洲水利算量(*.计算手稿)|*.计算手稿|all files(*.*)|*.*"
             filedialog.FilterIndex = 1
             filedialog.ShowReadOnly = True
-            filedialog.DefaultExt = "擎洲水利算量(*.计算手稿)|*.计算手稿|all files(*.*)|*.*"
+            filedialog.DefaultExt = "计算手稿"
             If filedialog.ShowDialog() = DialogResult.OK Then
                 With Grid1
                     lj = filedialog.FileName
