@@ -38,7 +38,7 @@ Public Class SLSJData
         ' The dialog asks before an existing file is chosen. The export itself then replaces that
         ' file without asking again.
         dlg.OverwritePrompt = True
-        dlg.DefaultExt = "水利审价数据格式(*.xml)|*.xml|all files(*.*)|*.*"
+        dlg.DefaultExt = "xml"
 
         If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
             TextBox1.Text = dlg.FileName
