@@ -312,6 +312,12 @@ Public Class ReportTests
                    PickReport(cg.m_Tree, cg.Grid2, "12.9-融资利息计算表")
                    cg.Button2.PerformClick()
                    Assert.Equal({"项目|投资额|贷款比例(%)|贷款额|计息额|年利率(%)|利息|备注", "建设期融资利息||||||70.75|", "银行贷款||||||70.75|", "第1年|1000|60|600|300|5|15|", "第2年|2000|50|1000|1115|5|55.75|"}, Sheet(cg.Grid1).Skip(3).Take(5))
+                   ' A single record is read back too.
+                   m.Grid9.Rows = 2
+                   m.保存工程ToolStripMenuItem.PerformClick()
+                   m.Grid9.Rows = 1
+                   garvidor.dk.h()
+                   Assert.Equal("2|建设期融资利息", m.Grid9.Rows & "|" & m.Grid9.Cell(1, 1).Text)
                End Sub)
     End Sub
 
