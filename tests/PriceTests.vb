@@ -525,6 +525,12 @@ Public Class PriceTests
                    Reply(Pick(src))
                    garvidor.FXMQD.ToolStripMenuItem34.PerformClick()
                    Dim d = Application.OpenForms.OfType(Of garvidor.DRYYXM)().First()
+                   ' Ticking 建筑工程 ticks its rows; unticking it unticks them again.
+                   For Each t As String In {"1", ""}
+                       d.Grid1.Cell(2, 1).SetFocus() : d.Grid1.Cell(2, 1).Text = t
+                       Raise(d.Grid1, "OnClick", EventArgs.Empty)
+                       Assert.Equal(t & "|" & t, d.Grid1.Cell(3, 1).Text & "|" & d.Grid1.Cell(6, 1).Text)
+                   Next
                    d.Grid1.Cell(6, 1).Text = "1"
                    Reply(Ok)
                    d.Button1.PerformClick()
