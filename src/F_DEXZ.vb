@@ -290,7 +290,8 @@ Public Class F_DEXZ
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & ComboBox1.Text & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = ADODB.ObjectStateEnum.adStateOpen Then RST.Close()
                     RST.Open(strSQL, CNN)
-                    ' A null note shows the placeholder text instead.
+                    ' A missing or null note shows the placeholder text instead.
+                    RichTextBoxPrintCtrl2.Text = "该节没有说明"
                     RichTextBoxPrintCtrl2.Text = IIf(IsDBNull(RST.Fields("备注").Value), "该节没有说明", RST.Fields("备注").Value)
                     RST.Close()
                     CNN.Close()
@@ -306,6 +307,7 @@ Public Class F_DEXZ
                     CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & ComboBox1.Text & ".xdh;Jet OLEDB:Database Password=" & mGetString_mSst())
                     If RST.State = ADODB.ObjectStateEnum.adStateOpen Then RST.Close()
                     RST.Open(strSQL, CNN)
+                    RichTextBoxPrintCtrl2.Text = "该节没有说明"
                     RichTextBoxPrintCtrl2.Text = IIf(IsDBNull(RST.Fields("备注").Value), "该节没有说明", RST.Fields("备注").Value)
                     RST.Close()
                     CNN.Close()
