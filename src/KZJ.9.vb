@@ -194,7 +194,7 @@ Partial Public Class KZJ
             ' Only in mode 4 do type 26 rows charge a percentage of the direct cost. That charge
             ' is then added to the direct cost.
             If XTGZMS = 4 Then
-
+                TJ_QTFY = 0
                 For i = 1 To .Rows - 1
                     Select Case DM.GLJFL(.Cell(i, 1).Text)
                         Case 26 '主要材料费
