@@ -78,6 +78,28 @@ Public Class QuotaTests
                End Sub)
     End Sub
 
+    ''' <summary>J8: an applied quota reopened in 套取定额 and confirmed keeps its 章节 (column 33).</summary>
+    <Fact>
+    Public Sub J8_ReopenedQuotaKeepsItsChapter()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   With FXMQD
+                       .GridM.Cell(4, 6).SetFocus()
+                       .TextBox6.Text = "土方"
+                       .Button1.PerformClick()
+                       .CheckBox1.Checked = True
+                       DoubleClick(.TreeView2, .TreeView2.Nodes(0))   ' 10001
+                       Assert.Equal("1-1", .GridM.Cell(5, 33).Text)
+                       .GridM.Cell(5, 6).SetFocus()
+                       UI.Answers.Enqueue(Sub(f) CType(f, F_TQDE).Button9.PerformClick())   ' 确定
+                       m.ToolStripButton22.PerformButtonClick()          ' 套取定额 on the quota row
+                       Assert.Equal("10001|1-1", .GridM.Cell(5, 5).Text & "|" & .GridM.Cell(5, 33).Text)
+                   End With
+               End Sub)
+    End Sub
+
     ''' <summary>
     ''' J8/J18: 40001's concrete C0201 is a material of the library (class 50, priced and counted as 机械), and its water
     ''' is priced with the project's 材料下浮: a price set in the pane reaches the bill on 重新计算.
@@ -176,6 +198,25 @@ Public Class QuotaTests
                End Sub)
     End Sub
 
+    ''' <summary>J9: a quantity formula with the RGF keyword saves the value its preview shows.</summary>
+    <Fact>
+    Public Sub J9_QuantityFormulaWithLabourKeywordSavesItsValue()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   With FXMQD.GridM
+                       .Cell(5, 12).SetFocus()                      ' 普通混凝土, 200 m3
+                       FXMQD.HSJSMI.PerformClick()                  ' 计算式
+                       Dim sx = garvidor.My.MyProject.Forms.F_SXBDS
+                       sx.TextBox1.Text = "RGF*0+12"
+                       Assert.Equal("12", sx.Label4.Text)
+                       sx.Button1.PerformClick()                    ' 确定
+                       Assert.Equal(12.0, .Cell(5, 12).DoubleValue)
+                   End With
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub J8_ConcretePickerBuildsMixFromLibraryTriples()
         UI.OpenSample()
@@ -198,6 +239,27 @@ Public Class QuotaTests
                        Assert.Equal(12, mix.Length)                        ' code, quantity, coefficient × 4
                        Assert.Equal({"C0130", "0.289", "C0131", "0.49", "C0120", "0.15"}, {mix(0), mix(1), mix(3), mix(4), mix(9), mix(10)})
                    End With
+               End Sub)
+    End Sub
+
+    ''' <summary>J8: 确定 in the machine picker (F_JXBZ, as DEJZCLXZ.dejzcl opens it) with nothing ticked keeps the quota's row.</summary>
+    <Fact>
+    Public Sub J8_MachinePickerWithNothingTickedKeepsTheRow()
+        UI.OpenSample()
+        UI.Main()
+        UI.Run(Sub()
+                   Dim tq = garvidor.My.MyProject.Forms.F_TQDE
+                   tq.Grid1.Rows = 1
+                   tq.Grid1.AddItem("C0001", True)
+                   tq.Grid1.AddItem("J1001", True)
+                   tq.Grid1.Cell(2, 1).SetFocus()
+                   UI.Answers.Enqueue(Sub(f) CType(f, F_JXBZ).Button2.PerformClick())   ' 确定
+                   garvidor.My.MyProject.Forms.F_JXBZ.LX = "拖轮"
+                   garvidor.My.MyProject.Forms.F_JXBZ.de = "浙江水利建筑"
+                   garvidor.My.MyProject.Forms.F_JXBZ.ShowDialog()
+                   Dim rows = tq.Grid1.Rows & "|" & tq.Grid1.Cell(2, 1).Text
+                   tq.Dispose()
+                   Assert.Equal("3|J1001", rows)
                End Sub)
     End Sub
 
