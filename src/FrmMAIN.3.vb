@@ -213,7 +213,7 @@ ERR1000:
         strFilleName.FilterIndex = 1
         strFilleName.OverwritePrompt = True
 
-        strFilleName.DefaultExt = "浙江水利(*.qzp)|*.qzp|all files(*.*)|*.*"
+        strFilleName.DefaultExt = "qzp"
 
         If strFilleName.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
@@ -254,7 +254,7 @@ ERR1000:
         strFilleName.Filter = "浙江水利(*.qzp)|*.qzp|all files(*.*)|*.*"
         strFilleName.FilterIndex = 1
         strFilleName.OverwritePrompt = True
-        strFilleName.DefaultExt = "浙江水利(*.qzp)|*.qzp|all files(*.*)|*.*"
+        strFilleName.DefaultExt = "qzp"
         If strFilleName.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
             ' Only the file as last saved is copied, so unsaved edits are not part of the
