@@ -480,7 +480,7 @@ Partial Public Class FrmMAIN
         ofg.Filter = "浙江水利(*.电子招标)|*.电子招标|all files(*.*)|*.*"
         ofg.FilterIndex = 1
         ofg.OverwritePrompt = True
-        ofg.DefaultExt = "浙江水利(*.电子招标)|*.电子招标|all files(*.*)|*.*"
+        ofg.DefaultExt = "电子招标"
         If ofg.ShowDialog = DialogResult.OK Then
 
 
