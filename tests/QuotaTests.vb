@@ -218,6 +218,28 @@ Public Class QuotaTests
     End Sub
 
     <Fact>
+    Public Sub J9_DesignExpansionFactorFallsAsQuantityGrows()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   FXMQD.GridM.Cell(5, 12).SetFocus()                ' 普通混凝土
+                   Dim k As String = Nothing
+                   UI.Answers.Enqueue(Sub(f)
+                                          Dim g = CType(f, GSGCLBDS)
+                                          g.ComboBox3.Text = "永久建筑物" : g.ComboBox1.Text = "可行性研究"
+                                          g.ComboBox2.Text = "混凝土10-20万m3"
+                                          g.TextBox1.Text = "120000"              ' 1.10 at 10万 down to 1.03 at 20万
+                                          k = g.TextBox3.Text
+                                          g.Button1.PerformClick()
+                                      End Sub)
+                   FXMQD.ToolStripMenuItem56.PerformClick()           ' 概算工程量数学表达式
+                   Assert.Equal("1.09", k)
+                   Assert.Equal(130800.0, FXMQD.GridM.Cell(5, 12).DoubleValue)
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub J8_ConcretePickerBuildsMixFromLibraryTriples()
         UI.OpenSample()
         Dim m = UI.Main()
