@@ -444,6 +444,22 @@ Public Class PriceTests
         Assert.Contains("已经完成格式导出！", UI.Messages)
     End Sub
 
+    ''' <summary>J10: a 导入擎洲水利清单 whose file dialog is cancelled leaves the bill recalculating its rows.</summary>
+    <Fact>
+    Public Sub QzslqdBill_CancelledImportLeavesRowsRecalculating()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   m.导入擎洲水利清单ToolStripMenuItem.PerformClick()       ' the harness cancels the file dialog
+                   With garvidor.FXMQD.GridM
+                       .Cell(5, 15).Text = "10"
+                       .Cell(5, 12).Text = "300"
+                       Assert.Equal(3000.0, .Cell(5, 17).DoubleValue)
+                   End With
+               End Sub)
+    End Sub
+
     ''' <summary>J10: 从计算手稿导入清单 adds items it doesn't know and updates rows carrying the item's GUID.</summary>
     <Fact>
     Public Sub CalcSheet_NewItemsAreAddedAndKnownGuidsUpdated()
