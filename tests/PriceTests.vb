@@ -232,6 +232,13 @@ Public Class PriceTests
                        garvidor.FJXK.Grid3.Cell(2, 2).Text = "18"
                        garvidor.FJXK.Button4.PerformClick()
                        Assert.Equal("32.5,45,18.6,6.1|C0001,1.3,C0140,18", .Cell(1, 11).Text & "|" & .Cell(1, 12).Text)
+                       ' Mode 4 keeps five class-one costs; all five survive a save.
+                       garvidor.XTGZMS = 4
+                       .Cell(1, 11).Text = "32.5,45,18.6,3.2,6.1"
+                       Raise(garvidor.FJXK.GRID1, "OnClick", EventArgs.Empty)
+                       garvidor.FJXK.Button4.PerformClick()
+                       garvidor.XTGZMS = 1
+                       Assert.Equal("32.5,45,18.6,3.2,6.1", .Cell(1, 11).Text)
                    End With
                End Sub)
         Assert.Contains("已经完成把当前机械库的数据重新从数据库重置。", UI.Messages)
@@ -269,6 +276,11 @@ Public Class PriceTests
                        garvidor.FHNTK.ComboBox1.Text = "砾石+粗砂"
                        garvidor.FHNTK.Button1.PerformClick()
                        Assert.Equal("C0130,0.289,1,C0131,0.49,1,C0405,0.81,1,C0120,0.15,1|184.48", .Cell(1, 12).Text & "|" & .Cell(1, 11).Text)
+                       ' A material row of 1000 or more counts whole: 0.289 × 3500 = 1011.50.
+                       garvidor.FCLK.GRID1.Cell(2, 8).Text = "3500"
+                       Raise(garvidor.FHNTK.BG_HNT, "OnClick", EventArgs.Empty)
+                       garvidor.FHNTK.Button1.PerformClick()
+                       Assert.Equal("1109.28", .Cell(1, 11).Text)
                    End With
                End Sub)
     End Sub
@@ -279,7 +291,7 @@ Public Class PriceTests
     Public Sub Labour_RatesComputedInThePanesReachTheMaterialList()
         Dim m = UI.Main()
         UI.Run(Sub()
-                   Clk("C0001|工长||工时||||工长", "C0002|中级工||工时||||中级工", "C0003|熟练工||工时||||熟练工", "C0004|普工||工时||||普工")
+                   Clk("C0001|工长||工时||||工长", "C0002|中级工||工时||||中级工", "C0003|熟练工||工时||||熟练工", "C0004|普工||工时||||普工", "C0005|普工||工时||||普工")
                    With garvidor.FSLRG
                        .CheckBox17.Checked = True
                        For c = 3 To 6
@@ -299,7 +311,7 @@ Public Class PriceTests
                        .Grid1.Cell(4, 3).Text = "6"
                        Assert.Equal("0.46|10.96|6.46", .Grid1.Cell(2, 4).Text & "|" & .Grid1.Cell(2, 5).Text & "|" & .Grid1.Cell(4, 5).Text)
                    End With
-                   Assert.Equal("13.3,6.65,10.96,6.46", Col("单价"))
+                   Assert.Equal("13.3,6.65,10.96,6.46,6.46", Col("单价"))
                End Sub)
     End Sub
 

@@ -473,6 +473,9 @@ Public Class QuotaTests
                        PriceMaterial("C0001", "85")
                        .Grid1.Cell(1, 6).Text = "20"
                        Assert.StartsWith("1870,", .GridM.Cell(5, 27).Text)   ' 85 × 20 × 1.1
+                       .Grid7.Cell(1, 1).Text = "0"                  ' the factor unticked in the analysis
+                       Assert.Equal("1", .Grid4.Cell(3, 2).Text)
+                       Assert.StartsWith("1700,", .GridM.Cell(5, 27).Text)
                    End With
                End Sub)
     End Sub
