@@ -58,7 +58,7 @@ Partial Public Class CGXT
                 .FileName = jdmc_str
                 .FilterIndex = 1
                 .OverwritePrompt = True
-                .DefaultExt = "EXCEL(*.xls)|*.xls"
+                .DefaultExt = "xls"
             End With
             If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
@@ -274,7 +274,7 @@ Partial Public Class CGXT
                 .FileName = jdmc_str
                 .FilterIndex = 1
                 .OverwritePrompt = True
-                .DefaultExt = "EXCEL(*.xls)|*.xls"
+                .DefaultExt = "xls"
             End With
             If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
@@ -298,7 +298,7 @@ Partial Public Class CGXT
                 .FileName = jdmc_str
                 .FilterIndex = 1
                 .OverwritePrompt = True
-                .DefaultExt = "PDF文本(*.pdf)|*.pdf"
+                .DefaultExt = "pdf"
             End With
             If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
@@ -320,7 +320,7 @@ Partial Public Class CGXT
                 .FileName = jdmc_str
                 .FilterIndex = 1
                 .OverwritePrompt = True
-                .DefaultExt = "软件格式(*.flx)|*.flx"
+                .DefaultExt = "flx"
             End With
             If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
