@@ -200,7 +200,7 @@ Public Class DATA_OUT
         OpenFD.Filter = "garvidor(*.xml)|*.xml|all files(*.*)|*.*"
         OpenFD.FilterIndex = 1
         OpenFD.ShowReadOnly = True
-        OpenFD.DefaultExt = "garvidor(*.xml)|*.xml|all files(*.*)|*.*"
+        OpenFD.DefaultExt = "xml"
         If OpenFD.ShowDialog = DialogResult.OK Then
             If Len(OpenFD.FileName) > 0 Then
                 Try
@@ -277,7 +277,7 @@ Public Class DATA_OUT
             OpenFD.Filter = "招标文件(*.招标文件)|*.招标文件|招标清单(*.招标清单)|*.招标清单|all files(*.*)|*.*"
             OpenFD.FilterIndex = 1
             OpenFD.ShowReadOnly = True
-            OpenFD.DefaultExt = "招标文件(*.招标文件)|*.招标文件|招标清单(*.招标清单)|*.招标清单|all files(*.*)|*.*"
+            OpenFD.DefaultExt = "招标文件"
             If OpenFD.ShowDialog = DialogResult.OK Then
                 If Len(OpenFD.FileName) > 0 Then
                     lj = OpenFD.FileName
