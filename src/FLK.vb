@@ -215,7 +215,7 @@ Public Class FLK
         myopenfiledialog.Filter = "garvidor(*.flk)|*.flk|all files(*.*)|*.*"
         myopenfiledialog.FilterIndex = 1
         myopenfiledialog.ShowReadOnly = True
-        myopenfiledialog.DefaultExt = "garvidor(*.flk)|*.flk|all files(*.*)|*.*"
+        myopenfiledialog.DefaultExt = "flk"
         If (myopenfiledialog.ShowDialog = System.Windows.Forms.DialogResult.OK) Then
             '载入所需文档
             Call xmldoc.Load(myopenfiledialog.FileName)
