@@ -152,7 +152,7 @@ Public Class F_KSCK
             .Filter = "garvidor(*.qzp)|*.qzp|all files(*.*)|*.*"
             .FilterIndex = 1
             .ShowReadOnly = True
-            .DefaultExt = "garvidor(*.qzp)|*.qzp|all files(*.*)|*.*" '默认的扩展名
+            .DefaultExt = "qzp" '默认的扩展名
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 Stpath = .FileName
                 If Len(Stpath) > 0 Then
