@@ -114,9 +114,9 @@ ERR1000:
         strFilleName.ShowReadOnly = True
         Select Case Atype
             Case 1
-                strFilleName.DefaultExt = "garvidor(*.qzp)|*.qzp|all files(*.*)|*.*"
+                strFilleName.DefaultExt = "qzp"
             Case 2
-                strFilleName.DefaultExt = "华宇造价(*.hyp)|*.hyp|all files(*.*)|*.*"
+                strFilleName.DefaultExt = "hyp"
         End Select
         If strFilleName.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Stpath = strFilleName.FileName
