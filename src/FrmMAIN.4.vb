@@ -623,7 +623,7 @@ Partial Public Class FrmMAIN
         filesh.Filter = "garvidor(*.qzp)|*.qzp|all files(*.*)|*.*"
         filesh.FilterIndex = 1
         filesh.ShowReadOnly = True '"提供只读选项"　选择显示为选中状态时的对话框返回 FALSE 
-        filesh.DefaultExt = "garvidor(*.qzp)|*.qzp|all files(*.*)|*.*"
+        filesh.DefaultExt = "qzp"
         If filesh.ShowDialog = Windows.Forms.DialogResult.OK Then
             Err.Clear()
             xmldoc.Load(filesh.FileName)
