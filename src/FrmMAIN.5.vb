@@ -513,7 +513,7 @@ Partial Public Class FrmMAIN
         ofg.Filter = "garvidor(*.电子招标)|*.电子招标|all files(*.*)|*.*"
         ofg.FilterIndex = 1
         ofg.ShowReadOnly = True
-        ofg.DefaultExt = "garvidor(*.电子招标)|*.电子招标|all files(*.*)|*.*"
+        ofg.DefaultExt = "电子招标"
         If ofg.ShowDialog = DialogResult.OK Then
             If Len(ofg.FileName) > 0 Then
                 ' lx is 1 here, against 2 in the handler that copies the template before opening
@@ -542,7 +542,7 @@ Partial Public Class FrmMAIN
         ofg.Filter = "garvidor(*.擎洲水利清单)|*.擎洲水利清单|all files(*.*)|*.*"
         ofg.FilterIndex = 1
         ofg.ShowReadOnly = True
-        ofg.DefaultExt = "garvidor(*.擎洲水利清单)|*.擎洲水利清单|all files(*.*)|*.*"
+        ofg.DefaultExt = "擎洲水利清单"
         If ofg.ShowDialog = DialogResult.OK Then
             xmldoc.Load(ofg.FileName)
             ' The three flags hold their loading values while rows are filled. They are restored only
