@@ -121,7 +121,7 @@ Partial Public Class KZJ
             savefiledialogcb.Filter = "擎洲水利智能块(*.擎洲水利智能块)|*.擎洲水利智能块|all files(*.*)|*.*"
             savefiledialogcb.FilterIndex = 1
             savefiledialogcb.OverwritePrompt = True
-            savefiledialogcb.DefaultExt = "擎洲水利智能块(*.擎洲水利智能块)|*.擎洲水利智能块|all files(*.*)|*.*"
+            savefiledialogcb.DefaultExt = "擎洲水利智能块"
             If savefiledialogcb.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Str = savefiledialogcb.FileName()
             Else
@@ -192,7 +192,7 @@ Partial Public Class KZJ
         OpenFileDialog1.InitialDirectory = Application.StartupPath & "\块文件\"
         OpenFileDialog1.Filter = "擎洲水利智能块(*.擎洲水利智能块)|*.擎洲水利智能块|all files(*.*)|*.*"
         OpenFileDialog1.FilterIndex = 1
-        OpenFileDialog1.DefaultExt = "擎洲水利智能块(*.擎洲水利智能块)|*.擎洲水利智能块|all files(*.*)|*.*"
+        OpenFileDialog1.DefaultExt = "擎洲水利智能块"
         If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
             Pastqd(2, OpenFileDialog1.FileName)
         End If
