@@ -59,41 +59,41 @@ Public Class Tenderfrm
                     Case 54, 78, 79, 49, 33, 80, 73, 56, 86, 69, 91, 92, 96, 57, 102, 108, 116, 118
                         myNewDialog.Title = "选择招标清单保存路径"
                         myNewDialog.Filter = "浙江水利(*.招标清单)|*.招标清单|all files(*.*)|*.*"
-                        myNewDialog.DefaultExt = "浙江水利(*.招标清单)|*.招标清单|all files(*.*)|*.*"
+                        myNewDialog.DefaultExt = "招标清单"
                     Case Else
                         myNewDialog.Title = "选择招标项目保存路径"
                         myNewDialog.Filter = "浙江水利(*.招标项目)|*.招标项目|all files(*.*)|*.*"
-                        myNewDialog.DefaultExt = "浙江水利(*.招标项目)|*.招标项目|all files(*.*)|*.*"
+                        myNewDialog.DefaultExt = "招标项目"
                 End Select
             Case 2
                 myOpenFile.Title = "选择招标文件"
                 Select Case Int(ZT_AreaID)
                     Case 66
                         myOpenFile.Filter = "电子清单(*.电子清单)|*.电子清单|all files(*.*)|*.*"
-                        myOpenFile.DefaultExt = "电子清单(*.电子清单)|*.电子清单|all files(*.*)|*.*"
+                        myOpenFile.DefaultExt = "电子清单"
                     Case Else
                         myOpenFile.Filter = "浙江水利(*.招标文件)|*.招标文件|电子清单(*.电子清单)|*.电子清单|all files(*.*)|*.*"
-                        myOpenFile.DefaultExt = "浙江水利(*.招标文件)|*.招标文件|电子清单(*.电子清单)|*.电子清单|all files(*.*)|*.*"
+                        myOpenFile.DefaultExt = "招标文件"
                 End Select
             Case 4
                 myNewDialog.Title = "选择组件文件保存路径"
                 myNewDialog.Filter = "浙江水利(*.组价文件)|*.组价文件|all files(*.*)|*.*"
-                myNewDialog.DefaultExt = "浙江水利(*.组价文件)|*.组价文件|all files(*.*)|*.*"
+                myNewDialog.DefaultExt = "组价文件"
                 ' The default name joins two project values with a hyphen, e.g. "A" and "B" give
                 ' "A-B".
                 myNewDialog.FileName = GetPValuebyCode("GCMC") & "-" & GetPValuebyCode("TBRMC")
             Case 5
                 myNewDialog.Title = "选择招标清单保存路径"
                 myNewDialog.Filter = "浙江水利(*.ajzb)|*.ajzb|all files(*.*)|*.*"
-                myNewDialog.DefaultExt = "浙江水利(*.ajzb)|*.ajzb|all files(*.*)|*.*"
+                myNewDialog.DefaultExt = "ajzb"
             Case 6
                 myOpenFile.Title = "选择招标清单导入路径"
                 myOpenFile.Filter = "浙江水利(*.ajzb)|*.ajzb|all files(*.*)|*.*"
-                myOpenFile.DefaultExt = "浙江水利(*.ajzb)|*.ajzb|all files(*.*)|*.*"
+                myOpenFile.DefaultExt = "ajzb"
             Case 7
                 myNewDialog.Title = "选择投标清单保存路径"
                 myNewDialog.Filter = "浙江水利(*.ajtb)|*.ajtb|all files(*.*)|*.*"
-                myNewDialog.DefaultExt = "浙江水利(*.ajtb)|*.ajtb|all files(*.*)|*.*"
+                myNewDialog.DefaultExt = "ajtb"
             Case Else
         End Select
         ' Modes 1, 4, 5 and 7 use the save dialog and modes 2 and 6 the open dialog. This split
