@@ -45,7 +45,7 @@ Public Class ZDEHSK
         thisFileOpen.Filter = "garvidor(*.xml)|*.xml|all files(*.*)|*.*"
         thisFileOpen.FilterIndex = 1
         thisFileOpen.ShowReadOnly = True
-        thisFileOpen.DefaultExt = "garvidor(*.xml)|*.xml|all files(*.*)|*.*"
+        thisFileOpen.DefaultExt = "xml"
         If thisFileOpen.ShowDialog() = DialogResult.OK Then
             TextBox1.Text = thisFileOpen.FileName
             xmldoc.Load(TextBox1.Text)
