@@ -376,7 +376,7 @@ Partial Public Class CXJS
                     ' It keeps 3 decimals for 电, 风 and 水 and 2 for the rest. For example, 113 at
                     ' 13% gives 100.00. The shortage in columns 5 and 6 above was already worked
                     ' from the old column 8 value.
-                    .Cell(i, 8).Text = Val(FormatNumber((.Cell(i, CInt(GRID_COL("含税价"))).DoubleValue / (1 + .Cell(i, CInt(GRID_COL("税率"))).DoubleValue / 100)), CInt(bsd), TriState.True))
+                    .Cell(i, 8).Text = Val(FormatNumber((.Cell(i, CInt(GRID_COL("含税价"))).DoubleValue / (1 + .Cell(i, CInt(GRID_COL("税率"))).DoubleValue / 100)), CInt(bsd), TriState.True, , TriState.False))
                 End If
             Next i
         End With
