@@ -187,6 +187,7 @@ Public Class PriceTests
 
     <Fact>
     Public Sub Materials_FormulaPriceQuickTaxFloatAndRestore()
+        UI.OpenSample()
         Dim m = UI.Main()
         UI.Run(Sub()
                    Pane(m, m.TabStripButton1)
@@ -203,6 +204,9 @@ Public Class PriceTests
                    Assert.Equal("1.2,386.1,113.3", Col("含税价"))
                    NodeClick(garvidor.FCLK.TreeView4, "恢复原来单价")
                    Assert.Equal("1.2,351,103", Col("含税价"))
+                   garvidor.FCLK.GRID1.Cell(2, garvidor.GRID_COL("含税价")).Text = "1170"
+                   m.ToolStripButton12.PerformClick()
+                   Assert.Equal("1000", garvidor.FCLK.GRID1.Cell(2, 8).Text)
                End Sub)
     End Sub
 
