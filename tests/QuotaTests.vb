@@ -194,24 +194,11 @@ Public Class QuotaTests
                        sx.Button1.PerformClick()                    ' 确定
                        Assert.Equal(210.0, .Cell(5, 12).DoubleValue)
                        Assert.StartsWith("<" & .Cell(4, 2).Tag & ",12>*0.2+10┆2┊", .Cell(5, 38).Text)
-                   End With
-               End Sub)
-    End Sub
-
-    ''' <summary>J9: a quantity formula with the RGF keyword saves the value its preview shows.</summary>
-    <Fact>
-    Public Sub J9_QuantityFormulaWithLabourKeywordSavesItsValue()
-        UI.OpenSample()
-        Dim m = UI.Main()
-        UI.Run(Sub()
-                   m.TabControl3.SelectTab(3)
-                   With FXMQD.GridM
-                       .Cell(5, 12).SetFocus()                      ' 普通混凝土, 200 m3
-                       FXMQD.HSJSMI.PerformClick()                  ' 计算式
-                       Dim sx = garvidor.My.MyProject.Forms.F_SXBDS
+                       FXMQD.HSJSMI.PerformClick()                  ' the RGF keyword: the saved value is the one the preview shows
+                       sx = garvidor.My.MyProject.Forms.F_SXBDS
                        sx.TextBox1.Text = "RGF*0+12"
                        Assert.Equal("12", sx.Label4.Text)
-                       sx.Button1.PerformClick()                    ' 确定
+                       sx.Button1.PerformClick()
                        Assert.Equal(12.0, .Cell(5, 12).DoubleValue)
                    End With
                End Sub)
