@@ -550,6 +550,7 @@ Public Class DKGC
         End With
 
         xta = nd.SelectSingleNode("软件设置").SelectSingleNode("定额库排序").InnerText.Split("|")
+        Dim dekpx() As String = xta
 
         ' Rows = 1 drops the old entries. Row 1 becomes the first library, which MSBEL copies into
         ' the combo boxes.
@@ -573,7 +574,6 @@ Public Class DKGC
         F_TQDE.Dispose()
         With F_TQDE.ComboBox1
             .Items.Clear()
-            Dim dekpx() As String = nd.SelectSingleNode("软件设置").SelectSingleNode("定额库排序").InnerText.Split("|")
             For i = 0 To dekpx.Length - 1
                 .Items.Add(dekpx(i))
             Next
