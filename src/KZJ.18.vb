@@ -77,6 +77,10 @@ Partial Public Class KZJ
                     ' The starting row is saved because the insertion moves the active cell.
                     dz = .ActiveCell.Row
                     Node = m_Root.FindNode(.ActiveCell.Row + 1)
+                    If Node Is Nothing Then
+                        YNsrdeh = True
+                        Exit Sub
+                    End If
                     Call cljd(1, 0)
 
                     ' The insert row is one above the last visible child, e.g. AbsIndex 12 gives
@@ -129,9 +133,14 @@ Partial Public Class KZJ
         If fd.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' With no resolver, external DTDs and entities named in the file are not fetched.
             xmldoc.XmlResolver = Nothing
-            xmldoc.Load(fd.FileName)
-            ' A file without 文件保存说明/密码 throws here, because there is no error handling.
-            lSoffice_yf = xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("密码").InnerText
+            Try
+                xmldoc.Load(fd.FileName)
+                ' A file that cannot be read, or lacks 文件保存说明/密码, ends the open here.
+                lSoffice_yf = xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("密码").InnerText
+            Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly)
+                Exit Sub
+            End Try
             ' SoKEY is restored on every exit after this point: a rejected password, a too-new
             ' version, and after loading.
             Dim OKEYB As String = Module3.SoKEY
@@ -231,7 +240,7 @@ Public Class GLJFL
         ElseIf Microsoft.VisualBasic.Left(s, 1) = "T" Then
             Return 41
         ElseIf LCase(Microsoft.VisualBasic.Left(s, 1)) = "g" Then
-            tiaojianshu = Val(Replace(s, "g", ""))
+            tiaojianshu = Val(Replace(LCase(s), "g", ""))
             ' Below 2 gives 1, 2–399 gives 2, 400–998 gives 3, and above 998 gives 0.
             If tiaojianshu >= 2 And tiaojianshu <= 399 Then
                 Return 2
@@ -241,7 +250,7 @@ Public Class GLJFL
                 Return 1
             End If
         ElseIf LCase(Microsoft.VisualBasic.Left(s, 1)) = "s" Then
-            tiaojianshu = Val(Replace(s, "s", ""))
+            tiaojianshu = Val(Replace(LCase(s), "s", ""))
             ' Every value is covered: below 12, 12–6000, 6001–8000, and above 8000.
             If (tiaojianshu >= 12 And tiaojianshu <= 6000) Or (tiaojianshu > 8000) Then
                 Return 20
