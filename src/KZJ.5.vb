@@ -47,7 +47,7 @@ Partial Public Class KZJ
                         ' Only leaf rows, whose tree node has no children, take a quota code
                         ' lookup.
                         ObjMC = m_Root.FindNode(e.Row + 1)
-                        If ObjMC.ChildrenCount = 0 Then
+                        If ObjMC IsNot Nothing AndAlso ObjMC.ChildrenCount = 0 Then
                             ' A code is looked up only if it is non-empty, shorter than 12 chars,
                             ' not prefixed "Ab" or "Bb", and YNsrdeh is True.
                             If Len(.Cell(e.Row, 5).Text) < 12 And _
@@ -99,7 +99,7 @@ Partial Public Class KZJ
 
                     ElseIf FrmMAIN.TabControl3.SelectedIndex = 4 Then
                         ObjMC = m_Tree2.FindNode(e.Row + 1)
-                        If ObjMC.ChildrenCount = 0 Then
+                        If ObjMC IsNot Nothing AndAlso ObjMC.ChildrenCount = 0 Then
                             If Len(.Cell(e.Row, 5).Text) < 12 And _
                         .Cell(e.Row, 5).Text <> "" And YNsrdeh = True _
                         And Microsoft.VisualBasic.Left(.Cell(e.Row, 5).Text, 2) <> "Ab" _
@@ -216,6 +216,7 @@ Partial Public Class KZJ
                     Exit For
                 End If
             Next
+            If l > .Rows - 1 Then Exit Sub
 
 
             Grid9.Cell(1, 1).Text = "引用行数"
