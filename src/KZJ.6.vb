@@ -152,10 +152,12 @@ Partial Public Class KZJ
                             ToolStripMenuItem38.Visible = False
                         End If
                     Else
-                        ' Outside project types 2 and 3, this handler only ever shows
-                        ' ToolStripMenuItem13 and never hides it.
+                        ' Rows tagged 415 show ToolStripMenuItem13; outside project types 2 and 3
+                        ' other rows hide it.
                         If .Cell(TQDErow, 21).Tag = "415" Then
                             ToolStripMenuItem13.Visible = True
+                        ElseIf ZT_PType <> 2 Then
+                            ToolStripMenuItem13.Visible = False
                         End If
                     End If
                     If .ActiveCell.Col = 3 Then
@@ -183,8 +185,8 @@ Partial Public Class KZJ
                     End If
 
                     ' This block runs after the column-3 block, so its setting of
-                    ' ToolStripSeparator11001 replaces the one made there. The column-6 block
-                    ' below can hide it again.
+                    ' ToolStripSeparator11001 replaces the one made there. The later column-3 and
+                    ' column-6 blocks below set it again.
                     If .ActiveCell.Col = 7 And GridMIsBill(.ActiveCell.Row) And (ZT_PType <> 3) Then
                         ToolStripMenuItem_xmtz.Visible = True
 
@@ -199,12 +201,14 @@ Partial Public Class KZJ
                     If .ActiveCell.Col = 5 Then
                         If DEMC(.Cell(.ActiveCell.Row, 23).Text) Then
                             ToolStripMenuItem15.Visible = True
-
+                        Else
+                            ToolStripMenuItem15.Visible = False
                         End If
                         ToolStripMenuItem19001.Visible = True
                         ToolStripMenuItem77.Visible = True
 
                     Else
+                        ToolStripMenuItem15.Visible = False
                         ToolStripMenuItem19001.Visible = False
                         ToolStripMenuItem77.Visible = False
 
@@ -252,6 +256,7 @@ Partial Public Class KZJ
                     ' These column checks come after the per-column blocks above and override
                     ' their settings for the same items. Keep this order when adding items.
                     If .ActiveCell.Col = 3 Then
+                        ToolStripSeparator11001.Visible = True
                         ToolStripMenuItem24001.Visible = False
                         ToolStripMenuItem73001.Visible = False
 
@@ -305,6 +310,7 @@ Partial Public Class KZJ
             ' Same one-ahead row-to-node mapping. A node with no children is a leaf row, and only
             ' leaf rows can reference a unit price or a base.
             Dim DataItem2 As Node = m_Root.FindNode(.ActiveCell.Row + 1)
+            If LX = 2 Then DataItem2 = m_Tree2.FindNode(.ActiveCell.Row + 1)
             FrmMAIN.ToolStripStatusLabel6.Text = ""
             TabPage14.Text = "其他"
             SplitContainer21.Visible = False
@@ -651,6 +657,7 @@ l0:
                         Dim FXMREF As New F_SLCJYY
                         FXMREF.jz()
                         FXMREF.ShowDialog()
+                        FXMREF.Dispose()
                     End If
 
                 End If
