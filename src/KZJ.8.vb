@@ -21,8 +21,8 @@ Partial Public Class KZJ
             cmd.Parameters.Append(cmd.CreateParameter("章节", DataTypeEnum.adVarWChar, ParameterDirectionEnum.adParamInput, Len(TextBox2.Text), TextBox2.Text))
             RST.Open(cmd, , -1, -1)
             RichTextBoxPrintCtrl1.Text = "适用范围=" & ab & vbCr & vbCr & "工作内容=" & cd & vbCr & vbCr & "定额说明="
-            ' A null note is shown as "该节没有说明".
-            RichTextBoxPrintCtrl1.AppendText(IIf(IsDBNull(RST.Fields("备注").Value), "该节没有说明", RST.Fields("备注").Value))
+            ' A missing or null note is shown as "该节没有说明".
+            RichTextBoxPrintCtrl1.AppendText(If(RST.EOF OrElse IsDBNull(RST.Fields("备注").Value), "该节没有说明", RST.Fields("备注").Value))
         End If
     End Sub
 
@@ -94,12 +94,16 @@ Partial Public Class KZJ
                             End If
                             ' Looks the code up again so the row is filled from the entry that may
                             ' have just been added. Fields 0 and 1 are joined into column 2;
-                            ' fields 2, 3 and 4 go to columns 3, 4 and 8.
-                            STR4 = CGCLCX(Text$).Split("┆")
-                            .Cell(i, 2).Text = STR4(0) & STR4(1)
-                            .Cell(i, 3).Text = STR4(2)
-                            .Cell(i, 4).Text = STR4(3)
-                            .Cell(i, 8).Text = STR4(4)
+                            ' fields 2, 3 and 4 go to columns 3, 4 and 8. A code that is still
+                            ' missing leaves the row as it is.
+                            strCX = CGCLCX(Text$)
+                            If strCX IsNot Nothing Then
+                                STR4 = strCX.Split("┆")
+                                .Cell(i, 2).Text = STR4(0) & STR4(1)
+                                .Cell(i, 3).Text = STR4(2)
+                                .Cell(i, 4).Text = STR4(3)
+                                .Cell(i, 8).Text = STR4(4)
+                            End If
                         Case 30, 31, 32, 33, 39
                             strCX = CGJXCX(Text$)
                             If strCX Is Nothing Then
@@ -124,13 +128,13 @@ Partial Public Class KZJ
                             strCX = CGHNTCX(Text$)
                             ' Unlike category 41, a missing category 40 concrete is not created
                             ' here. The user gets the concrete form with the code filled in. Exit
-                            ' Sub leaves the rows below unfilled and skips the redraw at the end.
+                            ' For leaves the rows below unfilled but still redraws the grid at the end.
                             If strCX Is Nothing Then
                                 MsgBox("没有电算号为" & Text$ & "的混凝土，请去混凝土库新建一个电算号为" & Text$ & "的混凝土数据")
                                 F_HNTZJ.TextBox2.Text = Text$
                                 F_HNTZJ.qdlx = 1
                                 F_HNTZJ.ShowDialog()
-                                Exit Sub
+                                Exit For
                             End If
                             STR4 = CGHNTCX(Text$).Split("┆")
                             .Cell(i, 2).Text = STR4(0) & STR4(1)
@@ -169,7 +173,9 @@ Partial Public Class KZJ
                         Case 10, 20, 21, 22, 23, 24, 25, 26, 27, 50
                             strCX = CGCLCX(Text$)
                             If strCX Is Nothing Then ZJCL(Text$, dqdemc, 0)
-                            STR4 = CGCLCX(Text$).Split("┆")
+                            strCX = CGCLCX(Text$)
+                            If strCX Is Nothing Then Continue For
+                            STR4 = strCX.Split("┆")
                             .Cell(i, 2).Text = STR4(0) & STR4(1)
                             .Cell(i, 3).Text = STR4(2)
                             .Cell(i, 4).Text = STR4(3)
@@ -195,7 +201,7 @@ Partial Public Class KZJ
                                 MsgBox("没有电算号为" & Text$ & "的混凝土，请去混凝土库新建一个电算号为" & Text$ & "的混凝土数据")
                                 F_HNTZJ.TextBox2.Text = Text$
                                 F_HNTZJ.ShowDialog()
-                                Exit Sub
+                                Exit For
                             End If
                             STR4 = CGHNTCX(Text$).Split("┆")
                             .Cell(i, 2).Text = STR4(0) & STR4(1)
