@@ -266,7 +266,7 @@ Public Class KZJSH
             .Refresh()
         End With
 
-        sf = True
+        sf = False
     End Sub
     Private Sub js()
         On Error Resume Next
