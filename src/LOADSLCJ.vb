@@ -158,7 +158,7 @@ Public Class LOADSLCJ
             Row = .ActiveCell.Row
             ' Without a node for the selected row nothing is imported.
             Row1 = m_Root.FindNode(Row + 1)
-            If Row1 Is Nothing Then Exit Sub
+            If Row1 Is Nothing Then YNCX = True: cxjsing = False: YNsrdeh = True: Exit Sub
             .AutoRedraw = False
 
             For k = 1 To Grid1.Rows - 1
@@ -183,6 +183,7 @@ Public Class LOADSLCJ
                         .Cell(Row + Row1.ChildrenCount, 10).Text = Grid1.Cell(k, 5).Text
                         .Cell(Row + Row1.ChildrenCount, 12).Text = Grid1.Cell(k, 6).Text
                         .Cell(Row + Row1.ChildrenCount, 34).Tag = "," & Grid1.Cell(k, 7).Text
+                        If Row1.Expanded = False Then .Row(Row + Row1.ChildrenCount).Visible = False
                     End If
                 End If
             Next
