@@ -365,6 +365,7 @@ Module Module1
 
         If rs.State = 1 Then rs.Close()
         rs.Open(strSQL, CNN)
+        If rs.State <> 1 OrElse rs.EOF Then MsgBox("对不起，没有该机械，请新增" & dsh, MsgBoxStyle.Information, "提示")
 
         ' The last row is reused if its code cell is empty. Otherwise a new row is appended.
         If Grid.Cell(Grid.Rows - 1, 1).Text <> "" Then
@@ -480,6 +481,7 @@ Module Module1
 
         If rs.State = 1 Then rs.Close()
         rs.Open(strSQL, CNN)
+        If rs.State <> 1 OrElse rs.EOF Then MsgBox("对不起，没有该机械，请新增" & dsh, MsgBoxStyle.Information, "提示")
 
         If Grid.Cell(Grid.Rows - 1, 1).Text <> "" Then
             Grid.AddItem("")
@@ -570,8 +572,10 @@ Module Module1
                 cldc = CGCLCX(dcs)
                 If cldc Is Nothing Then
                     ZJCL(dcs, DELB)
+                    cldc = CGCLCX(dcs)
                 End If
-                wlzl = CGCLCX(dcs).Split("┆")
+                If cldc Is Nothing Then Continue For
+                wlzl = cldc.Split("┆")
                 clf_1 = wlzl(3)
                 wljg_1 = wlzl(4)
                 ' The quantity product is rounded to 3 decimals, and the running total to 2 after
