@@ -167,6 +167,7 @@ Module Module2FHCX
                         .AddItem(Replace(str_row, "|", vbTab), False)
                         .Cell(i, 1).Tag = js.Attributes("GUID").Value
                         .Cell(i, 2).Tag = js.Attributes("ROWID").Value
+                        .Cell(i, 6).Tag = js.Attributes("QDTX").Value
                         .Cell(i, 31).Tag = js.Attributes("Mark").Value
                         .Cell(i, 15).Tag = js.Attributes("LINK").Value
                         .Cell(i, 5).Tag = js.Attributes("Level").Value
@@ -267,6 +268,7 @@ Module Module2FHCX
         If YNCX = False Then Exit Sub
 
         myhf.Clear()
+        FrmMAIN.ToolStripButton41.Enabled = False
 
         If myAL.Count > 10 Then myAL.RemoveAt(0)
 
