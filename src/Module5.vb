@@ -169,6 +169,7 @@ Module Module5
         ' Closes the shared connection if it is still open, since ADO will not open an open
         ' connection.
         If CNN.State = 1 Then CNN.Close()
+        On Error GoTo DbFail
         CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & BCDEStpath & ";Jet OLEDB:Database Password=" & mGetString_mSst())
         strSQL = "Select 电算号 from 材料库"
         If RST.State = 1 Then RST.Close()
@@ -181,6 +182,7 @@ Module Module5
         Loop
         RST.Close()
         CNN.Close()
+        On Error Resume Next
 
         xmlDoc.Load(setpath)
 
@@ -219,6 +221,10 @@ Module Module5
             F_CLJGXG.CheckBox1.Enabled = True
             F_CLJGXG.ShowDialog()
         End With
+        Exit Sub
+DbFail:
+        If CNN.State = 1 Then CNN.Close()
+        MsgBox(Err.Description)
 
 
     End Sub
