@@ -877,7 +877,7 @@ Module ModuleZTcontrol
 
                                     Select Case DM.gljfl(AMoneyArr(x * 5))
                                         Case 20
-                                            If GetTenderBasicInfo(AMoneyArr(x * 5), 6) = "1" And TYXS_CL_YN = True Then
+                                            If GetTenderBasicInfo(AMoneyArr(x * 5), 6).Split("|"c)(6) = "1" And TYXS_CL_YN = True Then
                                                 Abolx = 1
                                             Else
                                                 Abolx = TYXS_CL
@@ -1140,7 +1140,7 @@ Module ModuleZTcontrol
                     ' When slot 2 of the bill's column 27 totals is higher than CJJX, the gap is
                     ' added to column 37 as code J0005.
                     If Math.Round(Val(AMList(2)), 2) > Math.Round(CJJX, 2) Then
-                        IG_Grid.Cell(i, 37).Text = IG_Grid.Cell(i, 31).Text & ",J0005," & Formatprice(Math.Round(Val(AMList(2)), 2) - Math.Round(CJJX, 2))
+                        IG_Grid.Cell(i, 37).Text = IG_Grid.Cell(i, 37).Text & ",J0005," & Formatprice(Math.Round(Val(AMList(2)), 2) - Math.Round(CJJX, 2))
                     End If
 
                 End If
