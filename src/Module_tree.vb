@@ -163,14 +163,14 @@ Module Module_tree
                                 End With
                                 .Refresh()
                             Else
-                                objNode = objNode.Parent
-                                erow = objNode.AbsIndex - 1
-                                objNode.Nodes.Add
-                                If erow + objNode.ChildrenCount = .Rows Then
+                                Dim pNode As Node = objNode.Parent
+                                erow = pNode.AbsIndex - 1
+                                pNode.Nodes.Add
+                                If erow + pNode.ChildrenCount = .Rows Then
                                     .AddItem("", True)
-                                    If objNode.Expanded = False Then .Row(.Rows - 1).Visible = False
+                                    If pNode.Expanded = False Then .Row(.Rows - 1).Visible = False
                                 Else
-                                    .InsertRow(erow + objNode.ChildrenCount, 1)
+                                    .InsertRow(erow + pNode.ChildrenCount, 1)
                                 End If
                                 .Refresh()
                             End If
@@ -793,6 +793,7 @@ Module Module_tree
                     gbcell = .Cell(oldrow, 2).Tag
                     objNode = m_Tree2.FindNode(oldrow + 1)
                     If objNode Is Nothing Then Exit Sub
+                    If objNode.Level <= 1 Then Exit Sub '不能升到顶级以上
                     num = objNode.ChildrenCount '节点的子节点个数
                     nexnum = oldrow + num
                     While Not objNode.NextNode Is Nothing
@@ -825,6 +826,7 @@ Module Module_tree
                     oldrow = .ActiveCell.Row
                     objNode = m_Tree6.FindNode(oldrow + 1)
                     If objNode Is Nothing Then Exit Sub
+                    If objNode.Level <= 1 Then Exit Sub '不能升到顶级以上
                     num = objNode.ChildrenCount
                     nexnum = oldrow + num
                     While Not objNode.NextNode Is Nothing
