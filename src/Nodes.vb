@@ -118,7 +118,7 @@ Public Class Node
     End Property
     Public ReadOnly Property HasChildren() As Boolean
         Get
-            If mobjNodes Is Nothing Then
+            If mobjNodes Is Nothing OrElse mintChildrenCount = 0 Then
                 Return False
             Else
                 Return True
@@ -175,6 +175,7 @@ Public Class Node
     Private Sub CopyNode(ByVal SourceNode As Node, ByVal TargetNode As Node)
         Dim i As Integer
         Dim objNewNode As Node
+        Dim objChild As Node
         Dim strText As String
         Dim strTag As String
 
@@ -184,18 +185,20 @@ Public Class Node
             If Not SourceNode.Expanded Then
                 TargetNode.Collapse()
             End If
-            For i = 1 To SourceNode.Nodes.Count
-                With SourceNode.Nodes.Item(i)
+            objChild = SourceNode.Nodes.FirstNode
+            Do While Not objChild Is Nothing
+                With objChild
                     strText = .Text
                     strTag = .Tag
                 End With
                 objNewNode = TargetNode.Nodes.Add(strText, strTag)
-                If Not SourceNode.Nodes.Item(i).Expanded Then
+                If Not objChild.Expanded Then
                     objNewNode.Collapse()
                 End If
 
-                CopyNode(SourceNode.Nodes.Item(i), objNewNode)
-            Next i
+                CopyNode(objChild, objNewNode)
+                objChild = objChild.NextNode
+            Loop
         End If
     End Sub
 
@@ -371,7 +374,7 @@ Public Class Node
 
         ' An item whose parent is at level 1 stays where it is, so nothing is moved up to
         ' level 1.
-        If mobjParent.Level = 1 Then
+        If mobjParent.Level <= 1 Then
             Exit Sub
         End If
 
