@@ -647,6 +647,7 @@ Public Class PLYYDJ
                 End If
             Next
         End With
+        If CheckBox2.Checked Then CheckBox2_CheckedChanged(CheckBox2, EventArgs.Empty)
     End Sub
 
     ''' <summary>
@@ -687,6 +688,7 @@ Public Class PLYYDJ
         With Grid2
             For i = 1 To .Rows - 1
                 If .Cell(i, 1).Text = "1" Then
+                    If CZ3 > Grid1.Rows - 1 Then CZ3 = 1
                     For j = CZ3 To Grid1.Rows - 1
                         If Microsoft.VisualBasic.Left(.Cell(i, 2).Text, 9) = Microsoft.VisualBasic.Left(Grid1.Cell(j, 2).Text, 9) Then
                             If CheckBox3.Checked Then
@@ -717,6 +719,7 @@ Public Class PLYYDJ
         With Grid2
             For i = 1 To .Rows - 1
                 If .Cell(i, 1).Text = "1" Then
+                    If CZ3 > Grid1.Rows - 1 Then CZ3 = 1
                     For j = CZ3 To Grid1.Rows - 1
                         If .Cell(i, 3).Text = Grid1.Cell(j, 3).Text Then
                             If CheckBox3.Checked Then
@@ -747,6 +750,7 @@ Public Class PLYYDJ
         With Grid2
             For i = 1 To .Rows - 1
                 If .Cell(i, 1).Text = "1" Then
+                    If CZ3 > Grid1.Rows - 1 Then CZ3 = 1
                     For j = CZ3 To Grid1.Rows - 1
                         If .Cell(i, 4).Text = Grid1.Cell(j, 4).Text Then
                             If CheckBox3.Checked Then
