@@ -415,7 +415,7 @@ Public Class sjcl
                             Else
                                 xhl(15) = TYXS_CL
                             End If
-                            clftemp = FormatNumber(Val(strtemp1(q * 5 + 2)) * Val(strtemp1(q * 5 + 3)) * Val(a(0)) * Val(a(2)) / FJCDJ.GridM.Cell(y + 1, 28).DoubleValue * FJCDJ.GridM.Cell(y + 1, 12).DoubleValue, 3)
+                            clftemp = FormatNumber(Val(strtemp1(q * 5 + 2)) * Val(strtemp1(q * 5 + 3)) * Val(a(0)) * Val(a(2)) * (xhl(15)) / FJCDJ.GridM.Cell(y + 1, 28).DoubleValue * FJCDJ.GridM.Cell(y + 1, 12).DoubleValue, 3)
                             HJHL = clftemp
                             FrmMAIN.BG_SJCL.AddItem(strtemp1(q * 5) & vbTab & CDbl(HJHL * sgtemp))
                     End Select
@@ -1649,6 +1649,11 @@ Public Class sjcl
                     .Cell(i, 29).Text = ""
                     jsgz = False
                     tmpljxk = ""
+                    If FCGXT.CheckBox1.Checked = True Then
+                        yscl = .Cell(i + 1, 28).DoubleValue
+                    Else
+                        yscl = 1
+                    End If
 
                     Dim jscllx As Short = 0
                     For j = 1 To NodeTemp.Nodes.Count
