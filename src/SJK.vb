@@ -74,6 +74,8 @@ Public Class SJK
         Dim SUMSJ As Double = 0
         With BG_SJJS
             If XTGZMS = 1 Then
+                sj = SUMSJ
+                Me.Label42.Text = SUMSJ
                 For i = 1 To .Rows - 1
                     If .Cell(i, 2).Text <> "" Then
                         ' Row price = col6 / (col7 × 8 × time factor × energy factor) / (1 −
@@ -85,12 +87,14 @@ Public Class SJK
                         ' row's term is rounded before it is added.
                         SUMSJ += FormatNumber(.Cell(i, 4).DoubleValue * .Cell(i, 5).DoubleValue / 100)
                         Me.Label42.Text = SUMSJ
-                        ' sj changes only when some row has a pump name; with none, the earlier
-                        ' value is written to the price list.
+                        ' sj is reset before the loop; with no pump name in any row, zero is
+                        ' written to the price list.
                         sj = SUMSJ
                     End If
                 Next
             ElseIf XTGZMS = 2 Then
+                sj = SUMSJ
+                Me.Label42.Text = SUMSJ
                 For i = 1 To .Rows - 1
                     If .Cell(i, 2).Text <> "" Then
                         ' Same formula as mode 1, with 60 in place of 8.
