@@ -26,7 +26,7 @@ Public Class STCZ
                             .Range(i, 1, i, 13).ForeColor = Color.Navy
                             .Range(i, 1, i, 13).FontSize = 10
                             .Range(i, 15, i, 26).ForeColor = Color.Maroon
-                            .Range(i, 16, i, 26).FontSize = 9
+                            .Range(i, 15, i, 26).FontSize = 9
                         End If
                     Else
                         .Range(i, 1, i, 26).ForeColor = Color.Navy
