@@ -147,6 +147,7 @@ Public Class SYDJFXB_SXSL
                             ' element of each triple is used, joined with "、": "a┆b┆c┆d┆e┆f" with
                             ' suffix t gives "b" & t & "、" & "e" & t.
                             Dim deg10ArryT() As String = .Cell(objNode.Parent.AbsIndex - 1, 40).Text.Split(New [Char]() {"┆"c})
+                            deg9 = ""
 
                             ' More than one piece means at least one separator is present. Length
                             ' / 3 - 1 as the bound drops an incomplete trailing triple, so 7
@@ -572,6 +573,7 @@ Public Class SYDJFXB_SXSL
                                                 ' Concrete mixes are matched on column 1, from row 2
                                                 ' of BG_HNT. Column 8 holds comma triples of a
                                                 ' component code and two factors.
+                                                q5 = New String() {}
                                                 With FHNTK.BG_HNT
                                                     For KK = 2 To .Rows - 1
                                                         If .Cell(KK, 1).Text = q2(x * szgs) Then
@@ -1345,7 +1347,6 @@ Public Class SYDJFXB_SXSL
 
                             If .Cell(j, k).Text = "{BCMC}" Then
                                 pd = True
-                                HS = HS + 1
                                 m = 0
 
 
@@ -1356,12 +1357,13 @@ Public Class SYDJFXB_SXSL
 
 
 
+                                    HS = HS + 1
                                     m = m + 1
 
 
                                     Select Case FCGXT.ComboBox7.Text
                                         Case "显示电算号"
-                                            dxh = q2(x * szgs)
+                                            dxh = FrmMAIN.bg_cg1.Cell(x, 1).Text
                                         Case "显示分类序号"
                                             dxh = "(" & m & ")"
                                         Case "显示总序号"
@@ -1439,9 +1441,9 @@ Public Class SYDJFXB_SXSL
 
                                     Select Case FCGXT.ComboBox7.Text
                                         Case "显示电算号"
-                                            adsh = "C101"
+                                            dxh = "C101"
                                         Case "显示分类序号"
-                                            adsh = "(" & m + 1 & ")"
+                                            dxh = "(" & m & ")"
                                         Case "显示总序号"
                                             dxh = "(" & HS & ")"
                                         Case "不显示"
