@@ -120,7 +120,8 @@ Public Class SYDJFXB_ZS
                                     deg8 = .Cell(objNode.Parent.AbsIndex - 1, 5).Text & ss
                                     Dim ff() As String = .Cell(objNode.Parent.AbsIndex - 1, 40).Text.Split("┆")
                                     ' deg9 is assigned only when the cell contains a separator.
-                                    ' Otherwise it keeps the value from the previous sheet.
+                                    ' Otherwise it stays empty.
+                                    deg9 = ""
                                     If ff.Length - 1 > 0 Then
                                         ' CInt rounds to even, so the group count follows
                                         ' ff.Length / 3. A length of 6 gives k = 0 to 1. A length
@@ -193,6 +194,7 @@ Public Class SYDJFXB_ZS
                                     If .Cell(ik, 26).Text <> "" Then
                                         d = Split(.Cell(ik, 26).Text, ",")
                                     Else '前三位置，自动取费率
+                                        ReDim d(8)
                                         ' Each rate is fee ÷ base × 100, to fxsw decimals. The
                                         ' pairs are h(5)/h(4), h(7)/h(6), h(20)/h(6), h(21)/h(6),
                                         ' h(9)/h(8) and so on. Example: 10 ÷ 200 gives "5.00".
@@ -238,6 +240,7 @@ Public Class SYDJFXB_ZS
                                             If .Cell(jj, 26).Text <> "" Then
                                                 d = Split(.Cell(jj, 26).Text, ",")
                                             Else '前三位置，自动取费率
+                                                ReDim d(8)
                                                 d(0) = FormatNumber(h(5) / h(4) * 100, fxsw)
                                                 d(1) = FormatNumber(h(7) / h(6) * 100, fxsw)
                                                 d(7) = FormatNumber(h(20) / h(6) * 100, fxsw)
@@ -325,6 +328,7 @@ Public Class SYDJFXB_ZS
                                 deg8 = .Cell(objNode.Parent.AbsIndex - 1, 5).Text & ss
                                 deg12 = .Cell(objNode.Parent.AbsIndex - 1, 6).Text & .Cell(objNode.Parent.AbsIndex - 1, 7).Text
                                 Dim ff() As String = .Cell(objNode.Parent.AbsIndex - 1, 40).Text.Split("┆")
+                                deg9 = ""
                                 If ff.Length - 1 > 0 Then
                                     For k = 0 To CInt(ff.Length / 3 - 1)
                                         If k = 0 Then
@@ -384,6 +388,7 @@ Public Class SYDJFXB_ZS
                                 If .Cell(ik, 26).Text <> "" Then
                                     d = Split(.Cell(ik, 26).Text, ",")
                                 Else '前三位置，自动取费率
+                                    ReDim d(8)
                                     d(0) = FormatNumber(h(5) / h(4) * 100, fxsw)
                                     d(1) = FormatNumber(h(7) / h(6) * 100, fxsw)
                                     d(7) = FormatNumber(h(20) / h(6) * 100, fxsw)
@@ -462,6 +467,7 @@ Public Class SYDJFXB_ZS
                                         If .Cell(r, 26).Text <> "" Then
                                             d = Split(.Cell(r, 26).Text, ",")
                                         Else '前三位置，自动取费率
+                                            ReDim d(8)
                                             d(0) = FormatNumber(h(5) / h(4) * 100, fxsw)
                                             d(1) = FormatNumber(h(7) / h(6) * 100, fxsw)
                                             d(7) = FormatNumber(h(20) / h(6) * 100, fxsw)
@@ -703,6 +709,8 @@ Public Class SYDJFXB_ZS
                                                 Else
                                                     s1 = ""
                                                 End If
+                                            Case Else
+                                                s1 = ""
                                         End Select
                                         HS += 1 : m = m + 1
                                         ' Classes 40 and 41 are looked up with CGHNTCX, and their
@@ -753,8 +761,9 @@ Public Class SYDJFXB_ZS
                                         End Select
 
                                         ' The mix row is matched on column 1 against the resource
-                                        ' code. If none matches, rr keeps the previous value.
+                                        ' code. If none matches, rr is empty.
                                         If DSHFL = 40 Or DSHFL = 41 Then
+                                            rr = New String() {}
                                             With FHNTK.BG_HNT
                                                 For KK = 1 To .Rows - 1
                                                     If .Cell(KK, 1).Text = c(x * szgs) Then
@@ -1247,14 +1256,13 @@ Public Class SYDJFXB_ZS
                     For j = ksrow To .Rows - 1
                         For k = 1 To .Cols - 1
                             If .Cell(j, k).Text = "{BCMC}" Then
-                                ' HS is advanced once for the whole price-difference section, not
-                                ' per row. m numbers the rows.
-                                pd = True : HS += 1 : m = 0
+                                ' HS is advanced once per price-difference row. m numbers the rows.
+                                pd = True : m = 0
                                 For x = 1 To FrmMAIN.bg_cg1.Rows - 1
-                                    m = m + 1
+                                    HS += 1 : m = m + 1
                                     Select Case FCGXT.ComboBox7.Text
                                         Case "显示电算号"
-                                            dxh = c(x * szgs)
+                                            dxh = FrmMAIN.bg_cg1.Cell(x, 1).Text
                                         Case "显示分类序号"
                                             dxh = "(" & m & ")"
                                         Case "显示总序号"
@@ -1307,9 +1315,9 @@ Public Class SYDJFXB_ZS
                                     BB = CGCLCX("C0101").Split("┆")
                                     Select Case FCGXT.ComboBox7.Text
                                         Case "显示电算号"
-                                            adsh = "C101"
+                                            dxh = "C101"
                                         Case "显示分类序号"
-                                            adsh = "(" & (m + 1) & ")"
+                                            dxh = "(" & m & ")"
                                         Case "显示总序号"
                                             dxh = "(" & HS & ")"
                                         Case "不显示"
@@ -1328,7 +1336,7 @@ Public Class SYDJFXB_ZS
                                             Case "{XHL}"
                                                 .Cell(j + m - 1, t).Text = FormatNumber(cybcjs / Val(BB(4)) / jbdw, 3)
                                             Case "{BCHJ}"
-                                                .Cell(j + m - 1, t).Text = cybcjs
+                                                .Cell(j + m - 1, t).Text = cybcjs / jbdw
                                         End Select
                                     Next
                                 End If
