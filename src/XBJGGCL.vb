@@ -89,7 +89,7 @@ Public Class XBJGGCL
                 End Select
             Next
             For i = 1 To .Rows - 1
-                .Range(i, 1, i, 7).ForeColor = Color.Navy
+                .Range(i, 1, i, 6).ForeColor = Color.Navy
             Next
             ' Ticks are restored only for a line that OK earlier marked as "细部结构".
             If FXMQD.GridM.Cell(FXMQD.GridM.ActiveCell.Row, 23).Text = "细部结构" Then
