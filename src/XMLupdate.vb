@@ -423,7 +423,7 @@ Public Class XMLupdate
         nd.InsertAfter(elem, nd.LastChild)
         nd.SelectSingleNode("招标说明").InnerText = ""
         xmldoc.DocumentElement.SelectSingleNode("文件保存说明").SelectSingleNode("软件版本").InnerText = "239"
-        xmldoc.Save(Stpath)
+        xmldoc.Save(lj)
     End Sub
     Public Sub A239to240()
 
