@@ -280,6 +280,7 @@ Public Class XYJSCT
                         If x Then
                             .Cell(.ActiveCell.Row, 8).Text = Label2.Text '计算数
                             .Cell(.ActiveCell.Row, 15).Text = "引用基数"
+                            .Cell(.ActiveCell.Row, 14).Text = ""
                             For i = 1 To BG_XZJS.Rows - 1
                                 If BG_XZJS.Cell(i, 6).Text = "1" Then
                                     .Cell(.ActiveCell.Row, 14).Text = .Cell(.ActiveCell.Row, 14).Text & "-" & BG_XZJS.Cell(i, 5).Text
@@ -327,6 +328,7 @@ Public Class XYJSCT
                             End If
 
                         Else
+                            .Cell(.ActiveCell.Row, 7).Text = ""
                             .Cell(.ActiveCell.Row, 6).Text = ""
                             .Cell(.ActiveCell.Row, 13).Text = ""
                         End If
