@@ -76,6 +76,7 @@ Public Class ZT_BELBENIXBid
         ' is called.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
 
         garvidor.Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         garvidor.Tenderfrm.ProgressBar1.Value = 15
@@ -126,6 +127,7 @@ Public Class ZT_BELBENIXBid
         OutBasicList()
         garvidor.Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         garvidor.Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
         garvidor.Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         garvidor.Tenderfrm.ProgressBar1.Value = 50
         ' On an empty write date, OutBidInfo clears mysuccess and returns. The remaining steps
@@ -157,6 +159,9 @@ Public Class ZT_BELBENIXBid
         ' CNN is closed before the copy so the copy reads the temp file after the connection
         ' has released it.
         Closeconnectdatebase()
+        Finally
+            If CNN.State <> 0 Then Closeconnectdatebase()
+        End Try
 
         ' The temp file is copied to the target even when mysuccess is False. The temp file is
         ' deleted only on success.
@@ -463,6 +468,7 @@ Public Class ZT_BELBENIXBid
 
         With FXMQD.GridM
 
+            If .Cell(AIndex, 1).Tag = "" Then .Cell(AIndex, 1).Tag = System.Guid.NewGuid.ToString().ToUpper()
             Amguid = FXMQD.GridM.Cell(AIndex, 1).Tag
             mystring = "INSERT INTO td_MeasuresNode_Bid (meno_ProjectID,meno_ManageNodeID,meno_MeasuresNodeID,meno_ParentID,meno_IdxCode,meno_Idx,meno_Name,"
             mystring += "meno_Unit,meno_Amount,meno_Type,meno_Memo,meno_Price,meno_Total,meno_BidPriceHyder,meno_Source,meno_JobContent,meno_JobIdentity,meno_BudgetType,meno_Code) values "
@@ -693,8 +699,8 @@ Public Class ZT_BELBENIXBid
     End Function
     ''' <summary>
     ''' Writes cost-type 1 rows for sections 1, 2 and 11 using their own GUIDs. Rows signed 4
-    ''' become type 2 and rows signed 5 become type 3, both with the all-zero GUID. The 单位工程 and
-    ''' 整体工程 rows both carry the running sum of sections 1, 2 and 11.
+    ''' become type 2 and rows signed 5 become type 3, both with the all-zero GUID. The 单位工程 row
+    ''' carries the running sum of sections 1, 2 and 11, the 整体工程 row the row 1 total.
     ''' </summary>
     Public Function OutCostSum() As Boolean
         Dim count As Integer
@@ -730,7 +736,7 @@ Public Class ZT_BELBENIXBid
             CNN.Execute(mystring)
             totalTzprice = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             mystring = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            mystring += "('" + SqlText(ZT_PGuid) + "','" + "00000000-0000-0000-0000-000000000000" + "',1" + ",'整体工程'," & totalprice & ")"
+            mystring += "('" + SqlText(ZT_PGuid) + "','" + "00000000-0000-0000-0000-000000000000" + "',1" + ",'整体工程'," & totalTzprice & ")"
             CNN.Execute(mystring)
         End With
         Return True
@@ -1321,8 +1327,8 @@ Public Class ZT_BELBENIXBid
 
                     mystring = "INSERT INTO td_ConcreteAnalysis_Bid (coan_ProjectID,coan_ConcreteID,coan_Idx,coan_Code,coan_Name,coan_Spec,coan_Unit,coan_Grade,coan_Price"
                     mystring += ",coan_SNAmount,coan_SNPrice,coan_SNTotal,Coan_SNBCPrice,coan_ShaAmount,coan_ShaPrice,coan_ShaTotal,Coan_ShaBCPrice,coan_ShiAmount,coan_ShiPrice,coan_ShiTotal,Coan_ShiBCPrice"
-                    mystring += ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,Coan_WJJBCPrice"
-                    mystring += ",coan_WJJTotal,coan_CLJC,coan_SHB) values "
+                    mystring += ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,coan_WJJTotal"
+                    mystring += ",Coan_WJJBCPrice,coan_CLJC,coan_SHB) values "
                     mystring += "('" + SqlText(ZT_PGuid) + "','" + SqlText(.Cell(i, 1).Tag) + "','" & myidx & "','" & SqlText(.Cell(i, 1).Text) & "'"
                     ' Column 9 text is appended unquoted as coan_Price, so it must be numeric.
                     mystring += ",'" & SqlText(.Cell(i, 3).Text & .Cell(i, 4).Text) & "','" & SqlText(.Cell(i, 5).Text) & "', '" & SqlText(.Cell(i, 8).Text) & "','" & SqlText(.Cell(i, 6).Text) & "'," & .Cell(i, 9).Text
