@@ -21,7 +21,7 @@ Public Class ZT_BELBENIXImport
         initPath()
         Tenderfrm.Label2.Text = "正在准备导出数据..."
         Tenderfrm.ProgressBar1.Value = 10
-        ' The temporary copy is removed at the end of this method, once the connection is closed.
+        ' The temporary copy is removed once the connection is closed, before this method returns.
         FileCopy(CodeFile, ZT_TempPath)
         connectdatebase() '连接数据库
         ' These flags stay in this import state while rows are added. They are switched back
@@ -30,19 +30,35 @@ Public Class ZT_BELBENIXImport
         cxjsing = True
         YNsrdeh = False
         ' Redraw is off while rows are added in bulk and is turned back on after the
-        ' recalculation. Setting Rows to 2 leaves row 1, which ImportManageNode tags as the
-        ' unit-project row.
+        ' recalculation, or when the file check fails. Once the check passes, setting Rows to 2
+        ' leaves row 1, which ImportManageNode tags as the unit-project row.
         FXMQD.GridM.AutoRedraw = False
-        FXMQD.GridM.Rows = 2
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
-        If ImportTenderFile() = False Then Exit Sub
+        If ImportTenderFile() = False Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         ImportTenderFile()
         ' DWGCGUID is checked after the unit-project selection. When it is still empty, nothing
         ' further is imported.
         If DWGCGUID = "" Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
         strFile = GetGuidByAtype(1)
@@ -306,7 +322,7 @@ Public Class ZT_BELBENIXImport
                 ' The quantity is filled only for type "2" nodes. A null amount gives a blank
                 ' cell.
                 If RST1.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("buno_Amount").Value), "", Val(RST1.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("buno_Amount").Value), "", Val(RST1.Fields("buno_Amount").Value.ToString))
                 End If
                 If RST1.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -385,7 +401,7 @@ Public Class ZT_BELBENIXImport
                 .Cell(.Rows - 1, 10).Text = RST1.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RST1.Fields("meno_JobContent").Value.ToString
                 If RST1.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("meno_Amount").Value), "", Val(RST1.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("meno_Amount").Value), "", Val(RST1.Fields("meno_Amount").Value.ToString))
                 End If
                 .Cell(.Rows - 1, 20).Text = RST1.Fields("meno_Memo").Value.ToString
                 ' Budget type 415 gets a formula child row. It is priced at the FloatRateB
@@ -436,7 +452,7 @@ Public Class ZT_BELBENIXImport
                     .Cell(.Rows - 1, 5).Text = RST1.Fields("otno_Code").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RST1.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RST1.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("otno_Amount").Value), "", Val(RST1.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("otno_Amount").Value), "", Val(RST1.Fields("otno_Amount").Value.ToString))
                     .Cell(.Rows - 1, 15).Text = RST1.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = RST1.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = RST1.Fields("otno_Memo").Value.ToString
@@ -487,7 +503,7 @@ Public Class ZT_BELBENIXImport
                         .Cell(i, 3).Text = RST1.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RST1.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RST1.Fields("bali_Price").Value.ToString
-                        If Val(RST1.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RST1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RST1.Fields("bali_Memo").Value.ToString
@@ -509,7 +525,7 @@ Public Class ZT_BELBENIXImport
                     .Cell(.Rows - 1, 3).Text = RST1.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RST1.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RST1.Fields("bali_Price").Value.ToString
-                    If Val(RST1.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RST1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RST1.Fields("bali_Memo").Value.ToString
