@@ -113,6 +113,7 @@ Public Class ZT_BELBENIXTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
 
@@ -636,7 +637,7 @@ Public Class ZT_BELBENIXTender
 
             BudgetMoney = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             SQLCommandText = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            SQLCommandText += "(" & "'" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & TcbPrice & ")"
+            SQLCommandText += "(" & "'" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & BudgetMoney & ")"
             CNN.Execute(SQLCommandText)
 
         End With
