@@ -29,21 +29,29 @@ Public Class ZT_EVRELINImport
         End If
         connectdatebase()
 
-        ' The flags are off and redraw is suspended during the bulk fill. Rows = 2 keeps only the
-        ' header and row 1, which ImportManageNode tags.
+        ' The flags are off and redraw is suspended during the bulk fill. Once the file check
+        ' passes, Rows = 2 keeps only the header and row 1, which ImportManageNode tags.
         YNCX = False
         cxjsing = True
         YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
-        FXMQD.GridM.Rows = 2
 
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
-        ' This returns False when the project row is missing or the region differs. Nothing after
-        ' this point runs then.
+        ' This returns False when the project row is missing or the region differs. The rest of
+        ' the import is skipped then.
         If Not Me.ImportTenderFile Then
+            If RST.State = 1 Then RST.Close()
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        FXMQD.GridM.Rows = 2
 
         Me.ImportManageNode()
 
@@ -156,6 +164,7 @@ Public Class ZT_EVRELINImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -278,7 +287,7 @@ Public Class ZT_EVRELINImport
                 ' The quantity is shown only for type "2". A null amount gives an empty cell
                 ' rather than 0.
                 If RSTK.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTK.Fields("buno_Amount").Value), "", Val(RSTK.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTK.Fields("buno_Amount").Value), "", Val(RSTK.Fields("buno_Amount").Value.ToString))
                 End If
                 If RSTK.Fields("buno_BudgetType").Value.ToString = "1" Then '暂定价
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -353,7 +362,7 @@ nextt:
                 .Cell(.Rows - 1, 6).Text = RSTK.Fields("meno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RSTK.Fields("meno_Unit").Value.ToString
                 If RSTK.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTK.Fields("meno_Amount").Value), "", Val(RSTK.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTK.Fields("meno_Amount").Value), "", Val(RSTK.Fields("meno_Amount").Value.ToString))
 
                 End If
                 .Cell(.Rows - 1, 20).Text = RSTK.Fields("meno_Memo").Value.ToString
@@ -403,7 +412,7 @@ nextt:
                 .Cell(.Rows - 1, 3).Text = RSTK.Fields("otno_Idx").Value.ToString
                 .Cell(.Rows - 1, 6).Text = RSTK.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RSTK.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTK.Fields("otno_Amount").Value), "", Val(RSTK.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTK.Fields("otno_Amount").Value), "", Val(RSTK.Fields("otno_Amount").Value.ToString))
                 ' Type 2 prices go through Val, so an empty value shows as 0. Other prices are
                 ' copied as text.
                 If Val(RSTK.Fields("otno_Type").Value) = 2 Then
@@ -440,7 +449,7 @@ nextt:
                         .Cell(i, 3).Text = RSTK.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RSTK.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RSTK.Fields("bali_Price").Value.ToString
-                        If Val(RSTK.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RSTK.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RSTK.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RSTK.Fields("bali_Memo").Value.ToString
@@ -463,7 +472,7 @@ nextt:
                     .Cell(.Rows - 1, 3).Text = RSTK.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RSTK.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RSTK.Fields("bali_Price").Value.ToString
-                    If Val(RSTK.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RSTK.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RSTK.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RSTK.Fields("bali_Memo").Value.ToString
