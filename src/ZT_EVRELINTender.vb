@@ -120,6 +120,7 @@ Public Class ZT_EVRELINTender
         Call Closeconnectdatebase()
         If ZipZTFile(ZT_TempPath, path) = False Then
             MsgBox("压缩失败！")
+            mysuccess = False
         End If
         Tenderfrm.ProgressBar1.Value = 100
         ' The temporary database is deleted and the form closed only on success. On failure both
