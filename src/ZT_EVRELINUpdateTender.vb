@@ -72,13 +72,19 @@ Public Class ZT_EVRELINUpdateTender
             Closeconnectdatebase()
             Exit Sub
         End If
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        If ImportTenderFile() = False Then
+            If RST.State = 1 Then RST.Close()
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            Exit Sub
+        End If
         FXMQD.GridM.AutoRedraw = False
         ' Keeping two rows leaves the header and row 1, which ImportManageNode refills as the root
         ' node.
         FXMQD.GridM.Rows = 2
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        If ImportTenderFile() = False Then Exit Sub
 
         ImportManageNode()
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -263,11 +269,18 @@ Public Class ZT_EVRELINUpdateTender
             ' The insert point is the first later row at the parent's level or shallower, just
             ' past the node's current subtree. It is recomputed on every call, so successive
             ' children keep their old order.
+            AInsertRow = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                AInsertRow = i
-                If Val(.Cell(i, 5).Tag) <= OldLevel Then Exit For
+                If Val(.Cell(i, 5).Tag) <= OldLevel Then
+                    AInsertRow = i
+                    Exit For
+                End If
             Next
-            .InsertRow(AInsertRow, 1)
+            If AInsertRow = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(AInsertRow, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(AInsertRow, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(AInsertRow, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -341,6 +354,7 @@ Public Class ZT_EVRELINUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -434,7 +448,7 @@ Public Class ZT_EVRELINUpdateTender
                 If RST.Fields("buno_Type").Value.ToString = "2" Then
                     ' Quantity is filled only for type "2" items. A null amount gives an empty
                     ' cell, not 0.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value.ToString))
                 End If
                 If RST.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -495,7 +509,7 @@ Public Class ZT_EVRELINUpdateTender
                 .Cell(.Rows - 1, 6).Text = RST.Fields("meno_Name").Value.ToString()
                 .Cell(.Rows - 1, 10).Text = RST.Fields("meno_Unit").Value.ToString()
                 If RST.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("meno_Amount").Value), "", Val(RST.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("meno_Amount").Value), "", Val(RST.Fields("meno_Amount").Value.ToString))
                 End If
                 .Cell(.Rows - 1, 20).Text = RST.Fields("meno_Memo").Value.ToString()
             End With
@@ -537,7 +551,7 @@ Public Class ZT_EVRELINUpdateTender
                     .Cell(.Rows - 1, 3).Text = RST.Fields("otno_Idx").Value.ToString()
                     .Cell(.Rows - 1, 6).Text = RST.Fields("otno_Name").Value.ToString()
                     .Cell(.Rows - 1, 10).Text = RST.Fields("otno_Unit").Value.ToString()
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("otno_Amount").Value), "", Val(RST.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("otno_Amount").Value), "", Val(RST.Fields("otno_Amount").Value.ToString))
                     ' Type-2 prices pass through Val, so a blank price becomes 0; other prices are
                     ' copied as text.
                     If Val(RST.Fields("otno_Type").Value) = 2 Then
@@ -562,13 +576,13 @@ Public Class ZT_EVRELINUpdateTender
             SQL = "select * from td_BasicList   "
             If RST.State = 1 Then RST.Close()
             RST.Open(SQL, CNN)
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
             While RST.EOF = False
                 bfind = False
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
                 .AutoRedraw = True
                 .Refresh()
                 For i = 1 To .Rows - 1
@@ -579,7 +593,7 @@ Public Class ZT_EVRELINUpdateTender
                         .Cell(i, 3).Text = RST.Fields("bali_Spec").Value.ToString()
                         .Cell(i, 4).Text = RST.Fields("bali_Unit").Value.ToString()
                         .Cell(i, 8).Text = RST.Fields("bali_Price").Value.ToString()
-                        If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString()
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString()
@@ -602,7 +616,7 @@ Public Class ZT_EVRELINUpdateTender
                     .Cell(.Rows - 1, 3).Text = RST.Fields("bali_Spec").Value.ToString()
                     .Cell(.Rows - 1, 4).Text = RST.Fields("bali_Unit").Value.ToString()
                     .Cell(.Rows - 1, 8).Text = RST.Fields("bali_Price").Value.ToString()
-                    If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString()
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString()
