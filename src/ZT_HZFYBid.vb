@@ -64,6 +64,7 @@ Public Class ZT_HZFYBid
         ' itself.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase() '连接数据库
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
         OutProject()
@@ -100,6 +101,7 @@ Public Class ZT_HZFYBid
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
         OutBidInfo()
@@ -123,6 +125,11 @@ Public Class ZT_HZFYBid
         OutMachineryAnalysis_Bid()
         UpdateBidFile() '导入工程名称和单位工程标志
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Throw
+        End Try
         ' The connection is closed before the copy so that the copied file holds every insert.
         Closeconnectdatebase()
         FileCopy(ZT_TempPath, ASaveFilename)
@@ -169,9 +176,9 @@ Public Class ZT_HZFYBid
         Dim APerson As String = "" '编制人员
         Call GetValueList(Adate, Atender, AWritePerson, APerson)
         '----更新 td_BidInfo
-        Asql = "update  td_BidInfo  set biin_ProjectID='" & ZT_PGuid & "',biin_Name='" & """'"
-        Asql = Asql & ",biin_Corporate='" & SqlText(AWritePerson) & "',biin_Corporate='" & SqlText(APerson) & "'"
-        Asql = Asql & ",biin_WriteDate='" & SqlText(Adate) & "',biin_bugdtdogid=" & NetDog.dogCode.ToString() & "'"
+        Asql = "update  td_BidInfo  set biin_ProjectID='" & ZT_PGuid & "',biin_Name='" & SqlText(Atender) & "'"
+        Asql = Asql & ",biin_Corporate='" & SqlText(AWritePerson) & "',biin_Writer='" & SqlText(APerson) & "'"
+        Asql = Asql & ",biin_WriteDate='" & SqlText(Adate) & "',biin_bugdtdogid='" & NetDog.dogCode.ToString() & "'"
         CNN.Execute(Asql)
         Return True
     End Function
@@ -259,7 +266,7 @@ Public Class ZT_HZFYBid
             Asql = Asql & "buno_Unit,buno_Amount,buno_Type,buno_BidPriceHyder,buno_EquPriceHyder,"
             Asql = Asql & "buno_Price,buno_EquPrice,buno_Total,buno_EquTotal,buno_Source,buno_Memo,buno_JobContent,buno_JobIdentity,buno_Code,Buno_PriceTag) values "
             ' The section itself is the root of its bill tree, with the nil GUID as node ID, an
-            ' empty parent, index "001" and type 1.
+            ' empty parent, index "001", amount '1' and type 0, as every region's export writes it.
             Asql = Asql & "('" & ZT_PGuid & "','" & OldAguid & "','00000000-0000-0000-0000-000000000000','','001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
             Asql = Asql & ",'" & SqlText(.Cell(AIndex, 10).Text) & "','1'" & ",0,0,0"
             Asql = Asql & "," & .Cell(AIndex, 15).DoubleValue & "," & .Cell(AIndex, 16).DoubleValue
@@ -640,7 +647,7 @@ Public Class ZT_HZFYBid
 
             AAmount = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             Acostsum = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            Acostsum = Acostsum & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & CostTypectv & ")"
+            Acostsum = Acostsum & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & AAmount & ")"
             CNN.Execute(Acostsum)
         End With
         Return True
