@@ -25,13 +25,22 @@ Public Class ZT_HZFYImport
         cxjsing = True
         YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
-        ' Only the header and row 1 are kept. ImportManageNode tags row 1 as the specialty root,
-        ' and everything else is appended below it.
-        FXMQD.GridM.Rows = 2
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         ' Every False path in ImportTenderFile has already shown its own message.
-        If ImportTenderFile() = False Then Exit Sub
+        If ImportTenderFile() = False Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
+        ' Only the header and row 1 are kept. ImportManageNode tags row 1 as the specialty root,
+        ' and everything else is appended below it.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
 
@@ -140,10 +149,11 @@ Public Class ZT_HZFYImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
-        ' A missing root node is reported but does not stop the import, because this always
-        ' returns True.
+        ' A missing root node is reported and fails the import but does not stop it, because
+        ' this always returns True.
         Return True
     End Function
     Public Function ImportTenderFile() As Boolean
@@ -271,7 +281,7 @@ Public Class ZT_HZFYImport
                 If myT1.Fields("buno_Type").Value.ToString = "2" Then
                     ' Quantities are written only for type "2" rows. A null quantity becomes an
                     ' empty cell rather than 0.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myT1.Fields("buno_Amount").Value) = True, "", Val(myT1.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myT1.Fields("buno_Amount").Value) = True, "", Val(myT1.Fields("buno_Amount").Value.ToString))
                 End If
                 If myT1.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -344,7 +354,7 @@ Public Class ZT_HZFYImport
                 .Cell(.Rows - 1, 10).Text = myT1.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = myT1.Fields("meno_JobContent").Value.ToString
                 If myT1.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myT1.Fields("meno_Amount").Value) = True, "", Val(myT1.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myT1.Fields("meno_Amount").Value) = True, "", Val(myT1.Fields("meno_Amount").Value.ToString))
                 End If
                 .Cell(.Rows - 1, 20).Text = myT1.Fields("meno_Memo").Value.ToString
                 If myT1.Fields("meno_BudgetType").Value.ToString = "1" Then
@@ -394,7 +404,7 @@ Public Class ZT_HZFYImport
                     .Cell(.Rows - 1, 10).Text = myT1.Fields("otno_Unit").Value.ToString
                     ' A null quantity stays an empty cell. Otherwise Val keeps the leading numeric
                     ' part.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myT1.Fields("otno_Amount").Value) = True, "", Val(myT1.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myT1.Fields("otno_Amount").Value) = True, "", Val(myT1.Fields("otno_Amount").Value.ToString))
                     .Cell(.Rows - 1, 15).Text = myT1.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = myT1.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = myT1.Fields("otno_Memo").Value.ToString
@@ -457,7 +467,7 @@ Public Class ZT_HZFYImport
                         .Cell(mycount, 3).Text = myT1.Fields("bali_Spec").Value.ToString
                         .Cell(mycount, 4).Text = myT1.Fields("bali_Unit").Value.ToString
                         .Cell(mycount, 8).Text = myT1.Fields("bali_Price").Value.ToString
-                        If Val(myT1.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(myT1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(mycount, 7).Text = myT1.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(mycount, GRID_COL("备注")).Text = myT1.Fields("bali_Memo").Value.ToString
@@ -482,7 +492,7 @@ Public Class ZT_HZFYImport
                     .Cell(.Rows - 1, 3).Text = myT1.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = myT1.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = myT1.Fields("bali_Price").Value.ToString
-                    If Val(myT1.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(myT1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(mycount, 7).Text = myT1.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = myT1.Fields("bali_Memo").Value.ToString
