@@ -105,6 +105,7 @@ Public Class ZT_HZFYTender
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
         ' The connection is closed before the copy so the temp file is no longer held open.
