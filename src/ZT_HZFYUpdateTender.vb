@@ -87,14 +87,19 @@ Public Class ZT_HZFYUpdateTender
             Closeconnectdatebase()
             Exit Sub
         End If
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        ' On failure the connection is closed and the sub returns before the grid is cut.
+        If ImportTenderFile() = False Then
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            Exit Sub
+        End If
         FXMQD.GridM.AutoRedraw = False
         ' Only the header and row 1 are kept; ImportManageNode writes the manage node ID into row
         ' 1.
         FXMQD.GridM.Rows = 2
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        ' On failure the sub returns here, with the grid left at the two rows set above.
-        If ImportTenderFile() = False Then Exit Sub
         Call ImportManageNode()
 
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -293,11 +298,18 @@ Public Class ZT_HZFYUpdateTender
         Dim newLevel As Integer
         With FXMQD.GridM
             newLevel = .Cell(ANewRow, 5).Tag
+            NewRow = .Rows
             For ii = ANewRow + 1 To .Rows - 1
-                NewRow = ii
-                If Val(.Cell(ii, 5).Tag) <= newLevel Then Exit For
+                If Val(.Cell(ii, 5).Tag) <= newLevel Then
+                    NewRow = ii
+                    Exit For
+                End If
             Next
-            .InsertRow(NewRow, 1)
+            If NewRow = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(NewRow, 1)
+            End If
 
             For ii = 1 To .Cols - 1
                 .Cell(NewRow, ii).Text = AGrid.Cell(ARow, ii).Text
@@ -367,8 +379,8 @@ Public Class ZT_HZFYUpdateTender
     End Function
 
     ''' <summary>
-    ''' Puts the type-1 manage node ID on row 1 and marks it as a tender row. A missing node only
-    ''' shows a message; the result is still True.
+    ''' Puts the type-1 manage node ID on row 1 and marks it as a tender row. A missing node shows
+    ''' a message and fails the update; the result is still True.
     ''' </summary>
     Public Function ImportManageNode() As Boolean
         Dim AStr As String
@@ -387,6 +399,7 @@ Public Class ZT_HZFYUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -534,7 +547,7 @@ Public Class ZT_HZFYUpdateTender
 
                     ' Quantity is filled only for type "2" nodes; a null amount becomes empty
                     ' text.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RBudgetNode.Fields("buno_Amount").Value), "", Val(RBudgetNode.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RBudgetNode.Fields("buno_Amount").Value), "", CStr(Val(RBudgetNode.Fields("buno_Amount").Value)))
 
                 End If
 
@@ -622,7 +635,7 @@ Public Class ZT_HZFYUpdateTender
                 .Cell(.Rows - 1, 19).Text = RMeasuresNode.Fields("meno_JobContent").Value.ToString
 
                 If RMeasuresNode.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RMeasuresNode.Fields("meno_Amount").Value), "", Val(RMeasuresNode.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RMeasuresNode.Fields("meno_Amount").Value), "", CStr(Val(RMeasuresNode.Fields("meno_Amount").Value)))
 
                 End If
                 .Cell(.Rows - 1, 20).Text = RMeasuresNode.Fields("meno_Memo").Value.ToString
@@ -666,7 +679,7 @@ Public Class ZT_HZFYUpdateTender
                     .Cell(.Rows - 1, 3).Text = ROtherNode.Fields("otno_Idx").Value.ToString
                     .Cell(.Rows - 1, 6).Text = ROtherNode.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = ROtherNode.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(ROtherNode.Fields("otno_Amount").Value), "", Val(ROtherNode.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(ROtherNode.Fields("otno_Amount").Value), "", CStr(Val(ROtherNode.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = ROtherNode.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = ROtherNode.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = ROtherNode.Fields("otno_Memo").Value.ToString
@@ -696,17 +709,16 @@ Public Class ZT_HZFYUpdateTender
         With FCLK.GRID1
 
             RBasicList.Open(AStr, CNN)
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+
+                .Locked = False
+            Next
+            .AutoRedraw = True
+            .Refresh()
             While Not RBasicList.EOF
                 isExit = False
-
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-
-                    .Locked = False
-                Next
-                .AutoRedraw = True
-                .Refresh()
 
                 For i = 1 To .Rows - 1
                     If .Cell(i, 1).Text = RBasicList.Fields("bali_Code").Value.ToString Then
@@ -714,7 +726,7 @@ Public Class ZT_HZFYUpdateTender
                         .Cell(i, 3).Text = RBasicList.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RBasicList.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RBasicList.Fields("bali_Price").Value.ToString
-                        If Val(RBasicList.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RBasicList.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RBasicList.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RBasicList.Fields("bali_Memo").Value.ToString
@@ -737,7 +749,7 @@ Public Class ZT_HZFYUpdateTender
                     .Cell(.Rows - 1, 3).Text = RBasicList.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RBasicList.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RBasicList.Fields("bali_Price").Value.ToString
-                    If Val(RBasicList.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RBasicList.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RBasicList.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RBasicList.Fields("bali_Memo").Value.ToString
