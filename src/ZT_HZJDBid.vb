@@ -80,6 +80,7 @@ Public Class ZT_HZJDBid
         FileCopy(ZT_MbPath, ZT_TempPath)
         '数据库
         connectdatebase()
+        Try
 
         '项目划分表
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
@@ -144,6 +145,7 @@ Public Class ZT_HZJDBid
 
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
 
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
@@ -181,6 +183,10 @@ Public Class ZT_HZJDBid
 
         '更新bidFile表数据
         UpdateBidFile()
+        Catch
+            Closeconnectdatebase()
+            Throw
+        End Try
 
         Tenderfrm.ProgressBar1.Value = 95
         ' The connection is closed before the copy, so every insert is in the file that gets
@@ -833,8 +839,8 @@ Public Class ZT_HZJDBid
         End With
 
 
-        ' The unit-project and whole-project rows both carry schATotal, which is the sum of the
-        ' sign 1, 2 and 11 sections only.
+        ' The unit-project row carries schATotal, which is the sum of the sign 1, 2 and 11
+        ' sections only.
         mysql = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
         mysql = mysql + "('" + ZT_PGuid + "','" + SqlText(FXMQD.GridM.Cell(1, 1).Tag) + "',1,'单位工程'," & schATotal & ")"
 
@@ -844,7 +850,7 @@ Public Class ZT_HZJDBid
         TATotal = FXMQD.GridM.Cell(1, 17).DoubleValue + FXMQD.GridM.Cell(1, 18).DoubleValue
 
         mysql = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-        mysql = mysql + "('" + ZT_PGuid + "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & schATotal & ")"
+        mysql = mysql + "('" + ZT_PGuid + "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & TATotal & ")"
         CNN.Execute(mysql)
         Return True
 
@@ -871,7 +877,7 @@ Public Class ZT_HZJDBid
             For i = 1 To .Rows - 1
                 ' A material is exported when its usage is nonzero, when its code is in this fixed
                 ' list, or when it is marked as a provisional-price material.
-                If (.Cell(i, GRID_COL("用量")).DoubleValue <> 0.0#) Or .Cell(i, 1).Text = "C0030" Or .Cell(i, 1).Text = "C0031" Or .Cell(i, 1).Text = "C0100" Or .Cell(i, 1).Text = "C0101" Or .Cell(i, 1).Text = "C0102" Or .Cell(i, 1).Text = "C0103" Or .Cell(i, 1).Text = "C01004" Or .Cell(i, 1).Text = "C0105" Or .Cell(i, 1).Text = "C0106" Or .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料" Then
+                If (.Cell(i, GRID_COL("用量")).DoubleValue <> 0.0#) Or .Cell(i, 1).Text = "C0030" Or .Cell(i, 1).Text = "C0031" Or .Cell(i, 1).Text = "C0100" Or .Cell(i, 1).Text = "C0101" Or .Cell(i, 1).Text = "C0102" Or .Cell(i, 1).Text = "C0103" Or .Cell(i, 1).Text = "C0104" Or .Cell(i, 1).Text = "C0105" Or .Cell(i, 1).Text = "C0106" Or .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料" Then
                     '-----材料类型kind
                     ABasictype = GetBasictypeByCode(.Cell(i, 1).Text)
                     If .Cell(i, 1).Tag = "" Then
@@ -1250,7 +1256,7 @@ Public Class ZT_HZJDBid
                     ' fflag numbers the rows of one quota from 1. It is passed to GetTreedxIndex
                     ' for the index code and restarts at each new quota.
                     fflag = 1
-                    ADGuid = .Cell(i, 1).Tag
+                    ADGuid = .Cell(mynode.Parent.AbsIndex - 1, 1).Tag
                     bneed = .Cell(i, 41).Text
                     If .Cell(i, 12).DoubleValue = 0.0# Then
                         schcompamount = CStr(1)
@@ -1532,8 +1538,8 @@ Public Class ZT_HZJDBid
 
                     mystr = "INSERT INTO td_ConcreteAnalysis_Bid (coan_ProjectID,coan_ConcreteID,coan_Idx,coan_Code,coan_Name,coan_Spec,coan_Unit,coan_Grade,coan_Price"
                     mystr = mystr + ",coan_SNAmount,coan_SNPrice,coan_SNTotal,Coan_SNBCPrice,coan_ShaAmount,coan_ShaPrice,coan_ShaTotal,Coan_ShaBCPrice,coan_ShiAmount,coan_ShiPrice,coan_ShiTotal,Coan_ShiBCPrice"
-                    mystr = mystr + ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,Coan_WJJBCPrice"
-                    mystr = mystr + ",coan_WJJTotal,coan_CLJC,coan_SHB) values "
+                    mystr = mystr + ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,coan_WJJTotal"
+                    mystr = mystr + ",Coan_WJJBCPrice,coan_CLJC,coan_SHB) values "
                     mystr = mystr + "('" + ZT_PGuid + "','" + SqlText(.Cell(i, 1).Tag) + "','" + CStr(myidx) + "','" + SqlText(.Cell(i, 1).Text) + "'"
                     mystr = mystr + ",'" & SqlText(.Cell(i, 3).Text & .Cell(i, 4).Text) & "','" & SqlText(.Cell(i, 5).Text) & "', '" & SqlText(.Cell(i, 8).Text) & "','" & SqlText(.Cell(i, 6).Text) & "'," & .Cell(i, 9).DoubleValue & ",'" & matarr(0) & "'," & matarr(1) & "," & matarr(2) & "," & matarr(3) & ",'" & matarr(4) & "'," & matarr(5) & "," & matarr(6) & "," & matarr(7) & ",'" & matarr(8) & "'," & matarr(9) & "," & matarr(10) & "," & matarr(11) & ",'" & matarr(12) & "'," & matarr(13) & "," & matarr(14) & "," & matarr(15) & ",'" & matarr(16) & "'," & matarr(17) & "," & matarr(18) & "," & matarr(19) & ",'" & matarr(20) & "'," & matarr(21) & "," & matarr(22) & "," & matarr(23) & "," & .Cell(i, 10).DoubleValue & ",'" & .Cell(i, 7).Text & "')"
 
