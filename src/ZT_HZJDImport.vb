@@ -35,7 +35,13 @@ Public Class ZT_HZJDImport
 
         ' Missing project info or a region mismatch stops the import before any bill rows are
         ' added.
-        If ImportTenderFile() = False Then : Exit Sub : End If
+        If ImportTenderFile() = False Then
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
 
         Dim mynodeguid As String
 
@@ -303,7 +309,7 @@ Public Class ZT_HZJDImport
 
                 ' Only type "2" rows get a quantity; NULL leaves the cell blank instead of 0.
                 If TRST.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(TRST.Fields("buno_Amount").Value), "", Val(TRST.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(TRST.Fields("buno_Amount").Value), "", Val(TRST.Fields("buno_Amount").Value.ToString))
                 End If
                 ' Budget type "1" marks a provisional-price item; its prices are copied only when
                 ' present and non-zero.
@@ -381,7 +387,7 @@ Public Class ZT_HZJDImport
                 .Cell(.Rows - 1, 19).Text = TRST.Fields("meno_JobContent").Value.ToString
 
                 If TRST.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(TRST.Fields("meno_Amount").Value), "", Val(TRST.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(TRST.Fields("meno_Amount").Value), "", Val(TRST.Fields("meno_Amount").Value.ToString))
 
                     If Not IsNothing(TRST.Fields("meno_AmountExp")) Then
                         .Cell(.Rows - 1, 38).Text = TRST.Fields("meno_AmountExp").Value.ToString
@@ -451,7 +457,7 @@ Public Class ZT_HZJDImport
                 .Cell(.Rows - 1, 6).Text = TRST.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = TRST.Fields("otno_Unit").Value.ToString
                 .Cell(.Rows - 1, 15).Text = TRST.Fields("otno_Price").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(TRST.Fields("otno_Amount").Value), "", Val(TRST.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(TRST.Fields("otno_Amount").Value), "", Val(TRST.Fields("otno_Amount").Value.ToString))
                 If Not IsNothing(TRST.Fields("otno_AmountExp")) Then
                     .Cell(.Rows - 1, 38).Text = TRST.Fields("otno_AmountExp").Value.ToString
                     If Len(TRST.Fields("otno_AmountExp").Value.ToString) > 0 Then
@@ -522,6 +528,7 @@ Public Class ZT_HZJDImport
             Return True
         Else
             MsgBox("招标指定分析费用项表不存在！")
+            TRST.Close()
             Return False
         End If
 
@@ -547,7 +554,7 @@ Public Class ZT_HZJDImport
                         .Cell(i, 3).Text = TRST.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = TRST.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = TRST.Fields("bali_Price").Value.ToString '定额材料用8列
-                        If Val(TRST.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(TRST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = TRST.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = TRST.Fields("bali_Memo").Value.ToString
@@ -574,7 +581,7 @@ Public Class ZT_HZJDImport
                     .Cell(.Rows - 1, 3).Text = TRST.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = TRST.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = TRST.Fields("bali_Price").Value.ToString '定额材料用8列
-                    If Val(TRST.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(TRST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = TRST.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = TRST.Fields("bali_Memo").Value.ToString
