@@ -83,6 +83,7 @@ Public Class ZT_HZJDTender
         FileCopy(ZT_MbPath, ZT_TempPath)
 
         connectdatebase()
+        Try
 
         'EXPORT项目划分
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
@@ -158,13 +159,16 @@ Public Class ZT_HZJDTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
 
         Tenderfrm.ProgressBar1.Value = 90
 
         ' The connection is closed before the copy, so the copied file holds every write made
         ' above.
-        Closeconnectdatebase()
+        Finally
+            Closeconnectdatebase()
+        End Try
 
         ' This copy runs whether or not the export succeeded. The temporary file is deleted only
         ' on success.
@@ -757,10 +761,10 @@ Public Class ZT_HZJDTender
                     ' 17. Otherwise it comes from column 15.
                     If .Cell(i + AIndex, 12).DoubleValue = 0 Then
                         j = 1
-                        strTotal = .Cell(i + AIndex, 17).Text
+                        strTotal = .Cell(i + AIndex, 17).DoubleValue
                     Else
                         j = .Cell(i + AIndex, 12).DoubleValue
-                        strTotal = .Cell(i + AIndex, 15).Text
+                        strTotal = .Cell(i + AIndex, 15).DoubleValue
                     End If
 
                     intValue = Val(.Cell(i + AIndex, 21).Tag)
@@ -777,8 +781,8 @@ Public Class ZT_HZJDTender
                         Sqlstr = Sqlstr & "otno_Unit,otno_Amount,otno_Content,otno_Memo,otno_Type,otno_PaySign) values "
                         Sqlstr = Sqlstr & "('" & ZT_PGuid & "','" & strUnitSql & "','" & .Cell(i + AIndex, 1).Tag & "','" & strArrayID(intLevel1 - 1) & "','" & strArrayIndex(intLevel1) & "','" & EscapeSql(.Cell(i + AIndex, 3).Text) & "','" & EscapeSql(.Cell(i + AIndex, 6).Text)
 
-                        ' strTotal is placed into the SQL without quotes, so the cell text must be
-                        ' a valid numeric literal.
+                        ' strTotal is placed into the SQL without quotes, so it holds the cell's
+                        ' numeric value.
                         Sqlstr = Sqlstr & "','" & EscapeSql(.Cell(i + AIndex, 10).Text) & "','" & j & "'," & strTotal
 
                         Sqlstr = Sqlstr & ",'" & EscapeSql(.Cell(i + AIndex, 20).Text) & "'," & intValue & ",1)"
@@ -911,7 +915,7 @@ Public Class ZT_HZJDTender
             ''单位工程
             Sqlstr = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
 
-            ' The unit and overall totals are both intSum, which counts only the rows tagged 1, 2
+            ' The unit total is intSum, which counts only the rows tagged 1, 2
             ' or 11.
             Sqlstr = Sqlstr & "('" & ZT_PGuid & "','" & .Cell(1, 1).Tag & "',1,'" & "单位工程" & "'," & intSum & ")"
 
@@ -922,7 +926,7 @@ Public Class ZT_HZJDTender
 
             Sqlstr = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
 
-            Sqlstr = Sqlstr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'" & "整体工程" & "'," & intSum & ")"
+            Sqlstr = Sqlstr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'" & "整体工程" & "'," & intYs & ")"
 
             CNN.Execute(Sqlstr)
 
