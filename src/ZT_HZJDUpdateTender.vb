@@ -82,13 +82,16 @@ Public Class ZT_HZJDUpdateTender
             Closeconnectdatebase()
             Exit Sub
         End If
+        If Not ImportTenderFile() Then
+            Closeconnectdatebase()
+            Exit Sub
+        End If
         FXMQD.Gridm.AUTOREDRAW = False
         ' Keeps the header and row 1, which ImportManageNode tags as the root node.
         FXMQD.Gridm.Rows = 2
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         '导入项目划分表
-        If Not ImportTenderFile() Then Exit Sub
         ImportManageNode()
         '导入永久工程量表-建设工程
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -240,12 +243,12 @@ Public Class ZT_HZJDUpdateTender
                     If .Cell(i, 16).Text = "" Then .Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                     '导入价格信息
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
-                        If Not AGrid.Cell(i, 15).Tag = "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 0) Then
+                        If Not AGrid.Cell(ARow, 15).Tag = "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) Then
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
                     ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then
-                        If Not AGrid.Cell(i, 15).Tag = "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 1) Then
+                        If Not AGrid.Cell(ARow, 15).Tag = "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) Then
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
@@ -266,13 +269,18 @@ Public Class ZT_HZJDUpdateTender
             ' level in column 5's tag is not deeper than the parent's. Appending at the end keeps
             ' several children in their snapshot order.
             tmplevel = .Cell(ANewRow, 5).Tag
+            k = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                k = i
                 If Val(.Cell(i, 5).Tag) <= tmplevel Then
+                    k = i
                     Exit For
                 End If
             Next i
-            .InsertRow(k, 1)
+            If k = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(k, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(k, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(k, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -456,7 +464,7 @@ Public Class ZT_HZJDUpdateTender
             tmpGrid.Cell(tmpGrid.Rows - 1, 10).Text = Rs.Fields("buno_Unit").Value.ToString()
             tmpGrid.Cell(tmpGrid.Rows - 1, 19).Text = Rs.Fields("buno_JobContent").Value.ToString()
             If Rs.Fields("buno_Type").Value.ToString() = "2" Then
-                tmpGrid.Cell(tmpGrid.Rows - 1, 12).Text = IIf(IsDBNull(Rs.Fields("buno_Amount").Value), "", Val(Rs.Fields("buno_Amount").Value))
+                tmpGrid.Cell(tmpGrid.Rows - 1, 12).Text = IIf(IsDBNull(Rs.Fields("buno_Amount").Value), "", Val(Rs.Fields("buno_Amount").Value.ToString))
             End If
             ' Provisional-price items keep their bid and equipment prices only when these are
             ' nonzero.
@@ -523,7 +531,7 @@ Public Class ZT_HZJDUpdateTender
             tmpGrid.Cell(tmpGrid.Rows - 1, 10).Text = Rs.Fields("meno_Unit").Value.ToString()
             tmpGrid.Cell(tmpGrid.Rows - 1, 19).Text = Rs.Fields("meno_JobContent").Value.ToString()
             If Rs.Fields("meno_Type").Value.ToString() = "2" Then
-                tmpGrid.Cell(tmpGrid.Rows - 1, 12).Text = IIf(IsDBNull(Rs.Fields("meno_Amount").Value), "", Val(Rs.Fields("meno_Amount").Value))
+                tmpGrid.Cell(tmpGrid.Rows - 1, 12).Text = IIf(IsDBNull(Rs.Fields("meno_Amount").Value), "", Val(Rs.Fields("meno_Amount").Value.ToString))
                 If Not IsNothing(Rs.Fields("meno_AmountExp")) Then
                     tmpGrid.Cell(tmpGrid.Rows - 1, 38).Text = Rs.Fields("meno_AmountExp").Value.ToString()
                 End If
@@ -563,7 +571,7 @@ Public Class ZT_HZJDUpdateTender
             tmpGrid.Cell(tmpGrid.Rows - 1, 3).Text = Rs.Fields("otno_Idx").Value.ToString()
             tmpGrid.Cell(tmpGrid.Rows - 1, 6).Text = Rs.Fields("otno_Name").Value.ToString()
             tmpGrid.Cell(tmpGrid.Rows - 1, 10).Text = Rs.Fields("otno_Unit").Value.ToString()
-            tmpGrid.Cell(tmpGrid.Rows - 1, 12).Text = IIf(IsDBNull(Rs.Fields("otno_Amount").Value), "", Val(Rs.Fields("otno_Amount").Value))
+            tmpGrid.Cell(tmpGrid.Rows - 1, 12).Text = IIf(IsDBNull(Rs.Fields("otno_Amount").Value), "", Val(Rs.Fields("otno_Amount").Value.ToString))
             If Not IsNothing(Rs.Fields("otno_AmountExp")) Then
                 tmpGrid.Cell(tmpGrid.Rows - 1, 38).Text = Rs.Fields("otno_AmountExp").Value.ToString()
             End If
@@ -598,6 +606,7 @@ Public Class ZT_HZJDUpdateTender
             Return True
         Else
             MsgBox("招标指定分析费用项表不存在！")
+            Rs.Close()
             Return False
         End If
     End Function
@@ -616,13 +625,13 @@ Public Class ZT_HZJDUpdateTender
         Dim myGrid As FlexCell.Grid
         myGrid = FCLK.GRID1
         Rs.Open(sCondition, CNN)
+        For i = 1 To myGrid.Rows - 1
+            myGrid.Cell(i, GRID_COL("暂定材料")).Text = ""
+            myGrid.Cell(i, GRID_COL("招标材料GUID")).Text = ""
+            myGrid.Locked = False
+        Next i
         Do While Rs.EOF = False
             k = False
-            For i = 1 To myGrid.Rows - 1
-                myGrid.Cell(i, GRID_COL("暂定材料")).Text = ""
-                myGrid.Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                myGrid.Locked = False
-            Next i
             myGrid.AutoRedraw = True
             myGrid.Refresh()
             For i = 1 To myGrid.Rows - 1
@@ -633,7 +642,7 @@ Public Class ZT_HZJDUpdateTender
                     myGrid.Cell(i, 4).Text = Rs.Fields("bali_Unit").Value.ToString()
                     myGrid.Cell(i, 8).Text = Rs.Fields("bali_Price").Value.ToString()
                     ' A zero price leaves the existing value in column 7.
-                    If Not Val(Rs.Fields("bali_PriceHyder").Value) = 0 Then myGrid.Cell(i, 7).Text = Rs.Fields("bali_PriceHyder").Value.ToString()
+                    If Not Val(Rs.Fields("bali_PriceHyder").Value.ToString) = 0 Then myGrid.Cell(i, 7).Text = Rs.Fields("bali_PriceHyder").Value.ToString()
                     myGrid.Cell(i, GRID_COL("备注")).Text = Rs.Fields("bali_Memo").Value.ToString()
 
                     ' State "2" marks a provisional-price material and also sets it as a main
@@ -655,7 +664,7 @@ Public Class ZT_HZJDUpdateTender
                 myGrid.Cell(myGrid.Rows - 1, 3).Text = Rs.Fields("bali_Spec").Value.ToString()
                 myGrid.Cell(myGrid.Rows - 1, 4).Text = Rs.Fields("bali_Unit").Value.ToString()
                 myGrid.Cell(myGrid.Rows - 1, 8).Text = Rs.Fields("bali_Price").Value.ToString()
-                If Not Val(Rs.Fields("bali_PriceHyder").Value) = 0 Then myGrid.Cell(i, 7).Text = Rs.Fields("bali_PriceHyder").Value.ToString()
+                If Not Val(Rs.Fields("bali_PriceHyder").Value.ToString) = 0 Then myGrid.Cell(i, 7).Text = Rs.Fields("bali_PriceHyder").Value.ToString()
                 myGrid.Cell(myGrid.Rows - 1, GRID_COL("备注")).Text = Rs.Fields("bali_Memo").Value.ToString()
                 
                 If Rs.Fields("bali_State").Value.ToString() = "2" Then
