@@ -67,10 +67,11 @@ Public Class ZT_HZLABid
         ' reach the new file and the template itself is never written.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
-        ' No step below catches exceptions. A failing Execute leaves this method before the
-        ' connection is closed and before the temporary copy is removed.
+        ' A failing step closes the connection and is rethrown, so this method is left before
+        ' the temporary copy is removed.
         OutProject()
         OutVerInfo()
 
@@ -132,6 +133,7 @@ Public Class ZT_HZLABid
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
 
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
@@ -163,6 +165,10 @@ Public Class ZT_HZLABid
         OutMachineryAnalysis_Bid()
         UpdateBidFile()
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            Throw
+        End Try
 
         ' The connection is closed before the copy, so the temporary database is no longer held
         ' open while it is copied.
@@ -707,13 +713,13 @@ Public Class ZT_HZLABid
                     CNN.Execute(t)
                 End If
             Next
-            ' Both summary rows carry Cost2, which sums the sign 1, 2 and 11 sections only.
+            ' The unit row carries Cost2, which sums the sign 1, 2 and 11 sections only.
             t = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             t = t & "('" & ZT_PGuid & "','" & .Cell(1, 1).Tag & "',1,'单位工程'," & Cost2 & ")"
             CNN.Execute(t)
             Cost = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             t = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            t = t & "('" & ZT_PGuid & "','" & "00000000-0000-0000-0000-000000000000" & "',1,'整体工程'," & Cost2 & ")"
+            t = t & "('" & ZT_PGuid & "','" & "00000000-0000-0000-0000-000000000000" & "',1,'整体工程'," & Cost & ")"
             CNN.Execute(t)
         End With
         Return True
@@ -1061,9 +1067,9 @@ Public Class ZT_HZLABid
                     AMGuid = ""
                 ElseIf DEMC(.Cell(Asign, 23).Text) = True And AMGuid <> "" Then
                     index = 1
-                    ' ABGuid is taken from this same quota row, so pran_BudgetNodeID and
-                    ' pran_QuotaID hold the same value.
-                    ABGuid = .Cell(Asign, 1).Tag
+                    ' ABGuid is taken from the quota's parent bill item, while pran_QuotaID is
+                    ' this quota row's own id.
+                    ABGuid = .Cell(ANode.Parent.AbsIndex - 1, 1).Tag
                     BGuid = .Cell(Asign, 41).Text
                     If .Cell(Asign, 12).DoubleValue = 0 Then
                         ADown = 1
