@@ -35,6 +35,10 @@ Public Class ZT_HZLAImport
         Tenderfrm.ProgressBar1.Value = 20
         ' A false result ends the import here, before any bill is loaded.
         If ImportTenderFile() = False Then
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Call Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
         ImportManageNode()
@@ -273,7 +277,7 @@ Public Class ZT_HZLAImport
                 If rsttemp.Fields("buno_Type").Value.ToString = "2" Then
                     ' The amount is shown only for type "2" rows. A null amount leaves the cell
                     ' empty.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rsttemp.Fields("buno_Amount").Value), "", Val(rsttemp.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rsttemp.Fields("buno_Amount").Value), "", Val(rsttemp.Fields("buno_Amount").Value).ToString)
                 End If
 
                 If rsttemp.Fields("buno_BudgetType").Value.ToString = "1" Then
@@ -363,7 +367,7 @@ Public Class ZT_HZLAImport
                 .Cell(.Rows - 1, 10).Text = rsttemp.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = rsttemp.Fields("meno_JobContent").Value.ToString
                 If rsttemp.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rsttemp.Fields("meno_Amount").Value), "", Val(rsttemp.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rsttemp.Fields("meno_Amount").Value), "", Val(rsttemp.Fields("meno_Amount").Value).ToString)
                 End If
                 .Cell(.Rows - 1, 20).Text = rsttemp.Fields("meno_Memo").Value.ToString
                 If rsttemp.Fields("meno_BudgetType").Value.ToString = "1" Then
@@ -417,7 +421,7 @@ Public Class ZT_HZLAImport
                     .Cell(.Rows - 1, 5).Text = rsttemp.Fields("otno_Code").Value.ToString
                     .Cell(.Rows - 1, 6).Text = rsttemp.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = rsttemp.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rsttemp.Fields("otno_Amount").Value), "", Val(rsttemp.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rsttemp.Fields("otno_Amount").Value), "", Val(rsttemp.Fields("otno_Amount").Value).ToString)
                     .Cell(.Rows - 1, 15).Text = rsttemp.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = rsttemp.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = rsttemp.Fields("otno_Memo").Value.ToString
@@ -475,7 +479,7 @@ Public Class ZT_HZLAImport
                         .Cell(i, 3).Text = rsttemp.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = rsttemp.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = rsttemp.Fields("bali_Price").Value.ToString
-                        If Val(rsttemp.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(rsttemp.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = rsttemp.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = rsttemp.Fields("bali_Memo").Value.ToString
@@ -501,7 +505,7 @@ Public Class ZT_HZLAImport
                     .Cell(.Rows - 1, 3).Text = rsttemp.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = rsttemp.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = rsttemp.Fields("bali_Price").Value.ToString
-                    If Val(rsttemp.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(rsttemp.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         ' After the For loop, i holds the old row count (when the grid has rows).
                         ' That is the index of the row AddItem just appended, so this write and
                         ' the lock below land on the new row.
