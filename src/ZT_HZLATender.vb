@@ -45,6 +45,7 @@ Public Class ZT_HZLATender
         ' remain.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         '输出project表
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -110,12 +111,15 @@ Public Class ZT_HZLATender
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         '修改TenderFile
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
         ' The connection is closed before the copy, so the database file is not held open while it
         ' is copied.
-        Closeconnectdatebase()
+        Finally
+            Closeconnectdatebase()
+        End Try
         '导出至用户指定位置
         FileCopy(ZT_TempPath, myfile)
         Tenderfrm.ProgressBar1.Value = 100
@@ -598,7 +602,7 @@ Public Class ZT_HZLATender
             fee = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             tempstr = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             tempstr = tempstr + "(" & "'" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程',"
-            tempstr = tempstr & totalfee & ")"
+            tempstr = tempstr & fee & ")"
             CNN.Execute(tempstr)
         End With
         Return True
