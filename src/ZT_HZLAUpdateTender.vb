@@ -106,16 +106,19 @@ Public Class ZT_HZLAUpdateTender
             Exit Sub
         End If
 
+        '导入清单
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        ' A False result ends the update here, before GridM is cut to two rows.
+        If Not ImportTenderFile() Then
+            Call Closeconnectdatebase()
+            Exit Sub
+        End If
+
         FXMQD.GridM.AutoRedraw = False
         ' Keeps row 0 and row 1. Row 1 receives the manage node from ImportManageNode, and every
         ' import appends after it.
         FXMQD.GridM.Rows = 2
-
-        '导入清单
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        ' A False result ends the update here, after GridM has already been cut to two rows.
-        If Not ImportTenderFile() Then Exit Sub
         ImportManageNode()
 
         Dim Guid1 As String
@@ -301,12 +304,12 @@ Public Class ZT_HZLAUpdateTender
                     If .Cell(ARowtemp, 15).Text = "" Then .Cell(ARowtemp, 15).Text = AGrid.Cell(ARow, 15).Text
                     If .Cell(ARowtemp, 16).Text = "" Then .Cell(ARowtemp, 16).Text = AGrid.Cell(ARow, 16).Text
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
-                        If Not (AGrid.Cell(ARowtemp, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARowtemp, 15).Tag, 0) = True Then
+                        If Not (AGrid.Cell(ARow, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) = True Then
                             .Cell(ARowtemp, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(ARowtemp, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
                     ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then
-                        If Not (AGrid.Cell(ARowtemp, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARowtemp, 15).Tag, 1) = True Then
+                        If Not (AGrid.Cell(ARow, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) = True Then
                             .Cell(ARowtemp, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(ARowtemp, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
@@ -340,11 +343,18 @@ Public Class ZT_HZLAUpdateTender
         Dim ATemp(20) As String
         With FXMQD.GridM
             ALevelLast = .Cell(ANewRow, 5).Tag
+            ALevelNew = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                ALevelNew = i
-                If Val(.Cell(i, 5).Tag) <= ALevelLast Then Exit For
+                If Val(.Cell(i, 5).Tag) <= ALevelLast Then
+                    ALevelNew = i
+                    Exit For
+                End If
             Next
-            .InsertRow(ALevelNew, 1)
+            If ALevelNew = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(ALevelNew, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(ALevelNew, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(ALevelNew, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -561,7 +571,7 @@ Public Class ZT_HZLAUpdateTender
                 .Cell(.Rows - 1, 19).Text = RSTTEMP.Fields("buno_JobContent").Value.ToString
                 ' Only summary nodes of type "2" get an amount, and a null amount shows blank.
                 If RSTTEMP.Fields("buno_Type").Value.ToString = "2" Then  '类型为节点，工程量为下面所有子目之合
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTTEMP.Fields("buno_Amount").Value), "", Val(RSTTEMP.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTTEMP.Fields("buno_Amount").Value), "", Val(RSTTEMP.Fields("buno_Amount").Value.ToString))
                 End If
                 If RSTTEMP.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -637,7 +647,7 @@ Public Class ZT_HZLAUpdateTender
                 .Cell(.Rows - 1, 10).Text = RSTTEMP.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RSTTEMP.Fields("meno_JobContent").Value.ToString
                 If RSTTEMP.Fields("meno_Type").Value.ToString = "2" Then  '类型为节点，工程量为下面所有子目之合
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTTEMP.Fields("meno_Amount").Value), "", Val(RSTTEMP.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTTEMP.Fields("meno_Amount").Value), "", Val(RSTTEMP.Fields("meno_Amount").Value.ToString))
                 End If
                 .Cell(.Rows - 1, 20).Text = RSTTEMP.Fields("meno_Memo").Value.ToString
             End With
@@ -681,7 +691,7 @@ Public Class ZT_HZLAUpdateTender
                     .Cell(.Rows - 1, 3).Text = RSTTEMP.Fields("otno_Idx").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RSTTEMP.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RSTTEMP.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTTEMP.Fields("otno_Amount").Value), "", Val(RSTTEMP.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTTEMP.Fields("otno_Amount").Value), "", Val(RSTTEMP.Fields("otno_Amount").Value.ToString))
                     .Cell(.Rows - 1, 15).Text = RSTTEMP.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = RSTTEMP.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = RSTTEMP.Fields("otno_Memo").Value.ToString
@@ -713,15 +723,15 @@ Public Class ZT_HZLAUpdateTender
 
         With FCLK.GRID1
             RSTTEMP.Open(ASQL, CNN, -1, -1)
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
+            .AutoRedraw = True
+            .Refresh()
             Do While RSTTEMP.EOF = False
                 found = False
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
-                .AutoRedraw = True
-                .Refresh()
                 For i = 1 To .Rows - 1
                     ' Materials match on the code in column 1, and every row with that code is
                     ' updated and locked. The tender upper price overwrites column 7 only when it
@@ -731,7 +741,7 @@ Public Class ZT_HZLAUpdateTender
                         .Cell(i, 3).Text = RSTTEMP.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RSTTEMP.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RSTTEMP.Fields("bali_Price").Value.ToString
-                        If Val(RSTTEMP.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RSTTEMP.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RSTTEMP.Fields("bali_PriceHyder").Value.ToString
                         End If
 
@@ -754,7 +764,7 @@ Public Class ZT_HZLAUpdateTender
                     .Cell(.Rows - 1, 3).Text = RSTTEMP.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RSTTEMP.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RSTTEMP.Fields("bali_Price").Value.ToString
-                    If Val(RSTTEMP.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RSTTEMP.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RSTTEMP.Fields("bali_PriceHyder").Value.ToString
                     End If
 
