@@ -71,6 +71,7 @@ Public Class ZT_HZTLBid
         Tenderfrm.ProgressBar1.Value = 10
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         Tenderfrm.ProgressBar1.Value = 15
         '''''导出工程题头
         OutProject() : OutVerInfo() : CLCXJS.Jsdjhejzj() : CompelseBasic()
@@ -158,7 +159,9 @@ Public Class ZT_HZTLBid
         Tenderfrm.ProgressBar1.Value = 95
         ' The connection is closed before the copy so the database file is no longer held open by
         ' CNN.
-        Closeconnectdatebase()
+        Finally
+            Closeconnectdatebase()
+        End Try
         ' This copy runs whether or not mysuccess is set. Only the message, closing the form and
         ' removing the temp file depend on it.
         FileCopy(ZT_TempPath, ProjFile)
@@ -456,6 +459,7 @@ Public Class ZT_HZTLBid
                 ubguid(oidx) = .Cell(i + AIndex, 1).Tag
                 uoutlplace(oidx) = GetTreedxIndex(uoutlplace(oidx - 1), childsign)
 
+                sign = 0
                 If (.Cell(i + AIndex, 3).Text <> "") And (.Cell(i + AIndex, 6).Text <> "") And (.Cell(i + AIndex, 12).Text = "") Then
                     sign = 1
                 ElseIf (.Cell(i + AIndex, 3).Text <> "") And (.Cell(i + AIndex, 6).Text <> "") And (.Cell(i + AIndex, 12).Text <> "") And DEMC(.Cell(i + AIndex, 23).Text) = False Then
@@ -677,15 +681,14 @@ Public Class ZT_HZTLBid
                     CNN.Execute(str)
                 End If
             Next
-            ' 单位工程 and 整体工程 both carry totle, which sums only the sign 1, 2 and 11 rows. Temporary
-            ' (4) and other (5) rows are written above but left out. Sections of 100, 50 and 30
-            ' give 180 for both rows.
+            ' 单位工程 carries totle, which sums only the sign 1, 2 and 11 rows; 整体工程 carries row 1's
+            ' total.
             str = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             str += "('" & SqlText(ZT_PGuid) & "','" & SqlText(.Cell(1, 1).Tag) & "',1,'单位工程'," & totle & ")"
             CNN.Execute(str)
             mvalue = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             str = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            str += "('" & SqlText(ZT_PGuid) & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & totle & ")"
+            str += "('" & SqlText(ZT_PGuid) & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & mvalue & ")"
             CNN.Execute(str)
         End With
         Return True
@@ -1062,19 +1065,20 @@ FlexCell.Grid) As Integer
                     ' = 60.
                     bpsoure = .Cell(isons, 37).Text
                     clgradetemp = Split(.Cell(isons, 27).Text, ",")
+                    idx = GetIdx(isons)
                     If Trim(bpsoure) <> "" Then
-
-                        idx = GetIdx(isons)
                         For stu = 0 To ((bpsoure.Split(",").Length) / 2 - 1)
                             If bpsoure.Split(",").GetValue(stu * 2) <> "" Then
                                 memu = GetTenderBasicInfo(bpsoure.Split(",").GetValue(stu * 2), 1)
-                                If memu.Split("|").GetValue(3) = "%" And Left(memu.Split("|").GetValue(3), 1) = "C" Then
-                                    memu.Split("|").SetValue("C0030", 1)
-                                    memu.Split("|").SetValue("元", 3)
-                                ElseIf memu.Split("|").GetValue(3) = "%" And Left(memu.Split("|").GetValue(3), 1) = "J" Then
-                                    memu.Split("|").SetValue("J0005", 1)
-                                    memu.Split("|").SetValue("元", 3)
+                                Dim memuparts() As String = memu.Split("|")
+                                If memuparts(3) = "%" And Left(memuparts(1), 1) = "C" Then
+                                    memuparts(1) = "C0030"
+                                    memuparts(3) = "元"
+                                ElseIf memuparts(3) = "%" And Left(memuparts(1), 1) = "J" Then
+                                    memuparts(1) = "J0005"
+                                    memuparts(3) = "元"
                                 End If
+                                memu = Join(memuparts, "|")
                                 psweet = "INSERT INTO td_PriceAnalysis_Bid (pran_ProjectID,pran_ManageNodeID,pran_BudgetNodeID,pran_QuotaID,pran_BasicListFXID,pran_IdxCode,pran_Idx,pran_Code,pran_Content"
                                 psweet += ",pran_FixAmount,pran_MacName,pran_MacUnit,pran_MacAmount,pran_MacPrice,pran_MacTotal,pran_Type,pran_CostType,pran_Memo) values "
                                 psweet += "('" & SqlText(ZT_PGuid) & "','" & SqlText(bobjet) & "','" & SqlText(rgmobjet) & "','00000000-0000-0000-0000-000000000000'"
@@ -1277,8 +1281,8 @@ FlexCell.Grid) As Integer
                     If .Cell(i, 1).Tag = "" Then .Cell(i, 1).Tag = Guid.NewGuid.ToString.ToUpper
                     str = "INSERT INTO td_ConcreteAnalysis_Bid (coan_ProjectID,coan_ConcreteID,coan_Idx,coan_Code,coan_Name,coan_Spec,coan_Unit,coan_Grade,coan_Price"
                     str += ",coan_SNAmount,coan_SNPrice,coan_SNTotal,Coan_SNBCPrice,coan_ShaAmount,coan_ShaPrice,coan_ShaTotal,Coan_ShaBCPrice,coan_ShiAmount,coan_ShiPrice,coan_ShiTotal,Coan_ShiBCPrice"
-                    str += ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,Coan_WJJBCPrice"
-                    str += ",coan_WJJTotal,coan_CLJC,coan_SHB) values "
+                    str += ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,coan_WJJTotal"
+                    str += ",Coan_WJJBCPrice,coan_CLJC,coan_SHB) values "
                     str += "('" & SqlText(ZT_PGuid) & "','" & SqlText(.Cell(i, 1).Tag) & "','" & idx & "','" & SqlText(.Cell(i, 1).Text) & "'"
                     str += ",'" & SqlText(.Cell(i, 3).Text & .Cell(i, 4).Text) & "','" & SqlText(.Cell(i, 5).Text) & "', '" & SqlText(.Cell(i, 8).Text) & "','" & SqlText(.Cell(i, 6).Text) & "'," & Val(.Cell(i, 9).Text)
                     str += ",'" & tbs(0) & "'," & tbs(1) & "," & tbs(2) & "," & tbs(3)
