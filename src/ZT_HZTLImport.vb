@@ -46,6 +46,9 @@ Public Class ZT_HZTLImport
 
         ' A template whose area differs from the tender file's area stops the import here.
         If ImportTender() = False Then
+            FXMQD.GridM.AutoRedraw = True
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
         ImportManageNode()
@@ -55,6 +58,9 @@ Public Class ZT_HZTLImport
 
         ' With no unit selected, none of the per-unit tables can be queried.
         If DWGCGUID = "" Then
+            FXMQD.GridM.AutoRedraw = True
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
 
@@ -178,6 +184,7 @@ Public Class ZT_HZTLImport
 
             End While
             f.ShowDialog()
+            f.Dispose()
 
         End If
         RST.Close()
@@ -339,7 +346,7 @@ Public Class ZT_HZTLImport
                 .Cell(.Rows - 1, 10).Text = RST.Fields("buno_Unit").Value.ToString
                 If RST.Fields("buno_Type").Value.ToString = "2" Then
                     ' A null amount shows as an empty cell instead of 0.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value.ToString))
                 End If
 
                 If RST.Fields("buno_BudgetType").Value.ToString = "1" Then
@@ -424,7 +431,7 @@ Public Class ZT_HZTLImport
                 .Cell(.Rows - 1, 6).Text = RST.Fields("meno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RST.Fields("meno_Unit").Value.ToString
                 If RST.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("meno_Amount").Value), "", Val(RST.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("meno_Amount").Value), "", Val(RST.Fields("meno_Amount").Value.ToString))
                 End If
                 .Cell(.Rows - 1, 20).Text = RST.Fields("meno_Memo").Value.ToString
 
@@ -480,7 +487,7 @@ Public Class ZT_HZTLImport
                     .Cell(.Rows - 1, 3).Text = RST.Fields("otno_Idx").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RST.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RST.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("otno_Amount").Value), "", Val(RST.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("otno_Amount").Value), "", Val(RST.Fields("otno_Amount").Value.ToString))
                     If Val(RST.Fields("otno_Type").Value) = 2 Then
 
                         .Cell(.Rows - 1, 15).Text = Val(RST.Fields("otno_Price").Value.ToString)
@@ -553,7 +560,7 @@ Public Class ZT_HZTLImport
                         .Cell(i, 3).Text = RST.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RST.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RST.Fields("bali_Price").Value.ToString
-                        If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
@@ -573,7 +580,7 @@ Public Class ZT_HZTLImport
                     .Cell(.Rows - 1, 3).Text = RST.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RST.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RST.Fields("bali_Price").Value.ToString
-                    If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
