@@ -53,6 +53,7 @@ Public Class ZT_HZTLTender
         FileCopy(ZT_MbPath, ZT_TempPath)
         '	连接数据库文件
         Call connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         '	项目划分表
@@ -128,8 +129,10 @@ Public Class ZT_HZTLTender
         ' only the success branch deletes the temp file and closes the form, so the user can
         ' retry.
         Tenderfrm.ProgressBar1.Value = 90
-        '   关闭数据库
-        Call Closeconnectdatebase()
+        Finally
+            '   关闭数据库
+            Call Closeconnectdatebase()
+        End Try
         '   拷贝文件，下一行不能插入
         FileCopy(ZT_TempPath, ExcelFileName)
         Tenderfrm.ProgressBar1.Value = 100
