@@ -76,16 +76,17 @@ Public Class ZT_HZTLUpdateTender
             Closeconnectdatebase()
             Exit Sub
         End If
-        FXMQD.GridM.AutoRedraw = False
-        ' Keeps the header and row 1. ImportManageNode writes the unit-project GUID into row 1,
-        ' and every import appends after it.
-        FXMQD.GridM.Rows = 2
         '导入项目划分
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
+            Closeconnectdatebase()
             Exit Sub
         End If
+        FXMQD.GridM.AutoRedraw = False
+        ' Keeps the header and row 1. ImportManageNode writes the unit-project GUID into row 1,
+        ' and every import appends after it.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
         '导入建设工程工程量清单
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -161,6 +162,19 @@ Public Class ZT_HZTLUpdateTender
             UpdateTenderfrm.Dispose()
 
         Else
+            With FXMQD.GridM
+                .Rows = Tempgrid.Rows
+                For i = 1 To .Rows - 1
+                    For j = 1 To .Cols - 1
+                        .Cell(i, j).Text = Tempgrid.Cell(i, j).Text
+                        .Cell(i, j).Tag = Tempgrid.Cell(i, j).Tag
+                    Next
+                Next
+                XMQDJLS()
+                LockFXMQD_GridM()
+                .AutoRedraw = True
+                .Refresh()
+            End With
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -254,12 +268,12 @@ Public Class ZT_HZTLUpdateTender
                     If .Cell(i, 15).Text = "" Then .Cell(i, 15).Text = AGrid.Cell(ARow, 15).Text
                     If .Cell(i, 16).Text = "" Then .Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then '判断类型
-                        If Not AGrid.Cell(i, 15).Tag = "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 0) Then
+                        If Not AGrid.Cell(ARow, 15).Tag = "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) Then
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
                     ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then
-                        If Not AGrid.Cell(i, 15).Tag = "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 1) Then
+                        If Not AGrid.Cell(ARow, 15).Tag = "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) Then
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
@@ -284,13 +298,18 @@ Public Class ZT_HZTLUpdateTender
 
         With FXMQD.GridM
             RowLevel = .Cell(ANewRow, 5).Tag
+            insertRow = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                insertRow = i
                 If Val(.Cell(i, 5).Tag) <= RowLevel Then
+                    insertRow = i
                     Exit For
                 End If
             Next
-            .InsertRow(insertRow, 1)
+            If insertRow = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(insertRow, 1)
+            End If
             '复制数据
             For i = 1 To .Cols - 1
                 .Cell(insertRow, i).Text = AGrid.Cell(ARow, i).Text
@@ -492,7 +511,7 @@ Public Class ZT_HZTLUpdateTender
                 .Cell(.Rows - 1, 10).Text = rs.Fields("buno_Unit").Value.ToString
                 '自己添加
                 If rs.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("buno_Amount").Value), "", Val(rs.Fields("buno_Amount").Value)) '工程量
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("buno_Amount").Value), "", Val(rs.Fields("buno_Amount").Value.ToString)) '工程量
 
                 End If
                 If rs.Fields("buno_BudgetType").Value.ToString = "1" Then '暂定
@@ -562,7 +581,7 @@ Public Class ZT_HZTLUpdateTender
                 .Cell(.Rows - 1, 10).Text = rs.Fields("meno_Unit").Value.ToString
                 '自己添加
                 If rs.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("meno_Amount").Value), "", Val(rs.Fields("meno_Amount").Value)) '工程量
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("meno_Amount").Value), "", Val(rs.Fields("meno_Amount").Value.ToString)) '工程量
 
                 End If
                 .Cell(.Rows - 1, 20).Text = rs.Fields("meno_Memo").Value.ToString '备注
@@ -604,7 +623,7 @@ Public Class ZT_HZTLUpdateTender
                 .Cell(.Rows - 1, 3).Text = rs.Fields("otno_Idx").Value.ToString
                 .Cell(.Rows - 1, 6).Text = rs.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = rs.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("otno_Amount").Value), "", Val(rs.Fields("otno_Amount").Value)) '工程量
+                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("otno_Amount").Value), "", Val(rs.Fields("otno_Amount").Value.ToString)) '工程量
                 If Val(rs.Fields("otno_Type").Value) = 2 Then  '根据表单或表格
                     .Cell(.Rows - 1, 15).Text = Val(rs.Fields("otno_Price").Value.ToString)
                 Else
@@ -671,7 +690,7 @@ Public Class ZT_HZTLUpdateTender
                         .Cell(i, 4).Text = rs.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = rs.Fields("bali_Price").Value.ToString
                         ' A zero or empty bali_PriceHyder keeps the price already in column 7.
-                        If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = rs.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = rs.Fields("bali_Memo").Value.ToString
@@ -692,7 +711,7 @@ Public Class ZT_HZTLUpdateTender
                     .Cell(.Rows - 1, 3).Text = rs.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = rs.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = rs.Fields("bali_Price").Value.ToString
-                    If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = rs.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = rs.Fields("bali_Memo").Value.ToString
