@@ -79,6 +79,7 @@ Public Class ZT_HZYHBid
 
         connectdatebase()
 
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
         OutProject()
@@ -159,6 +160,10 @@ Public Class ZT_HZYHBid
         UpdateBidFile()
 
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            Throw
+        End Try
 
         ' Closing first means the database is no longer held open while it is packed.
         Closeconnectdatebase()
@@ -524,6 +529,7 @@ Public Class ZT_HZYHBid
             APIdx(k) = "001"
 
             For i = 1 To m_Root.FindNode(AIndex + 1).ChildrenCount()
+                flag = 0
                 childk = Int(.cell(i + AIndex, 5).tag)
 
                 If k > childk Then
@@ -761,10 +767,8 @@ Public Class ZT_HZYHBid
     End Function
     ''' <summary>
     ''' Rows of cost type 1 carry their section GUID, while measures (type 2) and other (type 3)
-    ''' rows use the all-zero GUID. Both the unit-project row and the whole-project row receive
-    ''' ZTotal, which sums only sections signed 1, 2 and 11. Example: sections of 100, 50 and 30
-    ''' plus measures of 20 give 180 on both summary rows, with the 20 appearing only on its own
-    ''' row.
+    ''' rows use the all-zero GUID. The unit-project row receives ZTotal, which sums only sections
+    ''' signed 1, 2 and 11; the whole-project row receives row 1's total.
     ''' </summary>
     Public Function OutCostSum() As Boolean
         Dim i As Integer
@@ -809,7 +813,7 @@ Public Class ZT_HZYHBid
             '总价包含
             ACalcTotal = .cell(1, 17).doublevalue + .cell(1, 18).doublevalue
             sql = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            sql = sql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & ZTotal & ")"
+            sql = sql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & ACalcTotal & ")"
             CNN.Execute(sql)
         End With
         Return True
@@ -1194,7 +1198,7 @@ Public Class ZT_HZYHBid
                     If DEMC(.cell(i, 23).Text) = True And maguid <> "" Then
 
                         k = 1
-                        mbguid = .cell(i, 1).tag
+                        mbguid = .cell(snode.Parent.AbsIndex - 1, 1).tag
                         JHtzbyl = .cell(i, 41).Text '人材机用量信息
 
                         If .cell(i, 12).doublevalue = 0 Then
@@ -1478,7 +1482,7 @@ Public Class ZT_HZYHBid
                     sql = sql & ",'" & amountarr(8) & "'," & amountarr(9) & "," & amountarr(10) & "," & amountarr(11)
                     sql = sql & ",'" & amountarr(12) & "'," & amountarr(13) & "," & amountarr(14) & "," & amountarr(15)
                     sql = sql & ",'" & amountarr(16) & "'," & amountarr(17) & "," & amountarr(18) & "," & amountarr(19)
-                    sql = sql & ",'" & amountarr(20) & "'," & amountarr(21) & "," & amountarr(22) & "," & amountarr(23)
+                    sql = sql & ",'" & amountarr(20) & "'," & amountarr(21) & "," & amountarr(23) & "," & amountarr(22)
                     sql = sql & "," & .cell(i, 10).doublevalue & ")"
 
                     CNN.Execute(sql)
