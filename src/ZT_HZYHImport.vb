@@ -46,7 +46,16 @@ Public Class ZT_HZYHImport
 
             ' Stops when the project row is missing or its area differs from the template. By then
             ' the project name and code may already have been written to Grid8.
-            If Not ImportTenderFile() Then Exit Sub
+            If Not ImportTenderFile() Then
+                YNCX = True
+                cxjsing = False
+                YNsrdeh = True
+                FXMQD.GridM.AutoRedraw = True
+                FXMQD.GridM.Refresh()
+                Call Closeconnectdatebase()
+                My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+                Exit Sub
+            End If
 
             Call ImportManageNode()
 
@@ -147,8 +156,8 @@ Public Class ZT_HZYHImport
             End If
 
             Call Closeconnectdatebase()
-            ' The unzipped file is deleted on both outcomes. Returns taken earlier in this sub
-            ' skip the delete.
+            ' The unzipped file is deleted on both outcomes. The unzip-failure return earlier in
+            ' this sub skips the delete.
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
         End If
     End Sub
@@ -297,7 +306,7 @@ Public Class ZT_HZYHImport
                 If Rs.Fields("buno_Type").Value.ToString = "2" Then
                     ' A quantity is filled only for type "2" rows. A null amount shows blank
                     ' rather than 0.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(Rs.Fields("buno_Amount").Value), "", Val(Rs.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(Rs.Fields("buno_Amount").Value), "", CStr(Val(Rs.Fields("buno_Amount").Value)))
                 End If
 
 
@@ -371,7 +380,7 @@ Public Class ZT_HZYHImport
                 .Cell(.Rows - 1, 10).Text = Rs.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = Rs.Fields("meno_JobContent").Value.ToString
                 If Rs.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(Rs.Fields("meno_Amount").Value), "", Val(Rs.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(Rs.Fields("meno_Amount").Value), "", CStr(Val(Rs.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = Rs.Fields("meno_Memo").Value.ToString
             End With
@@ -416,7 +425,7 @@ Public Class ZT_HZYHImport
                 .Cell(.Rows - 1, 5).Text = Rs.Fields("otno_Code").Value.ToString
                 .Cell(.Rows - 1, 6).Text = Rs.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = Rs.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(Rs.Fields("otno_Amount").Value), "", Val(Rs.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(Rs.Fields("otno_Amount").Value), "", CStr(Val(Rs.Fields("otno_Amount").Value)))
                 .Cell(.Rows - 1, 15).Text = Rs.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = Rs.Fields("otno_Total").Value.ToString
                 .Cell(.Rows - 1, 20).Text = Rs.Fields("otno_Memo").Value.ToString
@@ -499,6 +508,7 @@ Public Class ZT_HZYHImport
                     If Rs.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = Rs.Fields("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1
                     End If
                     .Row(i).Locked = True
                 End If
