@@ -56,6 +56,7 @@ Public Class ZT_HZYHTender
             '连接项目
             connectdatebase()
 
+            Try
             Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
             Tenderfrm.ProgressBar1.Value = 20
 
@@ -125,6 +126,10 @@ Public Class ZT_HZYHTender
 
             '更新一下前台运行的项目参数(之后标底参数设置表将直接从数据库里查询出来)
             UpdateTenderFile()
+            Catch
+                Closeconnectdatebase()
+                Throw
+            End Try
 
             Tenderfrm.ProgressBar1.Value = 90
             '关闭项目
@@ -133,6 +138,7 @@ Public Class ZT_HZYHTender
             '压缩文件
             If ZipZTFile(ZT_TempPath, filename) = False Then
                 MsgBox("压缩失败！")
+                mysuccess = False
             End If
 
             Tenderfrm.ProgressBar1.Value = 100
