@@ -80,6 +80,10 @@ Public Class ZT_HZYHUpdateTender
             Call Closeconnectdatebase()
             Exit Sub
         End If
+        If Not ImportTenderFile() Then
+            Call Closeconnectdatebase()
+            Exit Sub
+        End If
         '输入数据
         FXMQD.GridM.AutoRedraw = False
         ' Only the header and row 1 remain. ImportManageNode fills row 1, and the imports append
@@ -87,9 +91,6 @@ Public Class ZT_HZYHUpdateTender
         FXMQD.GridM.Rows = 2
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
-        If Not ImportTenderFile() Then
-            Exit Sub
-        End If
         ImportManageNode()
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         BGUID = GetGuidByAtype(1) '建设工程
@@ -270,13 +271,18 @@ Public Class ZT_HZYHUpdateTender
             j = .Cell(ANewRow, 5).Tag
             ' Stops at the first following row whose level (column 5 tag) is not deeper than
             ' ANewRow's level. The new row goes in at that position.
+            myi = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                myi = i
                 If Val(.Cell(i, 5).Tag) <= j Then
+                    myi = i
                     Exit For
                 End If
             Next i
-            .InsertRow(myi, 1)
+            If myi = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(myi, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(myi, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(myi, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -447,7 +453,7 @@ Public Class ZT_HZYHUpdateTender
                 .Cell(.Rows - 1, 10).Text = RSTB.Fields("buno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RSTB.Fields("buno_JobContent").Value.ToString
                 If RSTB.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTB.Fields("buno_Amount").Value), "", Val(RSTB.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTB.Fields("buno_Amount").Value), "", CStr(Val(RSTB.Fields("buno_Amount").Value)))
                 End If
                 If RSTB.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -515,7 +521,7 @@ Public Class ZT_HZYHUpdateTender
                 .Cell(.Rows - 1, 10).Text = RSTB.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RSTB.Fields("meno_JobContent").Value.ToString
                 If RSTB.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTB.Fields("meno_Amount").Value), "", Val(RSTB.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTB.Fields("meno_Amount").Value), "", CStr(Val(RSTB.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = RSTB.Fields("meno_Memo").Value.ToString
             End With
@@ -554,7 +560,7 @@ Public Class ZT_HZYHUpdateTender
                     End If
                     .Cell(.Rows - 1, 6).Text = RSTB.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RSTB.Fields("otno_Unit").Value.ToString '单位
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTB.Fields("otno_Amount").Value), "", Val(RSTB.Fields("otno_Amount").Value)) '工程量
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTB.Fields("otno_Amount").Value), "", CStr(Val(RSTB.Fields("otno_Amount").Value))) '工程量
                     .Cell(.Rows - 1, 15).Text = RSTB.Fields("otno_Price").Value.ToString '暂定单价
                     .Cell(.Rows - 1, 17).Text = RSTB.Fields("otno_Total").Value.ToString '暂定金额
                     .Cell(.Rows - 1, 20).Text = RSTB.Fields("otno_Memo").Value.ToString
@@ -574,13 +580,13 @@ Public Class ZT_HZYHUpdateTender
         If RST.State = 1 Then RST.Close()
         With FCLK.GRID1
             RST.Open(SQL, CNN)
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
             While Not RST.EOF
                 YNFound = False
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
                 .AutoRedraw = True
                 .Refresh()
                 ' Matching is by code in column 1. A matched row is overwritten and locked, and an
