@@ -62,6 +62,7 @@ Public Class ZT_HuZDQBid
         FileCopy(ZT_MbPath, ZT_TempPath)
 
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
@@ -121,6 +122,7 @@ Public Class ZT_HuZDQBid
 
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
 
@@ -159,9 +161,11 @@ Public Class ZT_HuZDQBid
 
         Tenderfrm.ProgressBar1.Value = 95
 
+        Finally
         ' The connection is closed before the temp database is copied, so the copy is taken after
         ' every insert.
         Closeconnectdatebase()
+        End Try
         ' This copy happens even when mysuccess is False. In that case the temp file is left in
         ' place.
         FileCopy(ZT_TempPath, strkcbasicList)
@@ -208,7 +212,7 @@ Public Class ZT_HuZDQBid
         GetValueList(strtime, strcobidname, strcoproject, strcobidder)
         ' There is no WHERE clause, so every row in td_BidInfo is updated.
         SQL = "update  td_BidInfo  set biin_ProjectID='" & ZT_PGuid & "',biin_Name='" & SqlText(strcobidname) & "'"
-        SQL = SQL & ",biin_Corporate='" & SqlText(strcoproject) & "',biin_Corporate='" & SqlText(strcobidder) & "'"
+        SQL = SQL & ",biin_Corporate='" & SqlText(strcoproject) & "',biin_Writer='" & SqlText(strcobidder) & "'"
         SQL = SQL & ",biin_WriteDate='" & SqlText(strtime) & "',biin_bugdtdogid='" & NetDog.dogCode.ToString() & "'"
         Dim a As Object
         CNN.Execute(SQL, a)
@@ -465,6 +469,7 @@ Public Class ZT_HuZDQBid
             Parrentidxcode(PARRENTTAG) = "001"
             Dim no As Integer
             For no = 1 To m_Root.FindNode(AIndex + 1).ChildrenCount
+                MarketPrice = 0
                 PTagTag = Int(.Cell(no + AIndex, 5).Tag)
                 If PARRENTTAG > PTagTag Then
                     For k = PTagTag + 1 To 19
@@ -669,8 +674,8 @@ Public Class ZT_HuZDQBid
         With FXMQD.GridM
             For i = 1 To .Rows - 1
                 ' Rows tagged 1, 2 or 11 are written as cost type 1 and summed, tag 4 as type 2
-                ' and tag 5 as type 3. The unit and overall rows after the loop both carry that
-                ' sum.
+                ' and tag 5 as type 3. The unit row after the loop carries that sum, the overall
+                ' row the total of row 1.
                 If .Cell(i, 21).Tag = "1" Or .Cell(i, 21).Tag = "2" Or .Cell(i, 21).Tag = "11" Then
                     ln = .Cell(i, 17).DoubleValue + .Cell(i, 18).DoubleValue
                     totalvalue = totalvalue + ln
@@ -697,7 +702,7 @@ Public Class ZT_HuZDQBid
             CNN.Execute(SQL, a)
             ln = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             SQL = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            SQL = SQL & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & totalvalue & ")"
+            SQL = SQL & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & ln & ")"
             CNN.Execute(SQL, a)
 
         End With
@@ -712,7 +717,7 @@ Public Class ZT_HuZDQBid
                 ' A material is exported if it has a used amount, is one of the listed codes, or
                 ' is a provisional material. The listed codes are written even when their amount
                 ' is zero.
-                If .Cell(i, GRID_COL("用量")).DoubleValue <> 0 Or .Cell(i, 1).Text = "C0030" Or .Cell(i, 1).Text = "C0031" Or .Cell(i, 1).Text = "C0100" Or .Cell(i, 1).Text = "C0101" Or .Cell(i, 1).Text = "C0102" Or .Cell(i, 1).Text = "C0103" Or .Cell(i, 1).Text = "C01004" Or .Cell(i, 1).Text = "C0105" _
+                If .Cell(i, GRID_COL("用量")).DoubleValue <> 0 Or .Cell(i, 1).Text = "C0030" Or .Cell(i, 1).Text = "C0031" Or .Cell(i, 1).Text = "C0100" Or .Cell(i, 1).Text = "C0101" Or .Cell(i, 1).Text = "C0102" Or .Cell(i, 1).Text = "C0103" Or .Cell(i, 1).Text = "C0104" Or .Cell(i, 1).Text = "C0105" _
                     Or .Cell(i, 1).Text = "C0106" Or .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料" Then
 
                     A1 = GetBasictypeByCode(.Cell(i, 1).Text)
@@ -1036,7 +1041,7 @@ Public Class ZT_HuZDQBid
                     ' section tagged 1, 2 or 11. Sections tagged 4 and 5 clear MGUID, so their
                     ' quotas are skipped.
                     j = 1
-                    BGUID = .Cell(i, 1).Tag
+                    BGUID = .Cell(TempNode2.Parent.AbsIndex - 1, 1).Tag
                     strjzcl = .Cell(i, 41).Text
                     If .Cell(i, 12).DoubleValue = 0 Then Dpricestring = 1 Else Dpricestring = .Cell(i, 12).DoubleValue
                     ' Pricearr is re-split from column 25 here, replacing the column 26 split made
