@@ -26,17 +26,25 @@ Public Class ZT_HuZDQImport
         YNCX = False '不查询
         cxjsing = True
         YNsrdeh = False
+        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        Tenderfrm.ProgressBar1.Value = 20
+        ' Stops before any bill rows are added when project info or version info is missing, or
+        ' when the area differs.
+        If ImportTenderFile() = False Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            If RST.State = 1 Then RST.Close()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         '**********************输入底行***********************************
         FXMQD.GridM.AutoRedraw = False
         ' Resetting to two rows leaves the header and row 1. ImportManageNode writes the manage
         ' node into row 1, and every later import appends after it.
         FXMQD.GridM.Rows = 2
         '********************************************************************************
-        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        Tenderfrm.ProgressBar1.Value = 20
-        ' Stops before any bill rows are added when project info or version info is missing, or
-        ' when the area differs.
-        If ImportTenderFile() = False Then Exit Sub
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         Dim aNodeGuid As String = GetGuidByAtype(1)
@@ -268,7 +276,7 @@ Public Class ZT_HuZDQImport
                 ' Quantity is filled only for type "2" nodes. A null amount gives an empty cell
                 ' rather than zero.
                 If myrst.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myrst.Fields("buno_Amount").Value), "", Val(myrst.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(myrst.Fields("buno_Amount").Value), "", CStr(Val(myrst.Fields("buno_Amount").Value)))
                 End If
                 If myrst.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -340,7 +348,7 @@ Public Class ZT_HuZDQImport
                 .Cell(.Rows - 1, 10).Text = myrst.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = myrst.Fields("meno_JobContent").Value.ToString
                 If myrst.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myrst.Fields("meno_Amount").Value), "", Val(myrst.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(myrst.Fields("meno_Amount").Value), "", CStr(Val(myrst.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = myrst.Fields("meno_Memo").Value.ToString
             End With
@@ -391,7 +399,7 @@ Public Class ZT_HuZDQImport
                     .Cell(.Rows - 1, 5).Text = myrst.Fields("otno_Code").Value.ToString
                     .Cell(.Rows - 1, 6).Text = myrst.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = myrst.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myrst.Fields("otno_Amount").Value), "", Val(myrst.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(myrst.Fields("otno_Amount").Value), "", CStr(Val(myrst.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = myrst.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = myrst.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = myrst.Fields("otno_Memo").Value.ToString
@@ -478,6 +486,7 @@ Public Class ZT_HuZDQImport
                     If myrst.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = myrst.Fields("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1 '主材
                     End If
                     .Row(aRow).Locked = True
                 End If
