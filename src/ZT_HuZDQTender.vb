@@ -40,6 +40,9 @@ Public Class ZT_HuZDQTender
         initPath()
         Tenderfrm.Label2.Text = "正在准备导出数据..."
         Tenderfrm.ProgressBar1.Value = 10
+        Dim connClosed As Boolean = False
+        Dim copied As Boolean = False
+        Try
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
@@ -78,13 +81,20 @@ Public Class ZT_HuZDQTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
         Closeconnectdatebase()
+        connClosed = True
 
         ' This copy runs whether or not mysuccess is set. The temp file is deleted only on
-        ' success.
+        ' success, or when an exception stops the export.
         FileCopy(ZT_TempPath, FilePath)
+        copied = True
+        Finally
+            If Not connClosed AndAlso CNN.State <> 0 Then Closeconnectdatebase()
+            If Not copied AndAlso My.Computer.FileSystem.FileExists(ZT_TempPath) Then My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+        End Try
         Tenderfrm.ProgressBar1.Value = 100
         If mysuccess = True Then
             Tenderfrm.Label2.Text = "导出成功！"
@@ -533,14 +543,13 @@ Public Class ZT_HuZDQTender
                 End If
             Next
             strSQL = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            ' The unit-project row and the whole-project row below both receive TotalPG, not the
-            ' row 1 sum.
+            ' The unit-project row receives TotalPG; the whole-project row below takes the row 1 sum.
             strSQL = strSQL & "('" & ZT_PGuid & "','" & .Cell(1, 1).Tag & "',1,'" & "单位工程" & "'," & TotalPG & ")"
             CNN.Execute(strSQL)
 
             Price = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             strSQL = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            strSQL = strSQL & "('" & ZT_PGuid & "','" & "00000000-0000-0000-0000-000000000000" & "',1,'" & "整体工程" & "'," & TotalPG & ")"
+            strSQL = strSQL & "('" & ZT_PGuid & "','" & "00000000-0000-0000-0000-000000000000" & "',1,'" & "整体工程" & "'," & Price & ")"
             CNN.Execute(strSQL)
         End With
         Return True
