@@ -81,6 +81,10 @@ Public Class ZT_HuZDQUpdateTender
             Closeconnectdatebase()
             Exit Sub
         End If
+        If ImportTenderFile() = False Then
+            Closeconnectdatebase()
+            Exit Sub
+        End If
         FXMQD.GridM.AutoRedraw = False
         ' Header row 0 and root row 1 stay. ImportManageNode tags row 1, and every section is
         ' appended after it.
@@ -88,10 +92,6 @@ Public Class ZT_HuZDQUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         
-        If ImportTenderFile() = False Then
-            Exit Sub
-        End If
-
         ImportManageNode()
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
 
@@ -245,13 +245,13 @@ Public Class ZT_HuZDQUpdateTender
                 If TempGrid.Cell(i, 16).Text = "" Then TempGrid.Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                 If AGrid.Cell(ARow, 23).Text = "引用单价" Then
 
-                    If AGrid.Cell(i, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 0) Then
+                    If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) Then
                         TempGrid.Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                         TempGrid.Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                     End If
 
                 ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then
-                    If AGrid.Cell(i, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 1) Then
+                    If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) Then
                         TempGrid.Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                         TempGrid.Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                     End If
@@ -275,13 +275,18 @@ Public Class ZT_HuZDQUpdateTender
         Dim TempGrid As FlexCell.Grid = FXMQD.GridM
         Dim TempInsertRow As Integer
         TempLevel = TempGrid.Cell(ANewRow, 5).Tag
+        TempInsertRow = TempGrid.Rows
         For i = ANewRow + 1 To TempGrid.Rows - 1
-            TempInsertRow = i
             If Val(TempGrid.Cell(i, 5).Tag) <= TempLevel Then
+                TempInsertRow = i
                 Exit For
             End If
         Next
-        TempGrid.InsertRow(TempInsertRow, 1)
+        If TempInsertRow = TempGrid.Rows Then
+            TempGrid.AddItem("", True)
+        Else
+            TempGrid.InsertRow(TempInsertRow, 1)
+        End If
         For i = 1 To TempGrid.Cols - 1
             TempGrid.Cell(TempInsertRow, i).Text = AGrid.Cell(ARow, i).Text
             TempGrid.Cell(TempInsertRow, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -488,7 +493,7 @@ Public Class ZT_HuZDQUpdateTender
             TempGrid.Cell(TempGrid.Rows - 1, 19).Text = rst.Fields("buno_JobContent").Value.ToString
             If rst.Fields("buno_Type").Value.ToString = "2" Then
                 ' A quantity is set only for buno_Type "2". A NULL amount leaves the cell blank.
-                TempGrid.Cell(TempGrid.Rows - 1, 12).Text = IIf(IsDBNull(rst.Fields("buno_Amount").Value), "", Val(rst.Fields("buno_Amount").Value))
+                TempGrid.Cell(TempGrid.Rows - 1, 12).Text = If(IsDBNull(rst.Fields("buno_Amount").Value), "", CStr(Val(rst.Fields("buno_Amount").Value)))
             End If
 
 
@@ -566,7 +571,7 @@ Public Class ZT_HuZDQUpdateTender
             TempGrid.Cell(TempGrid.Rows - 1, 10).Text = rst.Fields("meno_Unit").Value.ToString
             TempGrid.Cell(TempGrid.Rows - 1, 19).Text = rst.Fields("meno_JobContent").Value.ToString
             If rst.Fields("meno_Type").Value.ToString = "2" Then
-                TempGrid.Cell(TempGrid.Rows - 1, 12).Text = IIf(IsDBNull(rst.Fields("meno_Amount").Value), "", Val(rst.Fields("meno_Amount").Value))
+                TempGrid.Cell(TempGrid.Rows - 1, 12).Text = If(IsDBNull(rst.Fields("meno_Amount").Value), "", CStr(Val(rst.Fields("meno_Amount").Value)))
             End If
             TempGrid.Cell(TempGrid.Rows - 1, 20).Text = rst.Fields("meno_Memo").Value.ToString
             TempGrid = Nothing
@@ -608,7 +613,7 @@ Public Class ZT_HuZDQUpdateTender
             TempGrid.Cell(TempGrid.Rows - 1, 3).Text = rst.Fields("otno_Idx").Value.ToString
             TempGrid.Cell(TempGrid.Rows - 1, 6).Text = rst.Fields("otno_Name").Value.ToString
             TempGrid.Cell(TempGrid.Rows - 1, 10).Text = rst.Fields("otno_Unit").Value.ToString
-            TempGrid.Cell(TempGrid.Rows - 1, 12).Text = IIf(IsDBNull(rst.Fields("otno_Amount").Value), "", Val(rst.Fields("otno_Amount").Value))
+            TempGrid.Cell(TempGrid.Rows - 1, 12).Text = If(IsDBNull(rst.Fields("otno_Amount").Value), "", CStr(Val(rst.Fields("otno_Amount").Value)))
             TempGrid.Cell(TempGrid.Rows - 1, 15).Text = rst.Fields("otno_Price").Value.ToString
             TempGrid.Cell(TempGrid.Rows - 1, 17).Text = rst.Fields("otno_Total").Value.ToString
             TempGrid.Cell(TempGrid.Rows - 1, 20).Text = rst.Fields("otno_Memo").Value.ToString
