@@ -53,6 +53,7 @@ Public Class ZT_JXHNBid
         Tenderfrm.ProgressBar1.Value = 10
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
         OutProject()
@@ -98,6 +99,7 @@ Public Class ZT_JXHNBid
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
         OutBidInfo()
@@ -121,6 +123,13 @@ Public Class ZT_JXHNBid
         OutMachineryAnalysis_Bid()
         UpdateBidFile()
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            If My.Computer.FileSystem.FileExists(ZT_TempPath) Then
+                My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            End If
+            Throw
+        End Try
         Closeconnectdatebase()
         FileCopy(ZT_TempPath, FName)
         Tenderfrm.ProgressBar1.Value = 100
@@ -444,6 +453,8 @@ Public Class ZT_JXHNBid
                     Spectype = 1
                 ElseIf .Cell(I + AIndex, 3).Text <> "" And .Cell(I + AIndex, 6).Text <> "" And .Cell(I + AIndex, 12).Text <> "" And Not DEMC(.Cell(I + AIndex, 23).Text) Then
                     Spectype = 2
+                Else
+                    Spectype = 0
                 End If
                 If Trim(.Cell(I + AIndex, 20).Tag) = "1" Then
                     BillPrice = 0
@@ -643,8 +654,8 @@ Public Class ZT_JXHNBid
     End Function
     ''' <summary>
     ''' Cost type 1 rows come from signs 1, 2 and 11, type 2 from sign 4 and type 3 from sign 5.
-    ''' GSum adds only type-1 rows, so both the "单位工程" and the "整体工程" totals leave out temporary and
-    ''' other works.
+    ''' GSum adds only type-1 rows, so the "单位工程" total leaves out temporary and other works; the
+    ''' "整体工程" total is row 1's.
     ''' </summary>
     Public Function OutCostSum() As Boolean
         Dim Mytext As String, I As Integer
@@ -682,7 +693,7 @@ Public Class ZT_JXHNBid
 
             CSum = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             Mytext = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            Mytext = Mytext + "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & GSum + 0 & ")"
+            Mytext = Mytext + "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & CSum & ")"
             CNN.Execute(Mytext)
         End With
         Return True
@@ -1059,7 +1070,7 @@ Public Class ZT_JXHNBid
                     Rcode = ""
                 ElseIf DEMC(.Cell(I, 23).Text) And Rcode <> "" Then
                     gljtype = 1
-                    Ccode = .Cell(I, 1).Tag
+                    Ccode = .Cell(NewNode.Parent.AbsIndex - 1, 1).Tag
                     NewText = .Cell(I, 41).Text
                     If .Cell(I, 12).DoubleValue = 0 Then
                         A = 1
@@ -1360,8 +1371,8 @@ Public Class ZT_JXHNBid
                     End If
                     Mytext = "INSERT INTO td_ConcreteAnalysis_Bid (coan_ProjectID,coan_ConcreteID,coan_Idx,coan_Code,coan_Name,coan_Spec,coan_Unit,coan_Grade,coan_Price"
                     Mytext = Mytext + ",coan_SNAmount,coan_SNPrice,coan_SNTotal,Coan_SNBCPrice,coan_ShaAmount,coan_ShaPrice,coan_ShaTotal,Coan_ShaBCPrice,coan_ShiAmount,coan_ShiPrice,coan_ShiTotal,Coan_ShiBCPrice"
-                    Mytext = Mytext + ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,Coan_WJJBCPrice"
-                    Mytext = Mytext + ",coan_WJJTotal,coan_CLJC,coan_SHB) values "
+                    Mytext = Mytext + ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,coan_WJJTotal"
+                    Mytext = Mytext + ",Coan_WJJBCPrice,coan_CLJC,coan_SHB) values "
                     Mytext = Mytext & "('" & ZT_PGuid _
                            & "','" & SqlText(.Cell(I, 1).Tag) _
                             & "','" & A _
