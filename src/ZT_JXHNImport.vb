@@ -39,6 +39,13 @@ Public Class ZT_JXHNImport
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
         ImportManageNode()
@@ -277,7 +284,7 @@ Public Class ZT_JXHNImport
                 ' blank.
                 Select Case RSTBuget.Fields("buno_Type").Value.ToString  '20083-8添加分部合计直接输入单位造价
                     Case "2"
-                        .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTBuget.Fields("buno_Amount").Value), "", Val(RSTBuget.Fields("buno_Amount").Value))
+                        .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTBuget.Fields("buno_Amount").Value), "", CStr(Val(RSTBuget.Fields("buno_Amount").Value)))
                 End Select
                 If RSTBuget.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -351,7 +358,7 @@ Public Class ZT_JXHNImport
                 .Cell(.Rows - 1, 19).Text = RSTBuget.Fields("meno_JobContent").Value.ToString
                 Select Case RSTBuget.Fields("meno_Type").Value.ToString '20083-8
                     Case "2"
-                        .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTBuget.Fields("meno_Amount").Value), "", Val(RSTBuget.Fields("meno_Amount").Value))
+                        .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTBuget.Fields("meno_Amount").Value), "", CStr(Val(RSTBuget.Fields("meno_Amount").Value)))
                 End Select
                 .Cell(.Rows - 1, 20).Text = RSTBuget.Fields("meno_Memo").Value.ToString
                 RSTBuget.MoveNext()
@@ -396,7 +403,7 @@ Public Class ZT_JXHNImport
                     .Cell(.Rows - 1, 5).Text = RSTBuget.Fields("otno_Code").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RSTBuget.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RSTBuget.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTBuget.Fields("otno_Amount").Value), "", Val(RSTBuget.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTBuget.Fields("otno_Amount").Value), "", CStr(Val(RSTBuget.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = RSTBuget.Fields("otno_Price").Value.ToString  '20083-8
                     .Cell(.Rows - 1, 17).Text = RSTBuget.Fields("otno_Total").Value.ToString  '20083-8
                     .Cell(.Rows - 1, 20).Text = RSTBuget.Fields("otno_Memo").Value.ToString
@@ -459,8 +466,6 @@ ERR1:       End While
                         If RSTBuget.Fields("bali_State").Value.ToString = "2" Then
                             .Cell(I, GRID_COL("暂定材料")).Text = "暂定价材料"
                             .Cell(I, GRID_COL("招标材料GUID")).Text = RSTBuget.Fields("bali_BasicListID").Value.ToString
-                            ' Only rows already in the grid are marked as main material; appended
-                            ' ones are not.
                             .Cell(I, GRID_COL("主材")).Text = 1
                         End If
                         .Row(I).Locked = True
@@ -482,6 +487,7 @@ ERR1:       End While
                     If RSTBuget.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = RSTBuget.Fields("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1
                     End If
                     .Row(I).Locked = True
                 End If
