@@ -44,6 +44,7 @@ Public Class ZT_JXHNTender
 
         connectdatebase()
 
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         OutProject()
@@ -105,7 +106,15 @@ Public Class ZT_JXHNTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
+        Catch
+            Closeconnectdatebase()
+            If My.Computer.FileSystem.FileExists(ZT_TempPath) Then
+                My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            End If
+            Throw
+        End Try
         Tenderfrm.ProgressBar1.Value = 90
         ' Closed before the copy so that every insert is in the file being copied.
         Closeconnectdatebase()
@@ -610,13 +619,13 @@ Public Class ZT_JXHNTender
             Next
 
         End With
-        ' The unit node and the whole-project row both receive the permanent-works sum only.
+        ' The unit node receives the permanent-works sum only; the whole-project row takes row 1's total.
         SqlRecord = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
         SqlRecord = SqlRecord & "('" & ZT_PGuid & "','" & FXMQD.GridM.Cell(1, 1).Tag & "',1,'单位工程'," & AllmoneyC2 & ")"
         CNN.Execute(SqlRecord)
         moneytotle = FXMQD.GridM.Cell(1, 17).DoubleValue + FXMQD.GridM.Cell(1, 18).DoubleValue
         SqlRecord = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-        SqlRecord = SqlRecord & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & AllmoneyC2 & ")"
+        SqlRecord = SqlRecord & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & moneytotle & ")"
         CNN.Execute(SqlRecord)
 
         Return True
