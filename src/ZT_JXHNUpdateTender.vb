@@ -100,6 +100,14 @@ Public Class ZT_JXHNUpdateTender
             Exit Sub
         End If
 
+        ' The area check is in ImportTenderFile, so a template from a different area stops the
+        ' update before any list is loaded.
+        If ImportTenderFile() = False Then
+            If RST.State = 1 Then RST.Close()
+            Closeconnectdatebase()
+            Exit Sub
+        End If
+
         ' Redraw stays off during the import and is turned back on only in the success branch.
         FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1, which ImportManageNode fills as the project root. Every
@@ -108,11 +116,6 @@ Public Class ZT_JXHNUpdateTender
 
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
-
-
-        ' The area check is in ImportTenderFile, so a template from a different area stops the
-        ' update before any list is loaded.
-        If ImportTenderFile() = False Then Exit Sub
 
 
         ImportManageNode()
@@ -298,13 +301,13 @@ Public Class ZT_JXHNUpdateTender
                     ' A reference is carried over only if the rows it points at still exist in the
                     ' new grid. Otherwise the reloaded row keeps no reference.
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
-                        If Not (AGrid.Cell(i, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 0) Then
+                        If Not (AGrid.Cell(ARow, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) Then
 
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
                     ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then
-                        If Not (AGrid.Cell(i, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 1) Then
+                        If Not (AGrid.Cell(ARow, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) Then
 
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
@@ -329,15 +332,19 @@ Public Class ZT_JXHNUpdateTender
             j = .Cell(ANewRow, 5).Tag
             ' Finds the end of the parent's subtree, which is the first later row whose level is
             ' not deeper than the parent's. The copy goes there as the parent's last child.
+            L = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                L = i
 
                 If Val(.Cell(i, 5).Tag) <= j Then
-
+                    L = i
                     Exit For
                 End If
             Next i
-            .InsertRow(L, 1)
+            If L = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(L, 1)
+            End If
 
 
             For i = 1 To .Cols - 1
@@ -559,7 +566,7 @@ Public Class ZT_JXHNUpdateTender
                 If rs.Fields("buno_Type").Value.ToString = "2" Then
                     ' The quantity is read only for type "2" rows. A null amount leaves the cell
                     ' blank.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("buno_Amount").Value), "", Val(rs.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("buno_Amount").Value), "", CStr(Val(rs.Fields("buno_Amount").Value)))
                 End If
                 If rs.Fields("buno_BudgetType").Value.ToString = "1" Then ''如果是暂定价项目
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -639,7 +646,7 @@ Public Class ZT_JXHNUpdateTender
 
                 .Cell(.Rows - 1, 19).Text = rs.Fields("meno_JobContent").Value.ToString
                 If rs.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("meno_Amount").Value), "", Val(rs.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("meno_Amount").Value), "", CStr(Val(rs.Fields("meno_Amount").Value)))
 
                 End If
 
@@ -697,7 +704,7 @@ Public Class ZT_JXHNUpdateTender
                     .Cell(.Rows - 1, 10).Text = rs.Fields("otno_Unit").Value.ToString
 
 
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("otno_Amount").Value), "", Val(rs.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("otno_Amount").Value), "", CStr(Val(rs.Fields("otno_Amount").Value)))
 
                     .Cell(.Rows - 1, 15).Text = rs.Fields("otno_Price").Value.ToString
 
