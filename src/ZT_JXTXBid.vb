@@ -64,6 +64,7 @@ Public Class ZT_JXTXBid
         FileCopy(ZT_MbPath, ZT_TempPath)
 
         Call connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
@@ -124,6 +125,7 @@ Public Class ZT_JXTXBid
 
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        Call OutCostSum()
 
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
@@ -153,6 +155,13 @@ Public Class ZT_JXTXBid
         Call OutMachineryAnalysis_Bid()
         '记录项目名称
         Call UpdateBidFile()
+        Catch
+            Call Closeconnectdatebase()
+            If My.Computer.FileSystem.FileExists(ZT_TempPath) Then
+                My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            End If
+            Throw
+        End Try
 
         Tenderfrm.ProgressBar1.Value = 95
         ' Closing comes before the copy, so the copy is taken after all writes through CNN.
@@ -432,6 +441,7 @@ Public Class ZT_JXTXBid
             B = Int(.Cell(AIndex, 5).Tag)
             strSMId(B) = "00000000-0000-0000-0000-000000000000" : StrMidx(B) = "001"
             For Asmblen = 1 To m_Root.FindNode(AIndex + 1).ChildrenCount
+                ALevDz = 0
                 curlevel = Int(.Cell(Asmblen + AIndex, 5).Tag)
                 If B > curlevel Then
                     For code = curlevel + 1 To 19
@@ -535,7 +545,7 @@ Public Class ZT_JXTXBid
                         coin = .Cell(Asmblen + AIndex, 12).DoubleValue
                         curPrice = .Cell(Asmblen + AIndex, 15).DoubleValue
                     End If
-                    ' The child's column 21 tag is read as an Integer and written as otno_PaySign.
+                    ' The child's column 21 tag is read as an Integer and written as otno_Type.
                     otherprice = .Cell(Asmblen + AIndex, 21).Tag
                     ccsql = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
                     ccsql = ccsql & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_PaySign,otno_Source) values "
@@ -653,7 +663,7 @@ Public Class ZT_JXTXBid
             For I = 1 To .Rows - 1
                 ' A zero-usage row is still written when its code is one of these fixed codes or
                 ' the material is provisional.
-                If .Cell(I, GRID_COL("用量")).DoubleValue <> 0 Or .Cell(I, 1).Text = "C0030" Or .Cell(I, 1).Text = "C0031" Or .Cell(I, 1).Text = "C0100" Or .Cell(I, 1).Text = "C0101" Or .Cell(I, 1).Text = "C0102" Or .Cell(I, 1).Text = "C0103" Or .Cell(I, 1).Text = "C01004" Or .Cell(I, 1).Text = "C0105" Or .Cell(I, 1).Text = "C0106" Or .Cell(I, GRID_COL("暂定材料")).Text = "暂定价材料" Then
+                If .Cell(I, GRID_COL("用量")).DoubleValue <> 0 Or .Cell(I, 1).Text = "C0030" Or .Cell(I, 1).Text = "C0031" Or .Cell(I, 1).Text = "C0100" Or .Cell(I, 1).Text = "C0101" Or .Cell(I, 1).Text = "C0102" Or .Cell(I, 1).Text = "C0103" Or .Cell(I, 1).Text = "C0104" Or .Cell(I, 1).Text = "C0105" Or .Cell(I, 1).Text = "C0106" Or .Cell(I, GRID_COL("暂定材料")).Text = "暂定价材料" Then
                     bstype = GetBasictypeByCode(.Cell(I, 1).Text)
                     If .Cell(I, 1).Tag = "" Then
                         .Cell(I, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
@@ -964,8 +974,8 @@ Public Class ZT_JXTXBid
                     gmNode = ""
                 ElseIf DEMC(.Cell(I, 23).Text) And gmNode <> "" Then
                     PARTR = 1
-                    ' billname is this row's own id, written as both BudgetNodeID and QuotaID.
-                    billname = .Cell(I, 1).Tag
+                    ' billname is the owning bill's id, written as BudgetNodeID.
+                    billname = .Cell(workNode.Parent.AbsIndex - 1, 1).Tag
                     Idx = .Cell(I, 41).Text
                     If .Cell(I, 12).DoubleValue = 0 Then
                         quotaunit = 1
@@ -1217,7 +1227,7 @@ Public Class ZT_JXTXBid
                     strSQL = strSQL & ",'" & strNo(8) & "'," & strNo(9) & "," & strNo(10) & "," & strNo(11)
                     strSQL = strSQL & ",'" & strNo(12) & "'," & strNo(13) & "," & strNo(14) & "," & strNo(15)
                     strSQL = strSQL & ",'" & strNo(16) & "'," & strNo(17) & "," & strNo(18) & "," & strNo(19)
-                    strSQL = strSQL & ",'" & strNo(20) & "'," & strNo(21) & "," & strNo(22) & "," & strNo(23)
+                    strSQL = strSQL & ",'" & strNo(20) & "'," & strNo(21) & "," & strNo(23) & "," & strNo(22)
                     strSQL = strSQL & "," & .Cell(I, 10).DoubleValue & ",'" & SqlText(.Cell(I, 7).Text) & "')"
                     CNN.Execute(strSQL)
                     mbi = mbi + 1
