@@ -39,6 +39,8 @@ Public Class ZT_JXTXImport
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
 
@@ -148,8 +150,9 @@ Public Class ZT_JXTXImport
                 .Cell(1, 22).Tag = 1
             End With
         Else
-            ' A missing root node only warns. The import continues and mysuccess is not changed.
+            ' A missing root node warns and marks the import failed. The import continues.
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
 
@@ -301,7 +304,7 @@ Public Class ZT_JXTXImport
                 If myrst.Fields("buno_Type").Value.ToString = "2" Then
                     ' Only rows of type "2" carry a quantity. A Null amount shows as an empty
                     ' cell.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myrst.Fields("buno_Amount").Value), "", Val(myrst.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(myrst.Fields("buno_Amount").Value), "", CStr(Val(myrst.Fields("buno_Amount").Value)))
                 End If
                 If myrst.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -375,7 +378,7 @@ Public Class ZT_JXTXImport
                 .Cell(.Rows - 1, 10).Text = myrst.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = myrst.Fields("meno_JobContent").Value.ToString
                 If myrst.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myrst.Fields("meno_Amount").Value), "", Val(myrst.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(myrst.Fields("meno_Amount").Value), "", CStr(Val(myrst.Fields("meno_Amount").Value)))
 
                 End If
 
@@ -430,7 +433,7 @@ Public Class ZT_JXTXImport
                     .Cell(.Rows - 1, 5).Text = myrst.Fields("otno_Code").Value.ToString
                     .Cell(.Rows - 1, 6).Text = myrst.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = myrst.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myrst.Fields("otno_Amount").Value), "", Val(myrst.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(myrst.Fields("otno_Amount").Value), "", CStr(Val(myrst.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = myrst.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = myrst.Fields("otno_Total").Value.ToString
 
@@ -498,7 +501,7 @@ Public Class ZT_JXTXImport
                     FLXKS.Cell(i, 3).Text = myrst.Fields("bali_Spec").Value.ToString
                     FLXKS.Cell(i, 4).Text = myrst.Fields("bali_Unit").Value.ToString
                     FLXKS.Cell(i, 8).Text = myrst.Fields("bali_Price").Value.ToString
-                    If Val(myrst.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(myrst.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         FLXKS.Cell(i, 7).Text = myrst.Fields("bali_PriceHyder").Value.ToString
                     End If
                     FLXKS.Cell(i, GRID_COL("备注")).Text = myrst.Fields("bali_Memo").Value.ToString
@@ -524,13 +527,14 @@ Public Class ZT_JXTXImport
                 FLXKS.Cell(FLXKS.Rows - 1, 3).Text = myrst.Fields("bali_Spec").Value.ToString
                 FLXKS.Cell(FLXKS.Rows - 1, 4).Text = myrst.Fields("bali_Unit").Value.ToString
                 FLXKS.Cell(FLXKS.Rows - 1, 8).Text = myrst.Fields("bali_Price").Value.ToString
-                If Val(myrst.Fields("bali_PriceHyder").Value) <> 0 Then
+                If Val(myrst.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                     FLXKS.Cell(i, 7).Text = myrst.Fields("bali_PriceHyder").Value.ToString
                 End If
                 FLXKS.Cell(FLXKS.Rows - 1, GRID_COL("备注")).Text = myrst.Fields("bali_Memo").Value.ToString
                 If myrst.Fields("bali_State").Value.ToString = "2" Then
                     FLXKS.Cell(FLXKS.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                     FLXKS.Cell(FLXKS.Rows - 1, GRID_COL("招标材料GUID")).Text = myrst.Fields("bali_BasicListID").Value.ToString
+                    FLXKS.Cell(FLXKS.Rows - 1, GRID_COL("主材")).Text = 1
                 End If
 
                 FLXKS.Row(i).Locked = True
@@ -577,6 +581,7 @@ Public Class ZT_JXTXImport
         On Error Resume Next
 
 
+        frmMAIN.RichTextBoxPrintCtrl1.Text = ""
         Sqlstr = "select * from td_Project "
         If RST.State = 1 Then
             RST.Close()
