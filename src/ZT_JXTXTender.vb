@@ -42,6 +42,7 @@ Public Class ZT_JXTXTender
         FileCopy(ZT_MbPath, ZT_TempPath)
 
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -110,12 +111,15 @@ Public Class ZT_JXTXTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
 
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
 
+        Finally
         ' The connection is closed before the file copy.
         Closeconnectdatebase()
+        End Try
 
         ' The temp file is copied to the chosen name even when a step failed. It is deleted, and
         ' the form closed, only on success.
@@ -535,7 +539,7 @@ Public Class ZT_JXTXTender
 
             Sqrystr = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             Sqrystr = Sqrystr & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            Sqrystr = Sqrystr & "('" & ZT_PGuid & "','" & xh & "','" & .Cell(AIndex, 1).Tag & "','','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text)
+            Sqrystr = Sqrystr & "('" & ZT_PGuid & "','" & xh & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text)
             Sqrystr = Sqrystr & "','" & SqlText(.Cell(AIndex, 10).Text) & "','1'"
             Sqrystr = Sqrystr & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
             CNN.Execute(Sqrystr)
@@ -681,7 +685,7 @@ Public Class ZT_JXTXTender
 
             Sbudget = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             SqlStr = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            SqlStr = SqlStr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & PrjBudget & ")"
+            SqlStr = SqlStr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & Sbudget & ")"
             CNN.Execute(SqlStr)
         End With
 
