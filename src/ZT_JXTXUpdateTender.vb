@@ -68,6 +68,7 @@ Public Class ZT_JXTXUpdateTender
         ' overwrites it later. A tender with no project row returns "" and fails this check. The
         ' grid has not been touched yet at this point.
         If ZT_PGuid <> ZTGuid Then MsgBox("标底文件并非出自同一标底，请重新导入组价！") : Closeconnectdatebase() : Exit Sub
+        If ImportTenderFile() = False Then Closeconnectdatebase() : Exit Sub
 
 
         ' Redraw is switched back on only in the success branch below.
@@ -76,7 +77,6 @@ Public Class ZT_JXTXUpdateTender
         FXMQD.GridM.Rows = 2
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
-        If ImportTenderFile() = False Then Exit Sub
         ImportManageNode()
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         ' Spec types 1, 2 and 11 are the three permanent-works sections. A missing section marks
@@ -265,15 +265,15 @@ Public Class ZT_JXTXUpdateTender
         Dim AInsertValue As Integer
         With FXMQD.GridM
             AValue = .Cell(ANewRow, 5).Tag
+            AInsertValue = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                AInsertValue = i
 
                 If Val(.Cell(i, 5).Tag) <= AValue Then
-
+                    AInsertValue = i
                     Exit For
                 End If
             Next i
-            .InsertRow(AInsertValue, 1)
+            If AInsertValue = .Rows Then .AddItem("") Else .InsertRow(AInsertValue, 1)
             For i = 1 To .Cols - 1
                 .Cell(AInsertValue, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(AInsertValue, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -343,6 +343,7 @@ Public Class ZT_JXTXUpdateTender
 
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -451,7 +452,7 @@ Public Class ZT_JXTXUpdateTender
                 If rs.Fields("buno_Type").Value.ToString = "2" Then
                     ' The amount is shown only for type "2" rows. A null amount gives an empty
                     ' cell.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("buno_Amount").Value), "", Val(rs.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("buno_Amount").Value), "", CStr(Val(rs.Fields("buno_Amount").Value)))
                 End If
                 ' For provisional-price items, a null or zero price leaves the cell blank.
                 If rs.Fields("buno_BudgetType").Value.ToString = "1" Then
@@ -531,7 +532,7 @@ Public Class ZT_JXTXUpdateTender
                 .Cell(.Rows - 1, 19).Text = rs.Fields("meno_JobContent").Value.ToString
 
                 If rs.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("meno_Amount").Value), "", Val(rs.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("meno_Amount").Value), "", CStr(Val(rs.Fields("meno_Amount").Value)))
                 End If
 
                 .Cell(.Rows - 1, 20).Text = rs.Fields("meno_Memo").Value.ToString
@@ -574,7 +575,7 @@ Public Class ZT_JXTXUpdateTender
                     .Cell(.Rows - 1, 6).Text = rs.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = rs.Fields("otno_Unit").Value.ToString
 
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("otno_Amount").Value), "", Val(rs.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("otno_Amount").Value), "", CStr(Val(rs.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = rs.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = rs.Fields("otno_Total").Value.ToString
 
@@ -620,7 +621,7 @@ Public Class ZT_JXTXUpdateTender
                         .Cell(i, 3).Text = rs.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = rs.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = rs.Fields("bali_Price").Value.ToString
-                        If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = rs.Fields("bali_PriceHyder").Value.ToString
                         End If
 
@@ -642,7 +643,7 @@ Public Class ZT_JXTXUpdateTender
                     .Cell(.Rows - 1, 3).Text = rs.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = rs.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = rs.Fields("bali_Price").Value.ToString
-                    If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         ' After the For loop above, i equals the old row count, which is the index
                         ' of the row AddItem just appended, so .Cell(i, ...) here writes to the
                         ' new row. For example, with 5 rows the loop ends with i = 5, and AddItem
@@ -690,13 +691,13 @@ Public Class ZT_JXTXUpdateTender
     End Sub
     Function Getzbbzsm() As String
 
-        ' If reading the memo fails, the error is skipped and the text box keeps its previous
-        ' text.
+        ' If reading the memo fails, the error is skipped and the text box is left empty.
         On Error Resume Next
         Dim SQL As String
         SQL = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(SQL, CNN, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
         FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
     End Function
 End Class
