@@ -58,11 +58,6 @@ Public Class ZT_LSLQBid
         If ZT_PGuid = "" Then
             ZT_PGuid = System.Guid.NewGuid().ToString.ToUpper
         End If
-        ' Any existing file at the target path is removed before data is written, whether or not
-        ' the export then succeeds.
-        If My.Computer.FileSystem.FileExists(SavePath) Then
-            My.Computer.FileSystem.DeleteFile(SavePath)
-        End If
         ' Among the shown steps, only OutBidInfo clears this flag. The later steps still run after
         ' it does, and the result is reported only at the end.
         mysuccess = True
@@ -77,6 +72,7 @@ Public Class ZT_LSLQBid
         FileCopy(ZT_MbPath, ZT_TempPath)
         '链接数据库
         connectdatebase()
+        Try
 
         '输出项目信息表
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
@@ -137,6 +133,7 @@ Public Class ZT_LSLQBid
 
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
         OutBidInfo()
@@ -172,12 +169,22 @@ Public Class ZT_LSLQBid
         Tenderfrm.ProgressBar1.Value = 90
         OutMachineryAnalysis_Bid()
         UpdateBidFile()
+        Catch
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Throw
+        End Try
         Tenderfrm.ProgressBar1.Value = 95
         ' The connection is closed before the temporary database is copied, so the copy is not
         ' taken from a file the connection still holds open.
         Closeconnectdatebase()
         ' This copy runs whatever mysuccess holds, so the target file exists after a failed export
         ' too. Only deleting the temporary file and closing the form depend on mysuccess.
+        ' Any existing file at the target path is removed just before this copy, once every step
+        ' has run.
+        If My.Computer.FileSystem.FileExists(SavePath) Then
+            My.Computer.FileSystem.DeleteFile(SavePath)
+        End If
         FileCopy(ZT_TempPath, SavePath)
 
         Tenderfrm.ProgressBar1.Value = 100
@@ -574,6 +581,7 @@ Public Class ZT_LSLQBid
             TempArrayP(ParentIndex) = "00000000-0000-0000-0000-000000000000"
             TempArrayI(ParentIndex) = "001"
             For i = 1 To m_Root.FindNode(AIndex + 1).ChildrenCount
+                ATJXSMOD = 0
                 nIndex = Int(.Cell(i + AIndex, 5).Tag)
                 If ParentIndex > nIndex Then
                     For Count = nIndex + 1 To 19
@@ -869,15 +877,15 @@ Public Class ZT_LSLQBid
                 End If
 
             Next
-            ' Both summary rows carry SectionTotal, which leaves out measures and other totals.
-            ' Example: sections of 100 and 50 plus measures of 20 give 150 on both rows.
+            ' The unit-project row carries SectionTotal, which leaves out measures and other totals.
+            ' Example: sections of 100 and 50 plus measures of 20 give 150 on that row.
             AStrSql = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             AStrSql = AStrSql & "('" & ZT_PGuid & "','" & SqlText(.Cell(1, 1).Tag) & "',1,'单位工程'," & SectionTotal & ")"
             CNN.Execute(AStrSql)
 
             TempTotal = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             AStrSql = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            AStrSql = AStrSql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & SectionTotal & ")"
+            AStrSql = AStrSql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & TempTotal & ")"
             CNN.Execute(AStrSql)
 
         End With
@@ -1325,7 +1333,7 @@ Public Class ZT_LSLQBid
                     Count = 1
 
 
-                    QuotaID = .Cell(ItemIndex, 1).Tag
+                    QuotaID = .Cell(ANode.Parent.AbsIndex - 1, 1).Tag
 
                     Jobcontent = .Cell(ItemIndex, 41).Text
 
@@ -1649,7 +1657,7 @@ Public Class ZT_LSLQBid
                 AStrSql = AStrSql & ",'" & BaseCal(8) & "'," & BaseCal(9) & "," & BaseCal(10) & "," & BaseCal(11)
                 AStrSql = AStrSql & ",'" & BaseCal(12) & "'," & BaseCal(13) & "," & BaseCal(14) & "," & BaseCal(15)
                 AStrSql = AStrSql & ",'" & BaseCal(16) & "'," & BaseCal(17) & "," & BaseCal(18) & "," & BaseCal(19)
-                AStrSql = AStrSql & ",'" & BaseCal(20) & "'," & BaseCal(21) & "," & BaseCal(22) & "," & BaseCal(23)
+                AStrSql = AStrSql & ",'" & BaseCal(20) & "'," & BaseCal(21) & "," & BaseCal(23) & "," & BaseCal(22)
                 AStrSql = AStrSql & "," & AGrid.Cell(ItemIndex, 10).DoubleValue & ",'" & SqlText(AGrid.Cell(ItemIndex, 7).Text) & "')"
 
                 CNN.Execute(AStrSql)
