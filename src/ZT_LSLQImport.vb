@@ -31,6 +31,10 @@ Public Class ZT_LSLQImport
         ' here. Later failures just clear mysuccess, so every missing node is reported before the
         ' final failure message.
         If ImportTenderFile() = False Then
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
         ImportManageNode()
@@ -129,6 +133,7 @@ Public Class ZT_LSLQImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -275,7 +280,7 @@ Public Class ZT_LSLQImport
                 ' Only type "2" rows carry a quantity. A null amount leaves the cell empty rather
                 ' than 0.
                 If RSTBudgetNode.Fields("buno_Type").Value.ToString = "2" Then                         '费用编号
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTBudgetNode.Fields("buno_Amount").Value), "", Val(RSTBudgetNode.Fields("buno_Amount").Value))             'GCL
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTBudgetNode.Fields("buno_Amount").Value), "", CStr(Val(RSTBudgetNode.Fields("buno_Amount").Value)))             'GCL
                 End If
                 If RSTBudgetNode.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -358,7 +363,7 @@ Public Class ZT_LSLQImport
                 .Cell(.Rows - 1, 10).Text = RSTBudgetNode.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RSTBudgetNode.Fields("meno_JobContent").Value.ToString '工程或费用名称 XMMC
                 If RSTBudgetNode.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTBudgetNode.Fields("meno_Amount").Value), "", Val(RSTBudgetNode.Fields("meno_Amount").Value))             'GCL
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTBudgetNode.Fields("meno_Amount").Value), "", CStr(Val(RSTBudgetNode.Fields("meno_Amount").Value)))             'GCL
                 End If
 
                 .Cell(.Rows - 1, 20).Text = RSTBudgetNode.Fields("meno_Memo").Value.ToString
@@ -403,7 +408,7 @@ Public Class ZT_LSLQImport
                     .Cell(.Rows - 1, 5).Text = RSTBudgetNode.Fields("otno_Code").Value.ToString           '代码
                     .Cell(.Rows - 1, 6).Text = RSTBudgetNode.Fields("otno_Name").Value.ToString           '名称
                     .Cell(.Rows - 1, 10).Text = RSTBudgetNode.Fields("otno_Unit").Value.ToString          '单位
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTBudgetNode.Fields("otno_Amount").Value), "", Val(RSTBudgetNode.Fields("otno_Amount").Value))             'GCL
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTBudgetNode.Fields("otno_Amount").Value), "", CStr(Val(RSTBudgetNode.Fields("otno_Amount").Value)))             'GCL
                     .Cell(.Rows - 1, 15).Text = RSTBudgetNode.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = RSTBudgetNode.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = RSTBudgetNode.Fields("otno_Memo").Value.ToString           '备注
@@ -456,7 +461,7 @@ Public Class ZT_LSLQImport
                         .Cell(RowBasicListImporting, 3).Text = RSTBasicList.Fields.Item("bali_Spec").Value.ToString
                         .Cell(RowBasicListImporting, 4).Text = RSTBasicList.Fields.Item("bali_Unit").Value.ToString
                         .Cell(RowBasicListImporting, 8).Text = RSTBasicList.Fields.Item("bali_Price").Value.ToString
-                        If Val(RSTBasicList.Fields.Item("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RSTBasicList.Fields.Item("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(RowBasicListImporting, 7).Text = RSTBasicList.Fields.Item("bali_PriceHyder").Value.ToString
                         End If
 
@@ -480,7 +485,7 @@ Public Class ZT_LSLQImport
                     .Cell(.Rows - 1, 3).Text = RSTBasicList.Fields.Item("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RSTBasicList.Fields.Item("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RSTBasicList.Fields.Item("bali_Price").Value.ToString
-                    If Val(RSTBasicList.Fields.Item("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RSTBasicList.Fields.Item("bali_PriceHyder").Value.ToString) <> 0 Then
                         ' After the For loop RowBasicListImporting holds the old row count, which
                         ' after AddItem is the index of the new row, so this line and the lock
                         ' below act on the appended row.
@@ -491,6 +496,7 @@ Public Class ZT_LSLQImport
                     If RSTBasicList.Fields.Item("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = RSTBasicList.Fields.Item("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = CStr(1)
                     End If
                     .Row(RowBasicListImporting).Locked = True
                 End If
@@ -530,6 +536,7 @@ Public Class ZT_LSLQImport
         sql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(sql, CNN, 3, 1)
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
         FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
     End Function
 End Class
