@@ -63,6 +63,7 @@ Public Class ZT_LSLQTender
         FileCopy(ZT_MbPath, ZT_TempPath)
         '连接数据库
         connectdatebase()
+        Try
         '导出项目划分表
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -129,11 +130,14 @@ Public Class ZT_LSLQTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
+        Finally
         ' The connection is closed before the copy so that every insert is already in the temp
         ' file when it is copied.
         Closeconnectdatebase()
+        End Try
         FileCopy(ZT_TempPath, SavePath)
         Tenderfrm.ProgressBar1.Value = 100
         ' The temp file is deleted only on success. On failure it is left behind and the form
