@@ -93,14 +93,18 @@ Public Class ZT_LSLQUpdateTender
         End If
 
         FXMQD.GridM.AutoRedraw = False
-        ' Keeps the header and row 1, which ImportManageNode fills. Every imported row is appended
-        ' below them.
-        FXMQD.GridM.Rows = 2
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' ImportTenderFile also re-reads ZT_PGuid and rejects a tender whose region differs from
         ' the template's ZT_AreaID.
-        If Not ImportTenderFile() Then Exit Sub
+        If Not ImportTenderFile() Then
+            FXMQD.GridM.AutoRedraw = True
+            ModuleZTcontrol.Closeconnectdatebase()
+            Exit Sub
+        End If
+        ' Keeps the header and row 1, which ImportManageNode fills. Every imported row is appended
+        ' below them.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()    '工程信息
 
         '导入项目划分（导入矩阵）
@@ -264,12 +268,12 @@ Public Class ZT_LSLQUpdateTender
                     If .Cell(k, 15).Text = "" Then .Cell(k, 15).Text = AGrid.Cell(ARow, 15).Text
                     If .Cell(k, 16).Text = "" Then .Cell(k, 16).Text = AGrid.Cell(ARow, 16).Text
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
-                        If AGrid.Cell(k, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(k, 15).Tag, 0) Then
+                        If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) Then
                             .Cell(k, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(k, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
                     ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then '引用基数
-                        If AGrid.Cell(k, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(k, 15).Tag, 1) Then
+                        If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) Then
                             .Cell(k, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(k, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
@@ -297,12 +301,16 @@ Public Class ZT_LSLQUpdateTender
         With FXMQD.GridM
             '找到当前行
             tmplevel = .Cell(ANewRow, 5).Tag
+            k = .Rows
             For j = ANewRow + 1 To .Rows - 1
-                k = j
-                If Val(.Cell(j, 5).Tag) <= tmplevel Then Exit For
+                If Val(.Cell(j, 5).Tag) <= tmplevel Then k = j : Exit For
 
             Next
-            .InsertRow(k, 1)
+            If k = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(k, 1)
+            End If
 
             For j = 1 To .Cols - 1
                 .Cell(k, j).Text = AGrid.Cell(ARow, j).Text
@@ -405,6 +413,7 @@ Public Class ZT_LSLQUpdateTender
 
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         ImportManageNode = True
@@ -542,7 +551,7 @@ Public Class ZT_LSLQUpdateTender
                 .Cell(.Rows - 1, 10).Text = RST.Fields("buno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RST.Fields("buno_JobContent").Value.ToString
                 If RST.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("buno_Amount").Value), "", CStr(Val(RST.Fields("buno_Amount").Value)))
                 End If
 
                 If RST.Fields("buno_BudgetType").Value.ToString = "1" Then
@@ -630,7 +639,7 @@ Public Class ZT_LSLQUpdateTender
                 .Cell(.Rows - 1, 19).Text = RST.Fields("meno_JobContent").Value.ToString
 
                 If RST.Fields("meno_Type").Value.ToString = "2" Then '按总额
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("meno_Amount").Value), "", Val(RST.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("meno_Amount").Value), "", CStr(Val(RST.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = RST.Fields("meno_Memo").Value.ToString
             End With
@@ -675,7 +684,7 @@ Public Class ZT_LSLQUpdateTender
                 .Cell(.Rows - 1, 6).Text = RST.Fields("otno_Name").Value.ToString
 
                 .Cell(.Rows - 1, 10).Text = RST.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("otno_Amount").Value), "", Val(RST.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("otno_Amount").Value), "", CStr(Val(RST.Fields("otno_Amount").Value)))
                 .Cell(.Rows - 1, 15).Text = RST.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = RST.Fields("otno_Total").Value.ToString
                 .Cell(.Rows - 1, 20).Text = RST.Fields("otno_Memo").Value.ToString
@@ -696,17 +705,17 @@ Public Class ZT_LSLQUpdateTender
         SQLStr = "select * from td_BasicList   "
         If Rst.State = 1 Then Rst.Close()
         With FCLK.GRID1
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next i
+            .AutoRedraw = True
+            .Refresh()
             Rst.Open(SQLStr, CNN)
             Do While Not Rst.EOF
                 ystr = False
                 '查找
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next i
-                .AutoRedraw = True
-                .Refresh()
 
                 For i = 1 To .Rows - 1
                     ' Materials are matched by code in column 1. Every matching row is updated and
@@ -716,7 +725,7 @@ Public Class ZT_LSLQUpdateTender
                         .Cell(i, 3).Text = Rst.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = Rst.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = Rst.Fields("bali_Price").Value.ToString
-                        If Val(Rst.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(Rst.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = Rst.Fields("bali_PriceHyder").Value.ToString
                         End If
 
@@ -742,7 +751,7 @@ Public Class ZT_LSLQUpdateTender
                     .Cell(.Rows - 1, 3).Text = Rst.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = Rst.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = Rst.Fields("bali_Price").Value.ToString
-                    If Val(Rst.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(Rst.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = Rst.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = Rst.Fields("bali_Memo").Value.ToString
@@ -798,13 +807,14 @@ Public Class ZT_LSLQUpdateTender
 
 
     Function Getzbbzsm() As String
-        ' Errors are suppressed, so a missing memo leaves the text box as it was.
+        ' Errors are suppressed, so a missing memo leaves the text box empty.
         On Error Resume Next
         Dim SQLStr$
 
         SQLStr = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(SQLStr, CNN)
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
         FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
 
     End Function
