@@ -32,8 +32,14 @@ Public Class ZT_LSQYImport
         My.Forms.Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         My.Forms.Tenderfrm.ProgressBar1.Value = 20
         ' A failed project or region check returns here before the end of this method, so the
-        ' locking, success message, connection close and temp-file delete below do not run.
-        If Not ImportTenderFile() Then Exit Sub
+        ' locking and success message below do not run.
+        If Not ImportTenderFile() Then
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         ImportManageNode()
 
         My.Forms.Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -109,14 +115,15 @@ Public Class ZT_LSQYImport
         RST.Open(SQL, CNN, 3, 1)
         If RST.RecordCount > 0 Then
             With FXMQD.GridM
-                ' Row 1 gets the professional node's ID. A missing node only shows a warning,
-                ' because this function always returns True.
+                ' Row 1 gets the professional node's ID. A missing node shows a warning and
+                ' clears mysuccess; this function always returns True.
                 .Cell(1, 1).Tag = RST.Fields("mano_ManageNodeID").Value.ToString()
                 .Cell(1, 20).Tag = 1
                 .Cell(1, 22).Tag = 1
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -256,7 +263,7 @@ Public Class ZT_LSQYImport
                 ' A quantity is filled in only for type "2" rows. A null amount shows as an empty
                 ' cell.
                 If RST1.Fields("buno_Type").Value.ToString() = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("buno_Amount").Value), "", Val(RST1.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST1.Fields("buno_Amount").Value), "", CStr(Val(RST1.Fields("buno_Amount").Value)))
                 End If
                 If RST1.Fields("buno_BudgetType").Value.ToString() = "1" Then '暂定价
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -323,7 +330,7 @@ m1:             .Cell(.Rows - 1, 20).Text = RST1.Fields("buno_Memo").Value.ToStr
                 .Cell(.Rows - 1, 10).Text = RST1.Fields("meno_Unit").Value.ToString()
                 .Cell(.Rows - 1, 19).Text = RST1.Fields("meno_JobContent").Value.ToString()
                 If RST1.Fields("meno_Type").Value.ToString() = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("meno_Amount").Value), "", Val(RST1.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST1.Fields("meno_Amount").Value), "", CStr(Val(RST1.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = RST1.Fields("meno_Memo").Value.ToString()
                 Select Case RST1.Fields("meno_BudgetType").Value.ToString()
@@ -369,7 +376,7 @@ m1:             .Cell(.Rows - 1, 20).Text = RST1.Fields("buno_Memo").Value.ToStr
                 .Cell(.Rows - 1, 5).Text = RST1.Fields("otno_Code").Value.ToString()
                 .Cell(.Rows - 1, 6).Text = RST1.Fields("otno_Name").Value.ToString()
                 .Cell(.Rows - 1, 10).Text = RST1.Fields("otno_Unit").Value.ToString()
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("otno_Amount").Value), "", Val(RST1.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST1.Fields("otno_Amount").Value), "", CStr(Val(RST1.Fields("otno_Amount").Value)))
                 .Cell(.Rows - 1, 15).Text = RST1.Fields("otno_Price").Value.ToString()
                 .Cell(.Rows - 1, 17).Text = RST1.Fields("otno_Total").Value.ToString()
                 .Cell(.Rows - 1, 20).Text = RST1.Fields("otno_Memo").Value.ToString()
@@ -418,7 +425,7 @@ m1:             .Cell(.Rows - 1, 20).Text = RST1.Fields("buno_Memo").Value.ToStr
                         .Cell(i, 4).Text = RST1.Fields("bali_Unit").Value.ToString()
                         .Cell(i, 8).Text = RST1.Fields("bali_Price").Value.ToString()
                         ' A zero or missing adjusted price leaves column 7 as the template had it.
-                        If Val(RST1.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString() '有修改
+                        If Val(RST1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString() '有修改
                         .Cell(i, GRID_COL("备注")).Text = RST1.Fields("bali_Memo").Value.ToString()
                         ' Only state "2" materials are flagged as provisional, get the tender
                         ' material ID, and are set as main material.
@@ -438,11 +445,12 @@ m1:             .Cell(.Rows - 1, 20).Text = RST1.Fields("buno_Memo").Value.ToStr
                     .Cell(.Rows - 1, 3).Text = RST1.Fields("bali_Spec").Value.ToString()
                     .Cell(.Rows - 1, 4).Text = RST1.Fields("bali_Unit").Value.ToString()
                     .Cell(.Rows - 1, 8).Text = RST1.Fields("bali_Price").Value.ToString()
-                    If Val(RST1.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString() '有修改
+                    If Val(RST1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString() '有修改
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RST1.Fields("bali_Memo").Value.ToString()
                     If RST1.Fields("bali_State").Value.ToString() = "2" Then '材料状态2为暂定材料
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = RST1.Fields("bali_BasicListID").Value.ToString() '存储招标基础材料id,用于判断定位
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1 '设定主材
                     End If
                     .Row(i).Locked = True '很重要：设置被招标文件修改过的基础材料行为锁定状态....!!!!
                 End If
@@ -480,8 +488,8 @@ m1:             .Cell(.Rows - 1, 20).Text = RST1.Fields("buno_Memo").Value.ToStr
 
         If RST.State = 1 Then RST.Close()
         RST.Open(SQL, CNN, 3, 1)
-        ' If the read fails, the assignment is skipped and the text box keeps its previous
-        ' content.
+        ' If the read fails, the assignment is skipped and the text box stays empty.
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
         FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
     End Function
 End Class
