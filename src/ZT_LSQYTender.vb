@@ -56,6 +56,7 @@ Public Class ZT_LSQYTender
         FileCopy(ZT_MbPath, ZT_TempPath)
 
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -129,12 +130,15 @@ Public Class ZT_LSQYTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
 
         Tenderfrm.ProgressBar1.Value = 90
 
         ' Close the connection before copying, so the copy is taken of the finished temp database.
-        Closeconnectdatebase()
+        Finally
+            Closeconnectdatebase()
+        End Try
 
         FileCopy(ZT_TempPath, myPath)
 
@@ -702,7 +706,7 @@ Public Class ZT_LSQYTender
             myTotal = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
 
             MySql = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            MySql = MySql & "('" & ZT_PGuid & "','" & "00000000-0000-0000-0000-000000000000" & "',1,'整体工程'," & myTotalDirect
+            MySql = MySql & "('" & ZT_PGuid & "','" & "00000000-0000-0000-0000-000000000000" & "',1,'整体工程'," & myTotal
             MySql = MySql & ")"
             CNN.Execute(MySql)
         End With
