@@ -93,17 +93,17 @@ Public Class ZT_LSQYUpdateTender
             Exit Sub
         End If
 
-        FXMQD.GridM.AutoRedraw = False
-        ' Keeps the header and row 1. ImportManageNode writes the root tags into row 1, and every
-        ' section is appended below it.
-        FXMQD.GridM.Rows = 2
-
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' Also rejects a tender whose area ID differs from ZT_AreaID.
         If ImportTenderFile() = False Then
+            Closeconnectdatebase()
             Exit Sub
         End If
+        FXMQD.GridM.AutoRedraw = False
+        ' Keeps the header and row 1. ImportManageNode writes the root tags into row 1, and every
+        ' section is appended below it.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
 
 
@@ -262,12 +262,12 @@ Public Class ZT_LSQYUpdateTender
                         ' The reference text in column 23 and its IDs in column 15 are copied only
                         ' when SearchRowIDExist accepts the IDs; otherwise the rebuilt row keeps
                         ' what the import gave it.
-                        If Not (AGrid.Cell(i, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 0) Then
+                        If Not (AGrid.Cell(ARow, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) Then
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
                     ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then
-                        If Not (AGrid.Cell(i, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 1) Then
+                        If Not (AGrid.Cell(ARow, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) Then
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
@@ -293,14 +293,19 @@ Public Class ZT_LSQYUpdateTender
             ' that is, at the end of its block. The new row's level is ANewRow's level plus
             ' Alevel.
             apreDjLsh = .Cell(ANewRow, 5).Tag
+            ainsertRow = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                ainsertRow = i
                 If Val(.Cell(i, 5).Tag) <= apreDjLsh Then
+                    ainsertRow = i
                     Exit For
                 End If
             Next i
 
-            .InsertRow(ainsertRow, 1)
+            If ainsertRow = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(ainsertRow, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(ainsertRow, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(ainsertRow, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -383,8 +388,9 @@ Public Class ZT_LSQYUpdateTender
             End With
         Else
             ' Returns True even when the type-1 node is missing, so the caller carries on with row
-            ' 1 untagged.
+            ' 1 untagged, but the update is marked failed.
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
 
         End If
         RST.Close()
@@ -533,7 +539,7 @@ Public Class ZT_LSQYUpdateTender
                 If RST2.Fields("buno_Type").Value.ToString = "2" Then
                     ' Only rows of buno_Type "2" get a quantity; a null amount leaves the cell
                     ' empty.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST2.Fields("buno_Amount").Value), "", Val(RST2.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST2.Fields("buno_Amount").Value), "", CStr(Val(RST2.Fields("buno_Amount").Value)))
                 End If
                 If RST2.Fields("buno_BudgetType").Value.ToString = "1" Then
                     '暂定价
@@ -612,7 +618,7 @@ Public Class ZT_LSQYUpdateTender
 
                 .Cell(.Rows - 1, 19).Text = RST2.Fields("meno_JobContent").Value.ToString
                 If RST2.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST2.Fields("meno_Amount").Value), "", Val(RST2.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST2.Fields("meno_Amount").Value), "", CStr(Val(RST2.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = RST2.Fields("meno_Memo").Value.ToString
             End With
@@ -650,7 +656,7 @@ Public Class ZT_LSQYUpdateTender
                     .Cell(.Rows - 1, 3).Text = RST2.Fields("otno_Idx").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RST2.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RST2.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST2.Fields("otno_Amount").Value), "", Val(RST2.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST2.Fields("otno_Amount").Value), "", CStr(Val(RST2.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = RST2.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = RST2.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = RST2.Fields("otno_Memo").Value.ToString
@@ -677,13 +683,13 @@ Public Class ZT_LSQYUpdateTender
 
         With FCLK.GRID1
             RST2.Open(Sqlstr, CNN)
+            For i = 1 To .Rows - 1
+                .Cell(i, Module5.GRID_COL("暂定材料")).Text = ""
+                .Cell(i, Module5.GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
             Do While Not RST2.EOF
                 bSearch = False
-                For i = 1 To .Rows - 1
-                    .Cell(i, Module5.GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, Module5.GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
                 .AutoRedraw = True
                 .Refresh()
                 ' Matching is by material code in column 1. A matched row is overwritten and
@@ -694,7 +700,7 @@ Public Class ZT_LSQYUpdateTender
                         .Cell(i, 3).Text = RST2.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RST2.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RST2.Fields("bali_Price").Value.ToString
-                        If Val(RST2.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RST2.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RST2.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, Module5.GRID_COL("备注")).Text = RST2.Fields("bali_Memo").Value.ToString
@@ -720,7 +726,7 @@ Public Class ZT_LSQYUpdateTender
                     .Cell(.Rows - 1, 3).Text = RST2.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RST2.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RST2.Fields("bali_Price").Value.ToString
-                    If Val(RST2.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RST2.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RST2.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, Module5.GRID_COL("备注")).Text = RST2.Fields("bali_Memo").Value.ToString
@@ -770,7 +776,7 @@ Public Class ZT_LSQYUpdateTender
 
     End Sub
     Public Function Getzbbzsm() As String
-        ' If the project or its memo is missing, the error is skipped and the box keeps its text.
+        ' If the project or its memo is missing, the error is skipped and the box stays empty.
         On Error Resume Next
         Dim Sqlstr As String = "select * from td_Project "
         If RST.State = 1 Then
@@ -778,6 +784,7 @@ Public Class ZT_LSQYUpdateTender
         End If
         RST.Open(Sqlstr, CNN, 3, 1)
 
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
         FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
 
     End Function
