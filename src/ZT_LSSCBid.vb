@@ -55,6 +55,7 @@ Public Class ZT_LSSCBid
         ' The template is copied fresh before the connection is opened.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
         OutProject()
@@ -110,6 +111,7 @@ Public Class ZT_LSSCBid
 
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
 
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
@@ -142,6 +144,10 @@ Public Class ZT_LSSCBid
         OutMachineryAnalysis_Bid()
         UpdateBidFile()
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            Throw
+        End Try
 
         ' The connection is closed before the temporary database is copied, so the copy includes
         ' every insert and the file is no longer held open.
@@ -516,6 +522,7 @@ Public Class ZT_LSSCBid
                 End If
                 GuidArry(Hs) = .Cell(j + AIndex, 1).Tag
                 LevelIdxArry(Hs) = GetTreedxIndex(LevelIdxArry(Hs - 1), Hss)
+                ABlevel = 0
                 If (Not .Cell(j + AIndex, 3).Text = "") And (Not .Cell(j + AIndex, 6).Text = "") And .Cell(j + AIndex, 12).Text = "" Then
                     ABlevel = 1
                 ElseIf (Not .Cell(j + AIndex, 3).Text = "") And (Not .Cell(j + AIndex, 6).Text = "") And (Not .Cell(j + AIndex, 12).Text = "") And Not DEMC(.Cell(j + AIndex, 23).Text) Then
@@ -731,8 +738,8 @@ Public Class ZT_LSSCBid
     End Function
     ''' <summary>
     ''' Writes cost-summary rows: type 1 per permanent-works section keyed by its GUID, and types 2
-    ''' and 3 for temporary and other works under the all-zero ID. The unit-project and
-    ''' whole-project rows carry only the summed type-1 totals.
+    ''' and 3 for temporary and other works under the all-zero ID. The unit-project row carries
+    ''' only the summed type-1 totals, the whole-project row row 1's total.
     ''' </summary>
     Public Function OutCostSum() As Boolean
         Dim i As Integer
@@ -773,7 +780,7 @@ Public Class ZT_LSSCBid
             ffk = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             mySQL = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             mySQL = mySQL & "('" & ZT_PGuid & "','" & "00000000-0000-0000-0000-000000000000',1,'" & "整体工程',"
-            mySQL = mySQL & fgjzj & ")"
+            mySQL = mySQL & ffk & ")"
             CNN.Execute(mySQL)
         End With
         Return True
@@ -1194,7 +1201,7 @@ Public Class ZT_LSSCBid
                     ' permanent-works section are exported.
                     If DEMC(.Cell(i, 23).Text) And Not LamanageGuid = "" Then
                         NH = 1
-                        LbudNodeGuid = .Cell(i, 1).Tag
+                        LbudNodeGuid = .Cell(myJobNode.Parent.AbsIndex - 1, 1).Tag
                         LFSXXX = .Cell(i, 41).Text
                         If .Cell(i, 12).DoubleValue = 0 Then
                             jgd = 1
