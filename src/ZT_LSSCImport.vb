@@ -47,7 +47,12 @@ Public Class ZT_LSSCImport
 
         ' Only a failure here stops the import outright, before any grid rows are added. A missing
         ' discipline node just marks the import as failed and carries on.
-        If Not ImportTenderFile() Then Exit Sub
+        If Not ImportTenderFile() Then
+            FXMQD.GridM.AutoRedraw = True
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         avalue = GetGuidByAtype(1)
@@ -149,6 +154,7 @@ Public Class ZT_LSSCImport
             FXMQD.GridM.Cell(1, 22).Tag = 1
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -294,7 +300,7 @@ Public Class ZT_LSSCImport
                 If RSTsoure.Fields("buno_Type").Value.ToString = "2" Then
                     ' A quantity is filled only for type "2" rows. A null amount leaves the cell
                     ' empty rather than 0.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTsoure.Fields("buno_Amount").Value), "", Val(RSTsoure.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTsoure.Fields("buno_Amount").Value), "", CStr(Val(RSTsoure.Fields("buno_Amount").Value)))
                 End If
                 If RSTsoure.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -371,7 +377,7 @@ Public Class ZT_LSSCImport
                 .Cell(.Rows - 1, 10).Text = RSTsoure.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RSTsoure.Fields("meno_JobContent").Value.ToString
                 If RSTsoure.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTsoure.Fields("meno_Amount").Value), "", Val(RSTsoure.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTsoure.Fields("meno_Amount").Value), "", CStr(Val(RSTsoure.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = RSTsoure.Fields("meno_Memo").Value.ToString
             End With
@@ -417,7 +423,7 @@ Public Class ZT_LSSCImport
                 .Cell(.Rows - 1, 5).Text = RSTsoure.Fields("otno_Code").Value.ToString
                 .Cell(.Rows - 1, 6).Text = RSTsoure.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RSTsoure.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTsoure.Fields("otno_Amount").Value), "", Val(RSTsoure.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTsoure.Fields("otno_Amount").Value), "", CStr(Val(RSTsoure.Fields("otno_Amount").Value)))
                 .Cell(.Rows - 1, 15).Text = RSTsoure.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = RSTsoure.Fields("otno_Total").Value.ToString
 
@@ -479,7 +485,7 @@ Public Class ZT_LSSCImport
                         .Cell(i, 3).Text = RSTsoure.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RSTsoure.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RSTsoure.Fields("bali_Price").Value.ToString
-                        If Val(RSTsoure.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RSTsoure.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RSTsoure.Fields("bali_PriceHyder").Value.ToString
                         End If
 
@@ -504,7 +510,7 @@ Public Class ZT_LSSCImport
                     .Cell(.Rows - 1, 3).Text = RSTsoure.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RSTsoure.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RSTsoure.Fields("bali_Price").Value.ToString
-                    If Val(RSTsoure.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RSTsoure.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RSTsoure.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RSTsoure.Fields("bali_Memo").Value.ToString
@@ -512,6 +518,7 @@ Public Class ZT_LSSCImport
                     If RSTsoure.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = RSTsoure.Fields("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1
 
                     End If
                     .Row(i).Locked = True
@@ -567,7 +574,8 @@ Public Class ZT_LSSCImport
         End If
         RST.Open(stsql, CNN, 3, 1)
         ' The project memo fills the description box. If no project row exists, the error is
-        ' ignored and the box is left unchanged.
+        ' ignored and the box is left empty.
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
         FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
     End Function
 End Class
