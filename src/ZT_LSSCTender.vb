@@ -42,6 +42,7 @@ Public Class ZT_LSSCTender
         ' inserts run against CNN.
         FileCopy(ZT_MbPath, ZT_TempPath)
         Call connectdatebase()
+        Try
 
         '导出项目信息
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
@@ -111,12 +112,15 @@ Public Class ZT_LSSCTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        Call OutCostSum()
         Call UpdateTenderFile()
 
         Tenderfrm.ProgressBar1.Value = 90
+        Finally
         ' The connection is closed before the temp file is copied. The copy to the chosen path
         ' happens whether or not the export succeeded.
         Call Closeconnectdatebase()
+        End Try
         FileCopy(ZT_TempPath, newpath)
 
         Tenderfrm.ProgressBar1.Value = 100
@@ -509,7 +513,7 @@ Public Class ZT_LSSCTender
             '添加 标段节点
             sSql = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             sSql = sSql & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            sSql = sSql & "('" & ZT_PGuid & "','" & selGuid & "','" & .Cell(AIndex, 1).Tag & "','','001001','" & SqlText(.Cell(AIndex, 3).Text)
+            sSql = sSql & "('" & ZT_PGuid & "','" & selGuid & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text)
             sSql = sSql & "','" & SqlText(.Cell(AIndex, 6).Text)
             sSql = sSql & "','" & SqlText(.Cell(AIndex, 10).Text) & "','1'"
             sSql = sSql & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
@@ -661,15 +665,15 @@ Public Class ZT_LSSCTender
                 End If
             Next
 
-            ' The unit-project row and the whole-project row both carry UnWorkTotal. For example,
-            ' sections with 100+20 and 50+0 give 170.
+            ' The unit-project row carries UnWorkTotal. For example, sections with 100+20 and 50+0
+            ' give 170. The whole-project row carries row 1's total.
             sSql = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             sSql = sSql & "('" & ZT_PGuid & "','" & .Cell(1, 1).Tag & "',1,'单位工程'," & UnWorkTotal & ")"
             CNN.Execute(sSql)
 
             Total = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             sSql = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            sSql = sSql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & UnWorkTotal & ")"
+            sSql = sSql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & Total & ")"
             CNN.Execute(sSql)
 
         End With
