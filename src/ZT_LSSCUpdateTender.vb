@@ -68,14 +68,15 @@ Public Class ZT_LSSCUpdateTender
             Closeconnectdatebase()
             Exit Sub
         End If
-        FXMQD.GridM.AutoRedraw = False
-        ' Row 0 is the header, and row 1 is kept for the manage node that ImportManageNode fills.
-        FXMQD.GridM.Rows = 2
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
+            Closeconnectdatebase()
             Exit Sub
         End If
+        FXMQD.GridM.AutoRedraw = False
+        ' Row 0 is the header, and row 1 is kept for the manage node that ImportManageNode fills.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()   '导入管理节点
         Dim Abc As String
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -249,13 +250,18 @@ Public Class ZT_LSSCUpdateTender
             ' just past the parent's subtree. Children copied one after another therefore keep
             ' their order. Example: a parent at row 10 with level 3, rows 11 and 12 at level 4,
             ' and row 13 at level 3 gives an insert at row 13.
+            Althat = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                Althat = i
                 If Val(.Cell(i, 5).Tag) <= Alevel0 Then
+                    Althat = i
                     Exit For
                 End If
             Next
-            .InsertRow(Althat, 1)
+            If Althat = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(Althat, 1)
+            End If
             With AGrid
                 For i = 1 To FXMQD.GridM.Cols - 1
                     FXMQD.GridM.Cell(Althat, i).Text = .Cell(ARow, i).Text
@@ -310,7 +316,8 @@ Public Class ZT_LSSCUpdateTender
          If RST.State = ADODB.ObjectStateEnum.adStateOpen Then RST.Close()
         RST.Open(strsql, CNN, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         With FXMQD.GridM
-            ' A missing node only shows a message, and the function still returns True.
+            ' A missing node shows a message and marks the update failed; the function still
+            ' returns True.
             If RST.RecordCount > 0 Then
                 .Cell(1, 1).Tag = RST.Fields("mano_ManageNodeID").Value.ToString
                 ' The root gets the same tags in columns 20 and 22 as the imported rows.
@@ -318,6 +325,7 @@ Public Class ZT_LSSCUpdateTender
                 .Cell(1, 22).Tag = 1
             Else
                 MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+                mysuccess = False
             End If
         End With
         
@@ -438,7 +446,7 @@ Public Class ZT_LSSCUpdateTender
                 ' The amount is taken only for rows of type 2, and other rows leave column 12
                 ' empty.
                 If RST.Fields("buno_Type").Value.ToString = "2" Then   '结构中添加项目
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("buno_Amount").Value), "", CStr(Val(RST.Fields("buno_Amount").Value)))
                 End If
 
                 If RST.Fields("buno_BudgetType").Value.ToString = "1" Then      '添加暂定价项目，将单价，合价写入备注框
@@ -512,7 +520,7 @@ Public Class ZT_LSSCUpdateTender
                 .Cell(.Rows - 1, 10).Text = RST.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RST.Fields("meno_JobContent").Value.ToString
                 If RST.Fields("meno_Type").Value.ToString = "2" Then   '结构中添加项目
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("meno_Amount").Value), "", Val(RST.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("meno_Amount").Value), "", CStr(Val(RST.Fields("meno_Amount").Value)))
                 End If
                
                 .Cell(.Rows - 1, 20).Text = RST.Fields("meno_Memo").Value.ToString
@@ -555,7 +563,7 @@ Public Class ZT_LSSCUpdateTender
                 .Cell(.Rows - 1, 3).Text = RST.Fields("otno_Idx").Value.ToString
                 .Cell(.Rows - 1, 6).Text = RST.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RST.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("otno_Amount").Value), "", Val(RST.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("otno_Amount").Value), "", CStr(Val(RST.Fields("otno_Amount").Value)))
                 .Cell(.Rows - 1, 15).Text = RST.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = RST.Fields("otno_Total").Value.ToString
                 .Cell(.Rows - 1, 20).Text = RST.Fields("otno_Memo").Value.ToString
@@ -607,16 +615,16 @@ Public Class ZT_LSSCUpdateTender
         Dim myGrid As FlexCell.Grid
         myGrid = FCLK.GRID1
         RST.Open(strsql, CNN, ADODB.CursorTypeEnum.adOpenUnspecified, ADODB.LockTypeEnum.adLockUnspecified)
+        For i = 1 To myGrid.Rows - 1
+            myGrid.Cell(i, GRID_COL("暂定材料")).Text = ""     '清空暂定材料信息
+            myGrid.Cell(i, GRID_COL("招标材料GUID")).Text = ""
+
+            myGrid.Locked = False
+        Next
+        myGrid.AutoRedraw = True
+        myGrid.Refresh()
         While (Not RST.EOF)
             letexit = False
-            For i = 1 To myGrid.Rows - 1
-                myGrid.Cell(i, GRID_COL("暂定材料")).Text = ""     '清空暂定材料信息
-                myGrid.Cell(i, GRID_COL("招标材料GUID")).Text = ""
-
-                myGrid.Locked = False
-            Next
-            myGrid.AutoRedraw = True
-            myGrid.Refresh()
             For i = 1 To myGrid.Rows - 1
                 ' Tender materials are matched to the list by the code in column 1, and every
                 ' matching row is updated and locked.
@@ -625,7 +633,7 @@ Public Class ZT_LSSCUpdateTender
                     myGrid.Cell(i, 3).Text = RST.Fields("bali_Spec").Value.ToString
                     myGrid.Cell(i, 4).Text = RST.Fields("bali_Unit").Value.ToString
                     myGrid.Cell(i, 8).Text = RST.Fields("bali_Price").Value.ToString
-                    If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         myGrid.Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                     End If
                     myGrid.Cell(i, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
@@ -647,7 +655,7 @@ Public Class ZT_LSSCUpdateTender
                 myGrid.Cell(myGrid.Rows - 1, 3).Text = RST.Fields("bali_Spec").Value.ToString
                 myGrid.Cell(myGrid.Rows - 1, 4).Text = RST.Fields("bali_Unit").Value.ToString
                 myGrid.Cell(myGrid.Rows - 1, 8).Text = RST.Fields("bali_Price").Value.ToString
-                If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                     myGrid.Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                 End If
                 myGrid.Cell(myGrid.Rows - 1, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
@@ -702,7 +710,8 @@ Public Class ZT_LSSCUpdateTender
         strsql = "select * from td_Project "
         If RST.State = ADODB.ObjectStateEnum.adStateOpen Then RST.Close()
         RST.Open(strsql, CNN, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
-        ' Errors are ignored, so a missing project row leaves the text box unchanged.
+        ' Errors are ignored, so a missing project row leaves the text box empty.
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
         FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
         Return rtstr
     End Function
