@@ -147,6 +147,7 @@ Public Class ZT_TZBid
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
 
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
@@ -535,6 +536,7 @@ Public Class ZT_TZBid
             size(coligno) = "001"
 
             For rowidx = 1 To m_Root.FindNode(AIndex + 1).ChildrenCount
+                Check1 = 0
 
                 i = Int(.Cell(rowidx + AIndex, 5).Tag)
                 If coligno > i Then
@@ -628,7 +630,7 @@ Public Class ZT_TZBid
 
             sqlstr1 = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             sqlstr1 = sqlstr1 & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            sqlstr = sqlstr1 & "('" & ZT_PGuid & "','" & OMGuid & "','" & SqlText(.Cell(AIndex, 1).Tag) & "','','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
+            sqlstr = sqlstr1 & "('" & ZT_PGuid & "','" & OMGuid & "','" & SqlText(.Cell(AIndex, 1).Tag) & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
             sqlstr = sqlstr & ",'" & SqlText(.Cell(AIndex, 10).Text) & "','1'," & .Cell(AIndex, 15).DoubleValue
             sqlstr = sqlstr & "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
 
@@ -944,7 +946,7 @@ Public Class ZT_TZBid
             Total = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
 
             sqlstr = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            sqlstr = sqlstr & "('" & ZT_PGuid & "','" & "00000000-0000-0000-0000-000000000000',1,'整体工程'," & Totalsum & ")"
+            sqlstr = sqlstr & "('" & ZT_PGuid & "','" & "00000000-0000-0000-0000-000000000000',1,'整体工程'," & Total & ")"
 
             CNN.Execute(sqlstr)
 
@@ -979,7 +981,7 @@ Public Class ZT_TZBid
                 .Cell(i, 1).Text = "C0101" Or _
                 .Cell(i, 1).Text = "C0102" Or _
                 .Cell(i, 1).Text = "C0103" Or _
-                .Cell(i, 1).Text = "C01004" Or _
+                .Cell(i, 1).Text = "C0104" Or _
                 .Cell(i, 1).Text = "C0105" Or _
                 .Cell(i, 1).Text = "C0106" Or _
                 .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料" Then
