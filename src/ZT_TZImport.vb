@@ -26,17 +26,25 @@ Public Class ZT_TZImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
+        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        Tenderfrm.ProgressBar1.Value = 20
+        ' Only a failure here stops the import early. Each later step that fails just clears
+        ' mysuccess, so the remaining sections are still imported.
+        If Not ImportTenderFile() Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            If RST.State = 1 Then RST.Close()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         ' Redraw stays off for the whole import so each AddItem does not repaint. It is switched
         ' back on after the tree and levels are computed.
         FXMQD.GridM.AutoRedraw = False
         ' This keeps only rows 0 and 1. Row 1 is the root node that ImportManageNode tags, and
         ' every imported section is appended below it.
         FXMQD.GridM.Rows = 2
-        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        Tenderfrm.ProgressBar1.Value = 20
-        ' Only a failure here stops the import early. Each later step that fails just clears
-        ' mysuccess, so the remaining sections are still imported.
-        If Not ImportTenderFile() Then Exit Sub
         ImportManageNode()
 
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
