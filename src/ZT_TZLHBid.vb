@@ -75,6 +75,7 @@ Public Class ZT_TZLHBid
         FileCopy(ZT_MbPath, ZT_TempPath)
 
         Call connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
@@ -137,6 +138,7 @@ Public Class ZT_TZLHBid
 
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        Call OutCostSum()
 
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
@@ -178,7 +180,9 @@ Public Class ZT_TZLHBid
         Tenderfrm.ProgressBar1.Value = 95
 
         ' The connection is closed before the temp file is copied to Path.
-        Call Closeconnectdatebase()
+        Finally
+            Call Closeconnectdatebase()
+        End Try
 
         ' The temp file is copied to Path whether or not mysuccess is set. Only on success is the
         ' temp file deleted and the form closed and disposed.
@@ -552,6 +556,7 @@ Public Class ZT_TZLHBid
             ' The row-to-node mapping and the contiguous-subtree rule are the same as in
             ' OutBudgetNode.
             For jjj = 1 To m_Root.FindNode(AIndex + 1).ChildrenCount
+                AMaxNumber = 0
                 ALevel = Int(.Cell(jjj + AIndex, 5).Tag)
                 If ID > ALevel Then
                     For i = ALevel + 1 To 19
@@ -642,7 +647,7 @@ Public Class ZT_TZLHBid
             ' 向 td_OtherNode 表中插入一条节点信息
             ParentCodestr = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             ParentCodestr = ParentCodestr & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            ParentCodestr = ParentCodestr & "('" & ZT_PGuid & "','" & mzGUID & "','" & SqlText(.Cell(AIndex, 1).Tag) & "','','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
+            ParentCodestr = ParentCodestr & "('" & ZT_PGuid & "','" & mzGUID & "','" & SqlText(.Cell(AIndex, 1).Tag) & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
             ParentCodestr = ParentCodestr & ",'" & SqlText(.Cell(AIndex, 10).Text) & "','1',"
             ParentCodestr = ParentCodestr & .Cell(AIndex, 15).DoubleValue
             ParentCodestr = ParentCodestr & "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
@@ -842,7 +847,7 @@ Public Class ZT_TZLHBid
             CNN.Execute(ParentCodestr)
             a4 = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             ParentCodestr = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            ParentCodestr = ParentCodestr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & a5 & ")"
+            ParentCodestr = ParentCodestr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & a4 & ")"
             CNN.Execute(ParentCodestr)
         End With
 
@@ -869,7 +874,7 @@ Public Class ZT_TZLHBid
                 ' when its code is one of those listed. Listed codes appear even with zero usage.
                 If .Cell(i, GRID_COL("用量")).DoubleValue <> 0 Or .Cell(i, 1).Text = "C0030" Or .Cell(i, 1).Text = "C0031" Or _
                 .Cell(i, 1).Text = "C0100" Or .Cell(i, 1).Text = "C0101" Or .Cell(i, 1).Text = "C0102" Or .Cell(i, 1).Text = "C0103" Or _
-                .Cell(i, 1).Text = "C01004" Or .Cell(i, 1).Text = "C0105" Or .Cell(i, 1).Text = "C0106" Or .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料" Then
+                .Cell(i, 1).Text = "C0104" Or .Cell(i, 1).Text = "C0105" Or .Cell(i, 1).Text = "C0106" Or .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料" Then
                     CodeType = ModuleZTcontrol.GetBasictypeByCode(.Cell(i, 1).Text)
                     If .Cell(i, 1).Tag = "" Then
                         .Cell(i, 1).Tag = System.Guid.NewGuid().ToString().ToUpper()
@@ -1529,7 +1534,7 @@ Public Class ZT_TZLHBid
                     Astrcode = Astrcode & ",'" & Listctr(8) & "'," & Listctr(9) & "," & Listctr(10) & "," & Listctr(11)
                     Astrcode = Astrcode & ",'" & Listctr(12) & "'," & Listctr(13) & "," & Listctr(14) & "," & Listctr(15)
                     Astrcode = Astrcode & ",'" & Listctr(16) & "'," & Listctr(17) & "," & Listctr(18) & "," & Listctr(19)
-                    Astrcode = Astrcode & ",'" & Listctr(20) & "'," & Listctr(21) & "," & Listctr(22) & "," & Listctr(23)
+                    Astrcode = Astrcode & ",'" & Listctr(20) & "'," & Listctr(21) & "," & Listctr(23) & "," & Listctr(22)
                     Astrcode = Astrcode & "," & .Cell(i, 10).DoubleValue & ",'" & SqlText(.Cell(i, 7).Text) & "')"
                     CNN.Execute(Astrcode)
                     Idx = Idx + 1
