@@ -27,17 +27,25 @@ Public Class ZT_TZLHImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
+        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        Tenderfrm.ProgressBar1.Value = 20
+        ' A missing project record, missing version info or a region mismatch stops the import
+        ' before any bill rows are appended.
+        If Not ImportTenderFile() Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            If RST.State = 1 Then RST.Close()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         ' Redraw stays off while rows are appended one by one and is turned back on once all
         ' sections are loaded.
         FXMQD.GridM.AutoRedraw = False
         ' This keeps the header and row 1 and drops all other rows. ImportManageNode then tags row
         ' 1 and every section appends after it.
         FXMQD.GridM.Rows = 2
-        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        Tenderfrm.ProgressBar1.Value = 20
-        ' A missing project record, missing version info or a region mismatch stops the import
-        ' before any bill rows are appended.
-        If Not ImportTenderFile() Then Exit Sub
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         Dim agui As String
@@ -269,7 +277,7 @@ Public Class ZT_TZLHImport
                 .Cell(.Rows - 1, 19).Text = RST.Fields("buno_JobContent").Value.ToString
                 If RST.Fields("buno_Type").Value.ToString = "2" Then
                     ' Quantities apply only to type "2" rows, and a null quantity is left blank.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("buno_Amount").Value), "", CStr(Val(RST.Fields("buno_Amount").Value)))
                 End If
                 If RST.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -338,7 +346,7 @@ Public Class ZT_TZLHImport
                 .Cell(.Rows - 1, 10).Text = RST.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RST.Fields("meno_JobContent").Value.ToString()
                 If RST.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("meno_Amount").Value), "", Val(RST.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("meno_Amount").Value), "", CStr(Val(RST.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = RST.Fields("meno_Memo").Value.ToString
             End With
@@ -377,7 +385,7 @@ Public Class ZT_TZLHImport
                     .Cell(.Rows - 1, 5).Text = RST.Fields("otno_Code").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RST.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RST.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("otno_Amount").Value), "", Val(RST.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("otno_Amount").Value), "", CStr(Val(RST.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = RST.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = RST.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = RST.Fields("otno_Memo").Value.ToString
@@ -439,7 +447,7 @@ Public Class ZT_TZLHImport
                         .Cell(i, 4).Text = RST.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RST.Fields("bali_Price").Value.ToString
 
-                        If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Not IsDBNull(RST.Fields("bali_PriceHyder").Value) AndAlso Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
                             .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
@@ -462,7 +470,7 @@ Public Class ZT_TZLHImport
                     .Cell(.Rows - 1, 4).Text = RST.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RST.Fields("bali_Price").Value.ToString
 
-                    If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Not IsDBNull(RST.Fields("bali_PriceHyder").Value) AndAlso Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
                         .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
