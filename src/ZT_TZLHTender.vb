@@ -45,6 +45,7 @@ Public Class ZT_TZLHTender
         FileCopy(ZT_MbPath, ZT_TempPath)
 
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -107,10 +108,16 @@ Public Class ZT_TZLHTender
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         ' This runs after all inserts, once ZT_PGuid is final, because the stored value is built
         ' from it.
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
+        Catch
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Throw
+        End Try
         Closeconnectdatebase()
         ' The file is copied even when a step failed. The working copy is deleted and the form
         ' closed only on success.
@@ -503,7 +510,7 @@ Public Class ZT_TZLHTender
         sql = sql + "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
         ' Here the section row is a node of its own, with index 001001 under a fixed 001 root. Its
         ' Tag becomes the parent id for the rows below it.
-        sql = sql & "('" & ZT_PGuid & "','" & ProjectID & "','" & FXMGridM.Cell(AIndex, 1).Tag & "','','001001'"
+        sql = sql & "('" & ZT_PGuid & "','" & ProjectID & "','" & FXMGridM.Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001'"
         sql = sql & ",'" & SqlText(FXMGridM.Cell(AIndex, 3).Text) & "','" & SqlText(FXMGridM.Cell(AIndex, 6).Text) & "'"
         sql = sql & ",'" & SqlText(FXMGridM.Cell(AIndex, 10).Text) & "','" & "1" & "'" _
          & ",'" & SqlText(FXMGridM.Cell(AIndex, 20).Text) & "',5,2)"
@@ -647,7 +654,7 @@ Public Class ZT_TZLHTender
         value = FXMGridM.Cell(1, 17).DoubleValue + FXMGridM.Cell(1, 18).DoubleValue
         sql = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
         sql = sql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000'" _
-                & ",1,'整体工程'," & total & ")"
+                & ",1,'整体工程'," & value & ")"
         CNN.Execute(sql)
         FXMGridM = Nothing
         Return True
