@@ -81,6 +81,11 @@ Public Class ZT_TZLHUpdateTender
             Exit Sub
         End If
 
+        If Not ImportTenderFile() Then
+            Closeconnectdatebase()
+            Exit Sub
+        End If
+
         FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1, which ImportManageNode tags as the tender root. Every
         ' imported section is then appended after it.
@@ -89,9 +94,6 @@ Public Class ZT_TZLHUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
 
-        If Not ImportTenderFile() Then
-            Exit Sub
-        End If
         ImportManageNode()
 
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -296,11 +298,18 @@ Public Class ZT_TZLHUpdateTender
         Dim AStr(20) As String
         With FXMQD.GridM
             NewLevel = CInt(.Cell(ANewRow, 5).Tag)
+            L = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                L = i
-                If Val(.Cell(i, 5).Tag) <= NewLevel Then Exit For
+                If Val(.Cell(i, 5).Tag) <= NewLevel Then
+                    L = i
+                    Exit For
+                End If
             Next
-            .InsertRow(L, 1)
+            If L = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(L, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(L, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(L, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -521,7 +530,7 @@ Public Class ZT_TZLHUpdateTender
                 If RSTT.Fields("buno_Type").Value.ToString = "2" Then
                     ' Quantity is filled only for type 2 nodes. A null quantity leaves the cell
                     ' blank.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTT.Fields("buno_Amount").Value), "", Val(RSTT.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTT.Fields("buno_Amount").Value), "", Val(RSTT.Fields("buno_Amount").Value).ToString)
                 End If
                 ' Provisional-price items: a zero or null price leaves its cell blank.
                 If RSTT.Fields("buno_BudgetType").Value.ToString = "1" Then
@@ -640,7 +649,7 @@ Public Class ZT_TZLHUpdateTender
                     .Cell(.Rows - 1, 3).Text = RSTT.Fields("otno_Idx").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RSTT.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RSTT.Fields("otno_Unit").Value.ToString '单位
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTT.Fields("otno_Amount").Value), "", Val(RSTT.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTT.Fields("otno_Amount").Value), "", Val(RSTT.Fields("otno_Amount").Value).ToString)
 
                     .Cell(.Rows - 1, 15).Text = RSTT.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = RSTT.Fields("otno_Total").Value.ToString
@@ -669,16 +678,16 @@ Public Class ZT_TZLHUpdateTender
         If RSTT.State = ObjectStateEnum.adStateOpen Then RSTT.Close()
         With FCLK.GRID1
             RSTT.Open(sqlstr, CNN)
+            For i = 1 To .Rows - 1
+
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
+            .AutoRedraw = True
+            .Refresh()
             Do While Not (RSTT.EOF)
                 Isourn = False
-                For i = 1 To .Rows - 1
-
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
-                .AutoRedraw = True
-                .Refresh()
                 For i = 1 To .Rows - 1
 
                     If .Cell(i, 1).Text = RSTT.Fields("bali_Code").Value.ToString Then
@@ -686,7 +695,7 @@ Public Class ZT_TZLHUpdateTender
                         .Cell(i, 3).Text = RSTT.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RSTT.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RSTT.Fields("bali_Price").Value.ToString
-                        If Val(RSTT.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = RSTT.Fields("bali_PriceHyder").Value.ToString
+                        If Not IsDBNull(RSTT.Fields("bali_PriceHyder").Value) AndAlso Val(RSTT.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = RSTT.Fields("bali_PriceHyder").Value.ToString
                         .Cell(i, GRID_COL("备注")).Text = RSTT.Fields("bali_Memo").Value.ToString
                         If RSTT.Fields("bali_State").Value.ToString = "2" Then
                             .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料"
