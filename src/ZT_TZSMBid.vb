@@ -69,6 +69,7 @@ Public Class ZT_TZSMBid
         Tenderfrm.ProgressBar1.Value = 10
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
         OutProject()
@@ -130,6 +131,7 @@ Public Class ZT_TZSMBid
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
         OutBidInfo()
@@ -156,9 +158,11 @@ Public Class ZT_TZSMBid
         OutMachineryAnalysis_Bid()
         UpdateBidFile()
         Tenderfrm.ProgressBar1.Value = 95
+        Finally
         ' The connection is closed before the copy, so the database file is no longer held open by
         ' CNN when it is copied.
         Closeconnectdatebase()
+        End Try
         ' The temporary file is copied to the chosen path even when mysuccess is false. Only the
         ' success branch deletes the temporary copy and closes the form.
         FileCopy(ZT_TempPath, AFileName)
@@ -499,6 +503,7 @@ Public Class ZT_TZSMBid
             End If
             MNNGuid(i) = TempGrid.Cell(j + AIndex, 1).Tag
             MNDXIndex(i) = GetTreedxIndex(MNDXIndex(i - 1), AIdxNew)
+            MCheckFlag = 0
 
             If TempGrid.Cell(j + AIndex, 3).Text <> "" And TempGrid.Cell(j + AIndex, 6).Text <> "" And TempGrid.Cell(j + AIndex, 12).Text = "" Then
                 MCheckFlag = 1
@@ -559,7 +564,7 @@ Public Class ZT_TZSMBid
 
         ASql = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
         ASql &= "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-        ASql &= "('" & SqlText(ZT_PGuid) & "','" & SqlText(OTGuid) & "','" & SqlText(TempGrid.Cell(AIndex, 1).Tag) & "','','001001','" & SqlText(TempGrid.Cell(AIndex, 3).Text) & _
+        ASql &= "('" & SqlText(ZT_PGuid) & "','" & SqlText(OTGuid) & "','" & SqlText(TempGrid.Cell(AIndex, 1).Tag) & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(TempGrid.Cell(AIndex, 3).Text) & _
         "','" & SqlText(TempGrid.Cell(AIndex, 6).Text) & "','" & SqlText(TempGrid.Cell(AIndex, 10).Text) & "','1'," & TempGrid.Cell(AIndex, 15).DoubleValue & "," & TempGrid.Cell(AIndex, 17).DoubleValue & _
         ",'" & SqlText(TempGrid.Cell(AIndex, 20).Text) & "',5,1,2)"
 
@@ -810,7 +815,7 @@ Public Class ZT_TZSMBid
 
         VRate = rv_all.Cell(1, 17).DoubleValue + rv_all.Cell(1, 18).DoubleValue
         ASql = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-        ASql &= "('" & SqlText(ZT_PGuid) & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & VTotal & ")"
+        ASql &= "('" & SqlText(ZT_PGuid) & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & VRate & ")"
         CNN.Execute(ASql)
 
         rv_all = Nothing
@@ -1434,7 +1439,7 @@ Public Class ZT_TZSMBid
                     TempStr &= ",'" & Price(8) & "'," & Price(9) & "," & Price(10) & "," & Price(11)
                     TempStr &= ",'" & Price(12) & "'," & Price(13) & "," & Price(14) & "," & Price(15)
                     TempStr &= ",'" & Price(16) & "'," & Price(17) & "," & Price(18) & "," & Price(19)
-                    TempStr &= ",'" & Price(20) & "'," & Price(21) & "," & Price(22) & "," & Price(23)
+                    TempStr &= ",'" & Price(20) & "'," & Price(21) & "," & Price(23) & "," & Price(22)
 
                     TempStr &= "," & .Cell(aI, 10).DoubleValue & ")"
                     CNN.Execute(TempStr)
