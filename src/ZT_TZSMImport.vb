@@ -31,17 +31,22 @@ Public Class ZT_TZSMImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
+        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        Tenderfrm.ProgressBar1.Value = 20
+        ' On False, the import of bills is never started.
+        If ImportTenderFile() = False Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            ModuleZTcontrol.Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         ' Redraw is off while many rows are appended and comes back on after the recalculation.
         FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1, which ImportManageNode fills with the specialty node. Every
         ' imported row is appended after it, in the order the import steps run.
         FXMQD.GridM.Rows = 2
-        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        Tenderfrm.ProgressBar1.Value = 20
-        ' On False, the import of bills is never started.
-        If ImportTenderFile() = False Then
-            Exit Sub
-        End If
         ' Always returns True. A missing type-1 node only shows a message and does not clear
         ' mysuccess.
         ImportManageNode()
