@@ -38,6 +38,7 @@ Public Class ZT_TZSMTender
         ' connection is closed.
         FileCopy(ZT_MbPath, ZT_TempPath)
         Call connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -105,9 +106,12 @@ Public Class ZT_TZSMTender
         Call OutBasicList() '导出材料表
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        Call OutCostSum()
         Call UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
-        Call Closeconnectdatebase()
+        Finally
+            Call Closeconnectdatebase()
+        End Try
         ' The temporary database is copied to the target even when mysuccess is False. The
         ' temporary copy is deleted, and the form closed, only on success, so the user can retry.
         FileCopy(ZT_TempPath, mdbfilename)
@@ -554,7 +558,7 @@ Public Class ZT_TZSMTender
         strsql = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
         strsql += "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
         strsql += "('" & ZT_PGuid & "','" & mapnodeid & "','" & selffxm.Cell(AIndex, 1).Tag & "','"
-        strsql += "','001001','" & SqlStr(selffxm.Cell(AIndex, 3).Text) & "','" & SqlStr(selffxm.Cell(AIndex, 6).Text)
+        strsql += "00000000-0000-0000-0000-000000000000','001001','" & SqlStr(selffxm.Cell(AIndex, 3).Text) & "','" & SqlStr(selffxm.Cell(AIndex, 6).Text)
         strsql += "','" & SqlStr(selffxm.Cell(AIndex, 10).Text) & "','1'"
 
         strsql += ",'" & SqlStr(selffxm.Cell(AIndex, 20).Text)
