@@ -82,15 +82,16 @@ Public Class ZT_TZSMUpdateTender
             Closeconnectdatebase()
             Exit Sub
         End If
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        If Not ImportTenderFile() Then
+            Closeconnectdatebase()
+            Exit Sub
+        End If
         FXMQD.GridM.AutoRedraw = False
         ' The grid keeps the header and row 1. ImportManageNode fills row 1 as the root, and every
         ' import then appends below it.
         FXMQD.GridM.Rows = 2
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        If Not ImportTenderFile() Then
-            Exit Sub
-        End If
         ImportManageNode()
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         Dim PGuid As String
@@ -279,11 +280,15 @@ Public Class ZT_TZSMUpdateTender
         ReDim TmpT(0 To 20)
         With FXMQD.GridM
             MaxLevel = .Cell(ANewRow, 5).Tag
+            InsertRow = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                InsertRow = i
-                If Val(.Cell(i, 5).Tag) <= MaxLevel Then Exit For
+                If Val(.Cell(i, 5).Tag) <= MaxLevel Then InsertRow = i : Exit For
             Next
-            .InsertRow(InsertRow, 1)
+            If InsertRow = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(InsertRow, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(InsertRow, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(InsertRow, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -478,7 +483,7 @@ Public Class ZT_TZSMUpdateTender
                 If rst("buno_Type").Value.ToString = "2" Then
                     ' The quantity is filled only for type "2" rows; a null amount leaves the cell
                     ' empty.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rst("buno_Amount").Value), "", Val(rst("buno_Amount").Value))    'PQty
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rst("buno_Amount").Value), "", Val(rst("buno_Amount").Value).ToString)    'PQty
                 End If
                 ' For provisional-price items, prices are copied only when present and nonzero.
                 If rst("buno_BudgetType").Value.ToString = "1" Then
@@ -579,7 +584,7 @@ L0:
                     .Cell(.Rows - 1, 3).Text = rst("otno_Idx").Value.ToString    'Idx
                     .Cell(.Rows - 1, 6).Text = rst("otno_Name").Value.ToString    'Name
                     .Cell(.Rows - 1, 10).Text = rst("otno_Unit").Value.ToString    'Unit
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rst("otno_Amount").Value), "", Val(rst("otno_Amount").Value))    'PQty
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rst("otno_Amount").Value), "", Val(rst("otno_Amount").Value).ToString)    'PQty
                     .Cell(.Rows - 1, 15).Text = rst("otno_Price").Value.ToString 'pricE3
                     .Cell(.Rows - 1, 17).Text = rst("otno_Total").Value.ToString 'pricE4
                     .Cell(.Rows - 1, 20).Text = rst("otno_Memo").Value.ToString 'Memo
@@ -649,14 +654,16 @@ L0:
         Dim aBgrid As Grid
         aBgrid = FCLK.GRID1
         rst.Open(sql, CNN, ADODB.CursorTypeEnum.adOpenUnspecified, ADODB.LockTypeEnum.adLockUnspecified)
+        With aBgrid
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
+        End With
         Do While rst.EOF <> True
             brow = False
             With aBgrid
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
                 .AutoRedraw = True
                 .Refresh()
                 For i = 1 To .Rows - 1
