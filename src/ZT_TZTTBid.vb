@@ -64,6 +64,7 @@ Public Class ZT_TZTTBid
         Tenderfrm.ProgressBar1.Value = 10
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         '**************************************************************************************
         '********** 项目划分
         '**************************************************************************************
@@ -126,6 +127,7 @@ Public Class ZT_TZTTBid
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
         '==========================
+        OutCostSum()
 
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         ' If OutBidInfo finds a blank write date, it marks the run as failed, but the remaining
@@ -174,6 +176,11 @@ Public Class ZT_TZTTBid
         ' project name.
         UpdateBidFile()
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            If My.Computer.FileSystem.FileExists(ZT_TempPath) Then My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Throw
+        End Try
 
         ' The connection is closed before the copy so the database file is no longer held open
         ' when it is duplicated.
@@ -467,6 +474,7 @@ Public Class ZT_TZTTBid
             tsGuid(j) = "00000000-0000-0000-0000-000000000000"
             tsdxIndex(j) = "001"
             For i = 1 To m_Root.FindNode(AIndex + 1).ChildrenCount
+                night = -1
                 tsnextlevel = Int(.Cell(i + AIndex, 5).Tag)
                 If j > tsnextlevel Then
                     For ii = tsnextlevel + 1 To 19
@@ -543,7 +551,7 @@ Public Class ZT_TZTTBid
             tszj = .Cell(AIndex, 17).DoubleValue
             tsSql = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             tsSql = tsSql & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            tsSql = tsSql & "('" & ZT_PGuid & "','" & tsParentGuid & "','" & .Cell(AIndex, 1).Tag & "','','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
+            tsSql = tsSql & "('" & ZT_PGuid & "','" & tsParentGuid & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
             tsSql = tsSql & ",'" & SqlText(.Cell(AIndex, 10).Text) & "','1'," & .Cell(AIndex, 15).DoubleValue & "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
 
             CNN.Execute(tsSql)
@@ -737,7 +745,7 @@ Public Class ZT_TZTTBid
             tstotle = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             tsSql = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             tsSql = tsSql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1"
-            tsSql = tsSql & ",'整体工程'," & Zz & ")"
+            tsSql = tsSql & ",'整体工程'," & tstotle & ")"
             CNN.Execute(tsSql)
         End With
         Return True
@@ -757,7 +765,7 @@ Public Class ZT_TZTTBid
                 ' or the row is a provisional material.
                 If .Cell(rw, GRID_COL("用量")).DoubleValue <> 0 Or .Cell(rw, 1).Text = "C0030" Or .Cell(rw, 1).Text = "C0031" _
                                                                 Or .Cell(rw, 1).Text = "C0100" Or .Cell(rw, 1).Text = "C0101" Or .Cell(rw, 1).Text = "C0102" Or .Cell(rw, 1).Text = "C0103" _
-                                                                 Or .Cell(rw, 1).Text = "C01004" Or .Cell(rw, 1).Text = "C0105" Or .Cell(rw, 1).Text = "C0106" Or .Cell(rw, GRID_COL("暂定材料")).Text = "暂定价材料" Then
+                                                                 Or .Cell(rw, 1).Text = "C0104" Or .Cell(rw, 1).Text = "C0105" Or .Cell(rw, 1).Text = "C0106" Or .Cell(rw, GRID_COL("暂定材料")).Text = "暂定价材料" Then
                     tstype = GetBasictypeByCode(.Cell(rw, 1).Text)
                     If .Cell(rw, 1).Tag = "" Then .Cell(rw, 1).Tag = System.GUID.NewGuid().ToString().ToUpper()
                     ' blfx_Major is 1 when the 主材 column is filled. i is reused below as the
@@ -1376,8 +1384,8 @@ Public Class ZT_TZTTBid
 
                     sSql = "INSERT INTO td_ConcreteAnalysis_Bid (coan_ProjectID,coan_ConcreteID,coan_Idx,coan_Code,coan_Name,coan_Spec,coan_Unit,coan_Grade,coan_Price"
                     sSql = sSql & ",coan_SNAmount,coan_SNPrice,coan_SNTotal,Coan_SNBCPrice,coan_ShaAmount,coan_ShaPrice,coan_ShaTotal,Coan_ShaBCPrice,coan_ShiAmount,coan_ShiPrice,coan_ShiTotal,Coan_ShiBCPrice"
-                    sSql = sSql & ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,Coan_WJJBCPrice"
-                    sSql = sSql & ",coan_WJJTotal,coan_CLJC) values "
+                    sSql = sSql & ",coan_ShuiAmount,coan_ShuiPrice,coan_ShuiTotal,Coan_ShuiBCPrice,coan_FMHAmount,coan_FMHPrice,coan_FMHTotal,Coan_FMHBCPrice,coan_WJJAmount,coan_WJJPrice,coan_WJJTotal"
+                    sSql = sSql & ",Coan_WJJBCPrice,coan_CLJC) values "
                     ' coan_Idx counts only the mixes written, starting at 1. coan_Price takes the
                     ' column 9 text unquoted, so it must be numeric text.
                     sSql = sSql & "('" & ZT_PGuid & "','" & .Cell(i, 1).Tag & "','" & tsIndex
