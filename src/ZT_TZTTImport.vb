@@ -34,20 +34,25 @@ Public Class ZT_TZTTImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
+        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        Tenderfrm.ProgressBar1.Value = 20
+        ' If project info, version info or the region check fails, the import stops here. None of
+        ' the later tables are read.
+        If ImportTenderFile() = False Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         ' Redraw stays off while rows are added one by one. It is switched back on after the level
         ' pass.
         FXMQD.GridM.AutoRedraw = False
         ' Two rows are kept, and row 1 is filled by ImportManageNode. Every imported row is
         ' appended after it, so the order of the import calls below is the row order of the grid.
         FXMQD.GridM.Rows = 2
-        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        Tenderfrm.ProgressBar1.Value = 20
-        ' If project info, version info or the region check fails, the import stops here. None of
-        ' the later tables are read.
-        If ImportTenderFile() = False Then
-            Exit Sub
-        End If
-        ImportManageNode()
+        If ImportManageNode() = False Then mysuccess = False
 
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         ' A missing specialty node does not stop the import. It only sets mysuccess to False, so
@@ -87,7 +92,7 @@ Public Class ZT_TZTTImport
         Tenderfrm.ProgressBar1.Value = 60
         ImportOtherNode()
         Tenderfrm.Label2.Text = "正在导入招标指定分析费用项表..."
-        ImportOtherCost()
+        If ImportOtherCost() = False Then mysuccess = False
         Tenderfrm.Label2.Text = "正在导入招标材料要求表..."
         Tenderfrm.ProgressBar1.Value = 70
         ImportBasicList()
@@ -151,6 +156,8 @@ Public Class ZT_TZTTImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            RST.Close()
+            Return False
         End If
         RST.Close()
         Return True
@@ -313,7 +320,7 @@ Public Class ZT_TZTTImport
                 ' A quantity is written only for type "2" rows, and a null amount leaves the cell
                 ' empty.
                 If myRec.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myRec.Fields("buno_Amount").Value), "", Val(myRec.Fields("buno_Amount").Value))    '工程量
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(myRec.Fields("buno_Amount").Value), "", CStr(Val(myRec.Fields("buno_Amount").Value)))    '工程量
                 End If
                 ' Budget type "1" marks a provisional-price item. Its prices are shown only when
                 ' they are present and nonzero.
@@ -384,7 +391,7 @@ Public Class ZT_TZTTImport
                 .Cell(.Rows - 1, 10).Text = myRec.Fields("meno_Unit").Value.ToString    '单位
                 .Cell(.Rows - 1, 19).Text = myRec.Fields("meno_JobContent").Value.ToString    '工程内容
                 If myRec.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myRec.Fields("meno_Amount").Value), "", Val(myRec.Fields("meno_Amount").Value))   '工程量
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(myRec.Fields("meno_Amount").Value), "", CStr(Val(myRec.Fields("meno_Amount").Value)))   '工程量
                 End If
                 .Cell(.Rows - 1, 20).Text = myRec.Fields("meno_Memo").Value.ToString    '备注
             End With
@@ -426,7 +433,7 @@ Public Class ZT_TZTTImport
                     .Cell(.Rows - 1, 5).Text = myRec.Fields("otno_Code").Value.ToString    '编码
                     .Cell(.Rows - 1, 6).Text = myRec.Fields("otno_Name").Value.ToString    '名称
                     .Cell(.Rows - 1, 10).Text = myRec.Fields("otno_Unit").Value.ToString    '单位
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(myRec.Fields("otno_Amount").Value), "", Val(myRec.Fields("otno_Amount").Value))   '工程量
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(myRec.Fields("otno_Amount").Value), "", CStr(Val(myRec.Fields("otno_Amount").Value)))   '工程量
                     .Cell(.Rows - 1, 15).Text = myRec.Fields("otno_Price").Value.ToString   '招标指定单价
                     .Cell(.Rows - 1, 17).Text = myRec.Fields("otno_Total").Value.ToString    '费用总计
                     .Cell(.Rows - 1, 20).Text = myRec.Fields("otno_Memo").Value.ToString    '备注
@@ -458,6 +465,7 @@ Public Class ZT_TZTTImport
             End If
         Else
             MsgBox("招标指定分析费用项表不存在！")
+            myRec.Close()
             Return False
         End If
         FrmMAIN.Grid8.Refresh()
@@ -487,7 +495,7 @@ Public Class ZT_TZTTImport
                         .Cell(pRow2, 3).Text = myRec.Fields("bali_Spec").Value.ToString
                         .Cell(pRow2, 4).Text = myRec.Fields("bali_Unit").Value.ToString
                         .Cell(pRow2, 8).Text = myRec.Fields("bali_Price").Value.ToString
-                        If Val(myRec.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Not IsDBNull(myRec.Fields("bali_PriceHyder").Value) AndAlso Val(myRec.Fields("bali_PriceHyder").Value) <> 0 Then
                             .Cell(pRow2, 7).Text = myRec.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(pRow2, GRID_COL("备注")).Text = myRec.Fields("bali_Memo").Value.ToString '备注
@@ -509,7 +517,7 @@ Public Class ZT_TZTTImport
                     .Cell(.Rows - 1, 3).Text = myRec.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = myRec.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = myRec.Fields("bali_Price").Value.ToString
-                    If Val(myRec.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Not IsDBNull(myRec.Fields("bali_PriceHyder").Value) AndAlso Val(myRec.Fields("bali_PriceHyder").Value) <> 0 Then
                         .Cell(pRow2, 7).Text = myRec.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = myRec.Fields("bali_Memo").Value.ToString         '备注
