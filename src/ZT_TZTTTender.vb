@@ -105,6 +105,7 @@ Public Class ZT_TZTTTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
         ' The connection is closed before the copy so that the temp file is not held open.
@@ -561,7 +562,7 @@ Public Class ZT_TZTTTender
         sqlBudgetNode = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
         sqlBudgetNode = sqlBudgetNode & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
 
-        sqlBudgetNode = sqlBudgetNode & "('" & ZT_PGuid & "','" & meno_ManageNodeGUID & "','" & GridM.Cell(AIndex, 1).Tag & "','','001001','" & SqlStr(GridM.Cell(AIndex, 3).Text) & "','" & SqlStr(GridM.Cell(AIndex, 6).Text) & "'"
+        sqlBudgetNode = sqlBudgetNode & "('" & ZT_PGuid & "','" & meno_ManageNodeGUID & "','" & GridM.Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','" & SqlStr(GridM.Cell(AIndex, 3).Text) & "','" & SqlStr(GridM.Cell(AIndex, 6).Text) & "'"
 
         sqlBudgetNode = sqlBudgetNode & ",'" & SqlStr(GridM.Cell(AIndex, 10).Text) & "','1'"
         sqlBudgetNode = sqlBudgetNode & ",'" & SqlStr(GridM.Cell(AIndex, 20).Text) _
@@ -725,7 +726,7 @@ Public Class ZT_TZTTTender
         CNN.Execute(sql)
         Tmp = GridM.Cell(1, 17).DoubleValue + GridM.Cell(1, 18).DoubleValue
         sql = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-        sql = sql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & Money & ")"
+        sql = sql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & Tmp & ")"
         CNN.Execute(sql)
 
         GridM = Nothing
