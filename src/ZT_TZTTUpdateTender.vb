@@ -6,7 +6,7 @@ Public Class ZT_TZTTUpdateTender
     Dim mysuccess As Boolean
 
     Sub Savefile(ByVal AOutPath As String)
-        ' Any error in this routine is ignored, and the progress bar still advances.
+        ' Errors are not raised; a failed load or save restores the old path and marks the update as failed.
         On Error Resume Next
         Dim doc As XmlDocument = New XmlDocument
         ' With no resolver, external DTDs and entities named in the project file are not fetched.
@@ -19,7 +19,13 @@ Public Class ZT_TZTTUpdateTender
         Stpath = AOutPath
 
         doc.Load(Stpath1)
-        doc.Save(Stpath)
+        If Err.Number = 0 Then doc.Save(Stpath)
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description)
+            Stpath = stpath1
+            mysuccess = False
+            Exit Sub
+        End If
 
         CLBCGC.baocun() '公用数据存储
 
@@ -57,6 +63,10 @@ Public Class ZT_TZTTUpdateTender
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
 
         Savefile(destpath)
+        If Not mysuccess Then
+            UpdateTenderfrm.Label2.Text = "更新失败！"
+            Exit Sub
+        End If
 
         UpdateTenderfrm.ProgressBar1.Value = 20
 
@@ -94,18 +104,19 @@ Public Class ZT_TZTTUpdateTender
             Exit Sub
         End If
 
+        '更新项目划分表
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        ' A failed project or region check ends the update here, before the grid is cut back.
+        If Not ImportTenderFile() Then
+            If RST.State = 1 Then RST.Close()
+            Closeconnectdatebase()
+            Exit Sub
+        End If
         FXMQD.GridM.AutoRedraw = False
         ' Row 1 is kept as the root. ImportManageNode writes the tender's management node ID into
         ' it, and every import below appends after it.
         FXMQD.GridM.Rows = 2  '每节点只默认一空行
-        '更新项目划分表
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        ' A failed project or region check ends the update here, after the grid has already been
-        ' cut back.
-        If Not ImportTenderFile() Then
-            Exit Sub
-        End If
 
         ' ImportManageNode always returns True, so a missing root node shows a message but does
         ' not fail the update.
@@ -331,12 +342,19 @@ Public Class ZT_TZTTUpdateTender
             ' Finds the end of the parent's subtree: the first following row whose level is not
             ' deeper than the parent's. Inserting there keeps successive children in their
             ' original order.
+            J = .Rows
             For I = ANewRow + 1 To .Rows - 1
-                J = I
-                If Val(.Cell(I, 5).Tag) <= PreLevel Then Exit For
+                If Val(.Cell(I, 5).Tag) <= PreLevel Then
+                    J = I
+                    Exit For
+                End If
             Next
 
-            .InsertRow((J), 1)
+            If J = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow((J), 1)
+            End If
 
             For I = 1 To .Cols - 1
                 .Cell(J, I).Text = AGrid.Cell(ARow, I).Text
@@ -733,15 +751,16 @@ Line20:
 
             RST.Open(strSQL, CNN)
 
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
+
             Do While Not RST.EOF
                 ' Materials are matched by the code in column 1. Every matching row is updated and
                 ' locked, and a code with no match is appended.
                 sfcz = False
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
                 .AutoRedraw = True
                 .Refresh()
 
