@@ -195,6 +195,8 @@ Partial Public Class KZJ
             ' is then added to the direct cost.
             If XTGZMS = 4 Then
                 TJ_QTFY = 0
+                Dim QTFY_HJ As Double
+                QTFY_HJ = 0
                 For i = 1 To .Rows - 1
                     Select Case DM.GLJFL(.Cell(i, 1).Text)
                         Case 26 '主要材料费
@@ -202,10 +204,11 @@ Partial Public Class KZJ
                             TJ_QTFY = FormatNumber(TJ_ZJGCF * .Cell(i, 6).DoubleValue * .Cell(i, 7).DoubleValue / 100, 2, True, False, False)
                             .Cell(i, 15).Text = TJ_QTFY
                             .Cell(i, 16).Text = TJ_QTFY
+                            QTFY_HJ = QTFY_HJ + .Cell(i, 16).DoubleValue
 
                     End Select
                 Next i
-                TJ_ZJGCF = TJ_ZJGCF + TJ_QTFY
+                TJ_ZJGCF = TJ_ZJGCF + QTFY_HJ
             End If
             Grid3.Cell(1, 6).Text = FormatNumber(Val(TJ_ZJGCF), 2, True, False, False) '计算直接工程费
             TJ_JRZJGCF = 0
