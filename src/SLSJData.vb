@@ -705,7 +705,7 @@ Public Class SLSJData
                                             grid.Cell(grid.Rows - 1, 22).Tag = 1
                                             grid.Cell(grid.Rows - 1, 35).Tag = nd4.Attributes("Variable").Value
                                             grid.Cell(grid.Rows - 1, 3).Text = nd4.Attributes("OrdCode").Value
-                                            grid.Cell(grid.Rows - 1, 5).Text = nd1.Attributes("Code").Value
+                                            grid.Cell(grid.Rows - 1, 5).Text = nd4.Attributes("Code").Value
                                             grid.Cell(grid.Rows - 1, 6).Text = nd4.Attributes("Name").Value
                                             grid.Cell(grid.Rows - 1, 20).Text = nd4.Attributes("Remark").Value
                                         Next
@@ -725,7 +725,7 @@ Public Class SLSJData
                                             grid.Cell(grid.Rows - 1, 36).Tag = nd4.Attributes("Type").Value
                                             grid.Cell(grid.Rows - 1, 35).Tag = nd4.Attributes("Variable").Value
                                             grid.Cell(grid.Rows - 1, 3).Text = nd4.Attributes("OrdCode").Value
-                                            grid.Cell(grid.Rows - 1, 5).Text = nd1.Attributes("Code").Value
+                                            grid.Cell(grid.Rows - 1, 5).Text = nd4.Attributes("Code").Value
                                             grid.Cell(grid.Rows - 1, 6).Text = nd4.Attributes("Name").Value
                                             grid.Cell(grid.Rows - 1, 20).Text = nd4.Attributes("Remark").Value
                                             grid.Cell(grid.Rows - 1, 10).Text = nd4.Attributes("Unit").Value
@@ -760,7 +760,7 @@ Public Class SLSJData
                                 grid.Cell(grid.Rows - 1, 35).Tag = nd3.Attributes("Variable").Value
                                 grid.Cell(grid.Rows - 1, 3).Text = nd3.Attributes("OrdCode").Value
                                 grid.Cell(grid.Rows - 1, 36).Tag = nd3.Attributes("Type").Value
-                                grid.Cell(grid.Rows - 1, 5).Text = nd1.Attributes("Code").Value
+                                grid.Cell(grid.Rows - 1, 5).Text = nd3.Attributes("Code").Value
                                 grid.Cell(grid.Rows - 1, 6).Text = nd3.Attributes("Name").Value
                                 grid.Cell(grid.Rows - 1, 20).Text = nd3.Attributes("Remark").Value
                                 grid.Cell(grid.Rows - 1, 10).Text = nd3.Attributes("Unit").Value
@@ -970,6 +970,7 @@ Public Class SLSJData
         ' Creating the writer creates or truncates the target file at once, before any grid is
         ' read. An empty path makes this constructor throw.
         Dim writer As New System.Xml.XmlTextWriter(TextBox1.Text, System.Text.Encoding.GetEncoding("GB2312"))
+        Try
         ' cgqd renumbers the quota rows in column 43 before any row is read, so that numbering
         ' matches the grid being exported.
         cgqd()
@@ -1195,8 +1196,8 @@ Public Class SLSJData
 
                                 writer.WriteAttributeString("Price", grid.Cell(tbz, 15).Text)
                                 writer.WriteAttributeString("Total", grid.Cell(tbz, 17).Text)
-                                writer.WriteAttributeString("SBPrice", grid.Cell(tbz, 15).Text)
-                                writer.WriteAttributeString("SBTotal", grid.Cell(tbz, 17).Text)
+                                writer.WriteAttributeString("SBPrice", grid.Cell(tbz, 16).Text)
+                                writer.WriteAttributeString("SBTotal", grid.Cell(tbz, 18).Text)
                                 writer.WriteAttributeString("Remark", grid.Cell(tbz, 20).Text)
                                 tempnode1 = m_Root.FindNode(tbz + 1)
                                 If tempnode1.Nodes.Count() > 0 Then
@@ -1430,8 +1431,8 @@ Public Class SLSJData
                                 writer.WriteAttributeString("Quantity", grid.Cell(tbz, 12).Text)
                                 writer.WriteAttributeString("Price", grid.Cell(tbz, 15).Text)
                                 writer.WriteAttributeString("Total", grid.Cell(tbz, 17).Text)
-                                writer.WriteAttributeString("SBPrice", grid.Cell(tbz, 15).Text)
-                                writer.WriteAttributeString("SBTotal", grid.Cell(tbz, 17).Text)
+                                writer.WriteAttributeString("SBPrice", grid.Cell(tbz, 16).Text)
+                                writer.WriteAttributeString("SBTotal", grid.Cell(tbz, 18).Text)
                                 writer.WriteAttributeString("Remark", grid.Cell(tbz, 20).Text)
                                 tempnode1 = m_Root.FindNode(tbz + 1)
                                 If tempnode1.Nodes.Count() > 0 Then
@@ -1662,8 +1663,8 @@ Public Class SLSJData
 
                                 writer.WriteAttributeString("Price", grid.Cell(tbz, 15).Text)
                                 writer.WriteAttributeString("Total", grid.Cell(tbz, 17).Text)
-                                writer.WriteAttributeString("SBPrice", grid.Cell(tbz, 15).Text)
-                                writer.WriteAttributeString("SBTotal", grid.Cell(tbz, 17).Text)
+                                writer.WriteAttributeString("SBPrice", grid.Cell(tbz, 16).Text)
+                                writer.WriteAttributeString("SBTotal", grid.Cell(tbz, 18).Text)
 
                                 writer.WriteAttributeString("Remark", grid.Cell(tbz, 20).Text)
                                 tempnode1 = m_Root.FindNode(tbz + 1)
@@ -2035,14 +2036,15 @@ Public Class SLSJData
 
                 writer.WriteAttributeString("ResourceType", "4")
                 ' Column 11 is read only when it is not empty. It must then hold at least three
-                ' comma-separated fields, or msg1(2) is out of range.
+                ' comma-separated fields, or msg1(2) is out of range. AZCXF is the last field:
+                ' the 安装拆卸费 in every mode (fourth of four, third of three).
                 If grid1.Cell(i, 11).Text <> "" Then
                     msg1 = Split(grid1.Cell(i, 11).Text, ",")
                     writer.WriteStartElement("YLFYItem")
                     writer.WriteAttributeString("JBZJF", msg1(0))
                     writer.WriteAttributeString("DXLF", msg1(1))
                     writer.WriteAttributeString("JCXXLF", msg1(2))
-                    writer.WriteAttributeString("AZCXF", msg1(2))
+                    writer.WriteAttributeString("AZCXF", msg1(UBound(msg1)))
                     writer.WriteEndElement()
                 End If
                 ' Column 12 holds pairs of code and quantity. For example, "a,4,b,2" gives two
@@ -2066,7 +2068,9 @@ Public Class SLSJData
         ' Flush writes out what is buffered. Close then ends every element still open, which is
         ' where Project receives its end tag, and releases the file.
         writer.Flush()
+        Finally
         writer.Close()
+        End Try
         grid = Nothing
 
 
