@@ -60,7 +60,9 @@ Public Class ZDEHSK
         ' The name in the selected Grid1 cell is used as an XPath under the root, so it must be a
         ' valid element name. The file is reloaded first, so only this entry's A, B and C nodes
         ' change on save.
+        If Grid1.ActiveCell.Row < 1 Then Exit Sub
         nd = xmldoc.DocumentElement.SelectSingleNode(Grid1.ActiveCell.Text)
+        If nd Is Nothing Then Exit Sub
         With Grid2
 
 
@@ -128,6 +130,7 @@ Public Class ZDEHSK
     Private Sub IterateXmlNodes(ByVal father As XmlNode)
         With Grid1
             .AutoRedraw = False
+            .Rows = 1
             ' CShort limits this to 32767 child nodes.
             For i = 1 To CShort(father.ChildNodes.Count)
                 .AddItem(father.ChildNodes(i - 1).LocalName, True)
@@ -213,11 +216,13 @@ Public Class ZDEHSK
 
         With Grid5
             .Rows = 1
+            If Per5 <> "" Then
             For i = 0 To RES1.Length - 1
                 RES2 = RES1(i).Split(",".ToCharArray)
                 ' Every entry needs at least two commas, or RES2(2) is out of range.
                 .AddItem(RES2(0) & vbTab & RES2(1) & vbTab & RES2(2), True)
             Next
+            End If
             cl()
         End With
 
