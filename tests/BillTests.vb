@@ -61,6 +61,7 @@ Public Class BillTests
         Dim m = OpenBill()
         UI.Run(Sub()
                    Assert.Equal(Sample, Shown())
+                   garvidor.FXMQD.GridM.Cell(3, 6).Tag = "计日工项目"
                    Focus(2) : m.ToolStripButton9.PerformClick()         ' 添加行: a child at the end of 建筑工程
                    garvidor.FXMQD.GridM.Cell(6, 6).Text = "钢筋制作"
                    Focus(6) : m.ToolStripButton15.PerformClick()        ' 上移
@@ -76,8 +77,30 @@ Public Class BillTests
                    Assert.Contains("确认要删除当前行吗?", UI.Messages)
                    m.ToolStripButton40.PerformClick()                   ' 后退
                    Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:钢筋制作,3:普通混凝土,2:场地平整,3:一般土方开挖" & Zy, Shown())
+                   Assert.Equal("计日工项目", garvidor.FXMQD.GridM.Cell(6, 6).Tag)   ' the undone grid keeps its column 6 tags
                    m.ToolStripButton41.PerformClick()                   ' 前进
                    Assert.Equal("1:分类分项工程,2:建筑工程,3:,3:普通混凝土,2:场地平整,3:一般土方开挖" & Zy, Shown())
+                   ' A node whose children were reordered keeps their order when it is moved itself.
+                   Focus(5) : m.ToolStripButton9.PerformClick()
+                   garvidor.FXMQD.GridM.Cell(7, 6).Text = "钢筋"
+                   Focus(7) : m.ToolStripButton15.PerformClick()
+                   Focus(7) : m.ToolStripButton9.PerformClick()
+                   Focus(5) : m.ToolStripButton15.PerformClick()
+                   Assert.Equal("1:分类分项工程,2:场地平整,3:钢筋,3:一般土方开挖,4:,2:建筑工程,3:,3:普通混凝土" & Zy, Shown())
+                   ' 基础单价: 插入行 of 2 rows on a level-3 row puts both under its parent.
+                   m.TabControl3.SelectTab(4)
+                   With garvidor.FJCDJ.GridM
+                       .Rows = 1
+                       For Each lv In {"1", "2", "3"} : .AddItem("", True) : .Cell(.Rows - 1, 5).Tag = lv : Next
+                       garvidor.JCDJTREE()
+                       .Cell(3, 6).SetFocus()
+                       UI.Answers.Enqueue(Sub(f)
+                                              f.Controls.OfType(Of TextBox)().First().Text = "2"
+                                              f.AcceptButton.PerformClick()
+                                          End Sub)
+                       m.irToolStripMenuItem.PerformClick()
+                       Assert.Equal("1,2,3,3,3", String.Join(",", Enumerable.Range(1, .Rows - 1).Select(Function(r) garvidor.m_Tree2.FindNode(r + 1).Level)))
+                   End With
                End Sub)
     End Sub
 
