@@ -35,18 +35,25 @@ Public Class ZT_WZImport
         ' Redraw is suspended while thousands of rows may be appended, and turned back on before
         ' the final refresh.
         FXMQD.GridM.AutoRedraw = False
-        ' Rows is cut to 2, which drops every earlier bill row. Row 1 is kept for the root node
-        ' that ImportManageNode tags.
-        FXMQD.GridM.Rows = 2
 
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
 
         ' The import stops here on a missing project, missing version info or an area mismatch,
-        ' before any bill rows are added.
+        ' before the bill is cut.
         If Not ImportTenderFile() Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        ' Rows is cut to 2, which drops every earlier bill row. Row 1 is kept for the root node
+        ' that ImportManageNode tags.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
 
         '导入永久工程预算清单-建设工程
@@ -168,6 +175,7 @@ Public Class ZT_WZImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
 
@@ -318,7 +326,7 @@ Public Class ZT_WZImport
 
                 If rs.Fields("buno_Type").Value.ToString = "2" Then
                     ' A null quantity becomes an empty cell, and a non-null one goes through Val.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("buno_Amount").Value), "", Val(rs.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("buno_Amount").Value), "", Val(rs.Fields("buno_Amount").Value.ToString))
                 End If
                 ' Provisional-price items show a ceiling price only when that price is non-null
                 ' and non-zero.
@@ -398,7 +406,7 @@ Public Class ZT_WZImport
                 .Cell(.Rows - 1, 19).Text = rs.Fields("meno_JobContent").Value.ToString
 
                 If rs.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("meno_Amount").Value), "", Val(rs.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("meno_Amount").Value), "", Val(rs.Fields("meno_Amount").Value.ToString))
                 End If
 
                 .Cell(.Rows - 1, 20).Text = rs.Fields("meno_Memo").Value.ToString
@@ -443,7 +451,7 @@ Public Class ZT_WZImport
                 .Cell(.Rows - 1, 5).Text = rs.Fields("otno_Code").Value.ToString
                 .Cell(.Rows - 1, 6).Text = rs.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = rs.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("otno_Amount").Value), "", Val(rs.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("otno_Amount").Value), "", Val(rs.Fields("otno_Amount").Value.ToString))
                 .Cell(.Rows - 1, 15).Text = rs.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = rs.Fields("otno_Total").Value.ToString
                 .Cell(.Rows - 1, 20).Text = rs.Fields("otno_Memo").Value.ToString
@@ -527,7 +535,7 @@ Public Class ZT_WZImport
                         .Cell(row, 3).Text = rs.Fields("bali_Spec").Value.ToString
                         .Cell(row, 4).Text = rs.Fields("bali_Unit").Value.ToString
                         .Cell(row, 8).Text = rs.Fields("bali_Price").Value.ToString
-                        If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(row, 7).Text = rs.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(row, GRID_COL("备注")).Text = rs.Fields("bali_Memo").Value.ToString
@@ -547,7 +555,7 @@ Public Class ZT_WZImport
                     .Cell(.Rows - 1, 3).Text = rs.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = rs.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = rs.Fields("bali_Price").Value.ToString
-                    If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(row, 7).Text = rs.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = rs.Fields("bali_Memo").Value.ToString
