@@ -73,20 +73,23 @@ Public Class ZT_WZUpdateTender
             Exit Sub
         End If
 
+        '第一步，导入项目划分表，其中包括一到五级节点信息
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        If ImportTenderFile() = False Then
+            ' GridM is not cut yet.
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            Exit Sub
+            '如果不存在招标文件信息，则停止组价
+        End If
         With FXMQD.GridM
             .AutoRedraw = False
             ' Keeps header row 0 and row 1. ImportManageNode then tags row 1 as the top management
             ' node.
             .Rows = 2
         End With
-        '第一步，导入项目划分表，其中包括一到五级节点信息
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        If ImportTenderFile() = False Then
-            ' At this point GridM already holds only its first row.
-            Exit Sub
-            '如果不存在招标文件信息，则停止组价
-        End If
         ImportManageNode()
         '第二步，导入预算节点信息，包括三部分
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -269,13 +272,18 @@ Public Class ZT_WZUpdateTender
             j = .Cell(ANewRow, 5).Tag
             ' Finds the first row after ANewRow whose level is not deeper than the parent's. That
             ' is where the parent's subtree ends, and the new row is inserted there.
+            k = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                k = i
                 If Val(.Cell(i, 5).Tag) <= j Then
+                    k = i
                     Exit For
                 End If
             Next
-            .InsertRow(k, 1)
+            If k = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(k, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(k, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(k, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -346,9 +354,10 @@ Public Class ZT_WZUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
-        ' Returns True even when no management node of type 1 exists; only the message is shown.
+        ' Returns True even when no management node of type 1 exists; the update is marked failed.
         Return True
     End Function
     Public Function ImportTenderFile() As Boolean
@@ -468,7 +477,7 @@ Public Class ZT_WZUpdateTender
 
                 ' Only items of type "2" get a quantity. A null amount leaves the cell empty.
                 If tRST.Fields("buno_Type").Value.ToString = "2" Then '只有合价项目才会有工程量
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(tRST.Fields("buno_Amount").Value) = True, "", Val(tRST.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(tRST.Fields("buno_Amount").Value) = True, "", Val(tRST.Fields("buno_Amount").Value.ToString))
                 End If
                 '如果是暂定金额项目，则需要提取暂列金额
                 If tRST.Fields("buno_BudgetType").Value.ToString = "1" Then
@@ -534,7 +543,7 @@ Public Class ZT_WZUpdateTender
                 .Cell(.Rows - 1, 10).Text = tRST.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = tRST.Fields("meno_JobContent").Value.ToString
                 If tRST.Fields("meno_Type").Value.ToString = "2" Then '只有合价项目才会有工程量
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(tRST.Fields("meno_Amount").Value) = True, "", Val(tRST.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(tRST.Fields("meno_Amount").Value) = True, "", Val(tRST.Fields("meno_Amount").Value.ToString))
                 End If
                 .Cell(.Rows - 1, 20).Text = tRST.Fields("meno_Memo").Value.ToString
                 tRST.MoveNext()
@@ -572,7 +581,7 @@ Public Class ZT_WZUpdateTender
                 .Cell(.Rows - 1, 3).Text = tRST.Fields("otno_Idx").Value.ToString
                 .Cell(.Rows - 1, 6).Text = tRST.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = tRST.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(tRST.Fields("otno_Amount").Value) = True, "", Val(tRST.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(tRST.Fields("otno_Amount").Value) = True, "", Val(tRST.Fields("otno_Amount").Value.ToString))
                 .Cell(.Rows - 1, 15).Text = tRST.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = tRST.Fields("otno_Total").Value.ToString
                 .Cell(.Rows - 1, 20).Text = tRST.Fields("otno_Memo").Value.ToString
@@ -614,15 +623,15 @@ Public Class ZT_WZUpdateTender
         If tRST.State = 1 Then tRST.Close()
         With FCLK.GRID1
             tRST.Open(strSQL, CNN)
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
+            .AutoRedraw = True
+            .Refresh()
             Do While Not tRST.EOF
                 Bfind = False
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
-                .AutoRedraw = True
-                .Refresh()
 
                 For i = 1 To .Rows - 1
                     ' Materials are matched by code in column 1, and every row with that code is
@@ -633,7 +642,7 @@ Public Class ZT_WZUpdateTender
                         .Cell(i, 4).Text = tRST.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = tRST.Fields("bali_Price").Value.ToString
                         ' A zero price keeps the existing value in column 7.
-                        If Not (Val(tRST.Fields("bali_PriceHyder").Value) = 0) Then
+                        If Not (Val(tRST.Fields("bali_PriceHyder").Value.ToString) = 0) Then
                             .Cell(i, 7).Text = tRST.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = tRST.Fields("bali_Memo").Value.ToString
@@ -655,7 +664,7 @@ Public Class ZT_WZUpdateTender
                     .Cell(.Rows - 1, 3).Text = tRST.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = tRST.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = tRST.Fields("bali_Price").Value.ToString
-                    If Not (Val(tRST.Fields("bali_PriceHyder").Value) = 0) Then
+                    If Not (Val(tRST.Fields("bali_PriceHyder").Value.ToString) = 0) Then
                         .Cell(i, 7).Text = tRST.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = tRST.Fields("bali_Memo").Value.ToString
