@@ -74,13 +74,16 @@ Public Class ZT_BELBENIXUpdateTender
             Closeconnectdatebase()
             Exit Sub
         End If
-        FXMQD.GridM.AutoRedraw = False
-        FXMQD.GridM.Rows = 2
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
             Exit Sub
         End If
+        FXMQD.GridM.AutoRedraw = False
+        FXMQD.GridM.Rows = 2
         ' GetGuidByAtype reads under DWGCGUID, so this call must come before it.
         ImportManageNode()
 
@@ -243,15 +246,22 @@ Public Class ZT_BELBENIXUpdateTender
         With FXMQD.GridM
             ATempLevel = .Cell(ANewRow, 5).Tag
 
+            InsertRow = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                InsertRow = i
 
                 ' The insert point is the first row after ANewRow whose level is not deeper, which
                 ' is the end of that row's subtree. Repeated inserts therefore keep the children
                 ' in their old order.
-                If Val(.Cell(i, 5).Tag) <= ATempLevel Then Exit For
+                If Val(.Cell(i, 5).Tag) <= ATempLevel Then
+                    InsertRow = i
+                    Exit For
+                End If
             Next
-            .InsertRow(InsertRow, 1)
+            If InsertRow = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(InsertRow, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(InsertRow, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(InsertRow, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -472,7 +482,7 @@ Public Class ZT_BELBENIXUpdateTender
                 .Cell(.Rows - 1, 10).Text = RST1.Fields("buno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RST1.Fields("buno_JobContent").Value.ToString
                 If RST1.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("buno_Amount").Value), "", Val(RST1.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("buno_Amount").Value), "", Val(RST1.Fields("buno_Amount").Value.ToString))
                 End If
                 If RST1.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -549,7 +559,7 @@ Public Class ZT_BELBENIXUpdateTender
                 .Cell(.Rows - 1, 19).Text = RST1.Fields("meno_JobContent").Value.ToString
 
                 If RST1.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("meno_Amount").Value), "", Val(RST1.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("meno_Amount").Value), "", Val(RST1.Fields("meno_Amount").Value.ToString))
                 End If
                 .Cell(.Rows - 1, 20).Text = RST1.Fields("meno_Memo").Value.ToString
             End With
@@ -589,7 +599,7 @@ Public Class ZT_BELBENIXUpdateTender
                 .Cell(.Rows - 1, 3).Text = RST1.Fields("otno_Idx").Value.ToString
                 .Cell(.Rows - 1, 6).Text = RST1.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RST1.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("otno_Amount").Value), "", Val(RST1.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST1.Fields("otno_Amount").Value), "", Val(RST1.Fields("otno_Amount").Value.ToString))
                 .Cell(.Rows - 1, 15).Text = RST1.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = RST1.Fields("otno_Total").Value.ToString
                 .Cell(.Rows - 1, 20).Text = RST1.Fields("otno_Memo").Value.ToString
@@ -627,7 +637,7 @@ Public Class ZT_BELBENIXUpdateTender
                         .Cell(i, 3).Text = RST1.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RST1.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RST1.Fields("bali_Price").Value.ToString
-                        If Val(RST1.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString
+                        If Val(RST1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString
                         .Cell(i, GRID_COL("备注")).Text = RST1.Fields("bali_Memo").Value.ToString
                         ' State "2" marks a provisional-price material. It is also flagged as a
                         ' main material.
@@ -648,7 +658,7 @@ Public Class ZT_BELBENIXUpdateTender
                     .Cell(.Rows - 1, 3).Text = RST1.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RST1.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RST1.Fields("bali_Price").Value.ToString
-                    If Val(RST1.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString
+                    If Val(RST1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RST1.Fields("bali_Memo").Value.ToString
                     If RST1.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
