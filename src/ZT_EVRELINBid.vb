@@ -105,6 +105,7 @@ Public Class ZT_EVRELINBid
             Exit Sub
         End If
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
@@ -192,6 +193,10 @@ Public Class ZT_EVRELINBid
         ' BidFile row, because the UPDATE has no WHERE clause.
         UpdateBidFile()
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            Throw
+        End Try
 
         Closeconnectdatebase()
         If Not ZipZTFile(ZT_TempPath, myfile) Then
@@ -846,8 +851,8 @@ Public Class ZT_EVRELINBid
 
             Next
 
-            ' Both closing rows carry mtotal1. The unit row is keyed by row 1's tag and the
-            ' whole-project row by the all-zero ID.
+            ' The unit row carries mtotal1 and is keyed by row 1's tag; the whole-project row
+            ' carries row 1's total and the all-zero ID.
             mystr = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             mystr = mystr & "(?,?,1,'单位工程'"
             mystr = mystr & ",?)"
@@ -857,7 +862,7 @@ Public Class ZT_EVRELINBid
             mystr = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             mystr = mystr & "(?,'00000000-0000-0000-0000-000000000000',1,'整体工程'"
             mystr = mystr & ",?)"
-            ExecuteCommand(mystr, ZT_PGuid, mtotal1)
+            ExecuteCommand(mystr, ZT_PGuid, mtotal)
 
         End With
 
