@@ -72,6 +72,7 @@ Public Class ZT_WZBid
 
         '连接数据库
         connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
 
@@ -141,6 +142,7 @@ Public Class ZT_WZBid
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
         '导出投标信息表()
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
@@ -176,6 +178,10 @@ Public Class ZT_WZBid
         OutMachineryAnalysis_Bid()
         UpdateBidFile()
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            Throw
+        End Try
         ' The connection is closed before the temp file is copied out, so the copy is taken of a
         ' file the connection no longer holds open.
         Closeconnectdatebase()
@@ -754,7 +760,7 @@ Public Class ZT_WZBid
             HJ = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             '总计
             Astr = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            Astr = Astr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'" & "整体工程" & "'," & Zjeee & ")"
+            Astr = Astr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'" & "整体工程" & "'," & HJ & ")"
             CNN.Execute(Astr)
         End With
         OutCostSum = True
