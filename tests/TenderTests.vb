@@ -406,6 +406,8 @@ Public Class TenderTests
         Assert.Equal({"某建设公司"}, Rows(tb, "select biin_Name from td_BidInfo"))
         Assert.Contains("施工导流", Rows(tb, "select meno_Name from td_MeasuresNode_Bid"))
         Assert.Contains("暂列金额", Rows(tb, "select otno_Name from td_OtherNode_Bid"))
+        ' The tender file carries the cost summary (工程造价汇总表) its export announces.
+        Assert.Contains("整体工程", Rows(zb, "select cosu_Name from td_CostSum"))
     End Sub
 
     ' J27: 安吉 XML: the tender file and its 控制价 file pass DZJK\hzaj.xsd, the bid project imports the tender file,
