@@ -81,6 +81,7 @@ Public Class ZT_TZYHBid
             Exit Sub
         End If
         connectdatebase()
+        Try
         
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
@@ -151,7 +152,9 @@ Public Class ZT_TZYHBid
         UpdateBidFile()
 
         Tenderfrm.ProgressBar1.Value = 95
-        Closeconnectdatebase()
+        Finally
+            Closeconnectdatebase()
+        End Try
         If Not ZipZTFile(ZT_TempPath, strFileName) Then
             MsgBox("压缩失败！")
             mysuccess = False
