@@ -59,6 +59,7 @@ Public Class ZT_TZYHTender
         End If
 
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
 
@@ -135,7 +136,9 @@ Public Class ZT_TZYHTender
         Tenderfrm.ProgressBar1.Value = 90
         ' The connection is closed before packing, so the temporary database is no longer held
         ' open while it is zipped.
-        Closeconnectdatebase()
+        Finally
+            Closeconnectdatebase()
+        End Try
 
         If Not ZipZTFile(ZT_TempPath, DESFILE) Then
             MsgBox("压缩失败！")
@@ -670,8 +673,8 @@ Public Class ZT_TZYHTender
                     CNN.Execute(ChangeSumStr)
                 End If
             Next
-            ' The unit row and the whole-project row are both written with mytotal. Neither uses
-            ' row 1's own columns 17 and 18.
+            ' The unit row is written with mytotal, the whole-project row with row 1's columns 17
+            ' and 18.
             ChangeSumStr = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
 
             ChangeSumStr += "('" & ZT_PGuid & "','" & .Cell(1, 1).Tag
@@ -680,7 +683,7 @@ Public Class ZT_TZYHTender
             CNN.Execute(ChangeSumStr)
             onetotal = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             ChangeSumStr = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            ChangeSumStr += "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & mytotal & ")"
+            ChangeSumStr += "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & onetotal & ")"
 
             CNN.Execute(ChangeSumStr)
         End With
