@@ -296,7 +296,7 @@ Public Class ZT_TZYHImport
                 If rec.Fields("buno_Type").Value.ToString = "2" Then
                     ' The amount is filled only for type "2" rows. A null amount leaves the cell
                     ' blank.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rec.Fields("buno_Amount").Value), "", Val(rec.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rec.Fields("buno_Amount").Value), "", Val(rec.Fields("buno_Amount").Value.ToString))
                 End If
                 If rec.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -362,7 +362,7 @@ Public Class ZT_TZYHImport
                 .Cell(.Rows - 1, 10).Text = rec.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = rec.Fields("meno_JobContent").Value.ToString
                 If rec.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rec.Fields("meno_Amount").Value), "", Val(rec.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rec.Fields("meno_Amount").Value), "", Val(rec.Fields("meno_Amount").Value.ToString))
                 End If
                 .Cell(.Rows - 1, 20).Text = rec.Fields("meno_Memo").Value.ToString
             End With
@@ -403,7 +403,7 @@ Public Class ZT_TZYHImport
                     .Cell(.Rows - 1, 5).Text = rec.Fields("otno_Code").Value.ToString
                     .Cell(.Rows - 1, 6).Text = rec.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = rec.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rec.Fields("otno_Amount").Value), "", Val(rec.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rec.Fields("otno_Amount").Value), "", Val(rec.Fields("otno_Amount").Value.ToString))
                     ' Type 2 prices are stored as their numeric value. Other types keep the raw
                     ' text.
                     If Val(rec.Fields("otno_Type").Value) = 2 Then
@@ -450,7 +450,7 @@ Public Class ZT_TZYHImport
                         .Cell(i, 3).Text = rec.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = rec.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = rec.Fields("bali_Price").Value.ToString
-                        If Val(rec.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(rec.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = rec.Fields("bali_PriceHyder").Value.ToString
                         End If
 
@@ -473,7 +473,7 @@ Public Class ZT_TZYHImport
                     .Cell(.Rows - 1, 3).Text = rec.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = rec.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = rec.Fields("bali_Price").Value.ToString
-                    If Val(rec.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(rec.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = rec.Fields("bali_PriceHyder").Value.ToString
                     End If
 
