@@ -528,7 +528,7 @@ Public Class ZT_TZYHUpdateTender
                 .Cell(.Rows - 1, 19).Text = rsdz.Fields("buno_JobContent").Value.ToString
                 '设置暂定金额
                 If rsdz.Fields("buno_Type").Value.ToString = "2" Then     '办理结算
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rsdz.Fields("buno_Amount").Value), "", Val(rsdz.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rsdz.Fields("buno_Amount").Value), "", Val(rsdz.Fields("buno_Amount").Value.ToString))
                 End If
 
                 '暂定材料
@@ -601,7 +601,7 @@ Public Class ZT_TZYHUpdateTender
                 .Cell(.Rows - 1, 10).Text = rsdz.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = rsdz.Fields("meno_JobContent").Value.ToString
                 If rsdz.Fields("meno_Type").Value.ToString = "2" Then     '办理结算
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rsdz.Fields("meno_Amount").Value), "", Val(rsdz.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rsdz.Fields("meno_Amount").Value), "", Val(rsdz.Fields("meno_Amount").Value.ToString))
                 End If
 
                 .Cell(.Rows - 1, 20).Text = rsdz.Fields("meno_Memo").Value.ToString
@@ -644,7 +644,7 @@ Public Class ZT_TZYHUpdateTender
                 .Cell(.Rows - 1, 3).Text = rsdz.Fields("otno_Idx").Value.ToString
                 .Cell(.Rows - 1, 6).Text = rsdz.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = rsdz.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rsdz.Fields("otno_Amount").Value), "", Val(rsdz.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rsdz.Fields("otno_Amount").Value), "", Val(rsdz.Fields("otno_Amount").Value.ToString))
                 ' For type 2 the price goes through Val, so text becomes a number. Other types
                 ' copy the raw text.
                 If Val(rsdz.Fields("otno_Type").Value) = 2 Then
@@ -694,7 +694,7 @@ Err1:
                         .Cell(i, 3).Text = rsdz.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = rsdz.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = rsdz.Fields("bali_Price").Value.ToString
-                        If Val(rsdz.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(rsdz.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = rsdz.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = rsdz.Fields("bali_Memo").Value.ToString
@@ -719,7 +719,7 @@ Err1:
                     .Cell(.Rows - 1, 3).Text = rsdz.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = rsdz.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = rsdz.Fields("bali_Price").Value.ToString
-                    If Val(rsdz.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(rsdz.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = rsdz.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = rsdz.Fields("bali_Memo").Value.ToString
