@@ -92,6 +92,16 @@ Public Class ZT_TZYHUpdateTender
             Exit Sub
         End If
 
+        '----------------
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        ' A region mismatch or a missing project record ends the update here, before GridM is
+        ' cut to two rows.
+        If ImportTenderFile() = False Then
+            Call Closeconnectdatebase()
+            Exit Sub
+        End If
+
         '锁定FXMQD
         '----------------------
 
@@ -99,15 +109,6 @@ Public Class ZT_TZYHUpdateTender
         ' Keeps the header and row 1. Row 1 receives the management node ID from ImportManageNode,
         ' and every list after it is appended.
         FXMQD.GridM.Rows = 2
-
-        '----------------
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        ' A region mismatch or a missing project record ends the update here, after GridM was
-        ' already cut to two rows.
-        If ImportTenderFile() = False Then
-            Exit Sub
-        End If
 
         ImportManageNode()
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -310,13 +311,18 @@ Public Class ZT_TZYHUpdateTender
         Dim vTags(20) As String
         With FXMQD.GridM
             jzlevel = .Cell(ANewRow, 5).Tag
+            i = .Rows
             For jznewrow = ANewRow + 1 To .Rows - 1
-                i = jznewrow
                 If Val(.Cell(jznewrow, 5).Tag) <= jzlevel Then
+                    i = jznewrow
                     Exit For
                 End If
             Next
-            .InsertRow(i, 1)
+            If i = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(i, 1)
+            End If
             For jznewrow = 1 To .Cols - 1
                 .Cell(i, jznewrow).Text = AGrid.Cell(ARow, jznewrow).Text
                 .Cell(i, jznewrow).Tag = AGrid.Cell(ARow, jznewrow).Tag
