@@ -881,6 +881,8 @@ Public Class TenderTests
                                ExportTender(zb)
                            End Sub)
             Assert.True(ms.Contains("导出成功！"), a(1) & ": " & String.Join(" / ", ms))
+            ' 杭州建德's cost summary: the whole project's total holds the 暂列金额 too.
+            If a(1) = "86" Then Assert.Equal({"整体工程|50000"}, Rows(zb, "select cosu_Name,cosu_Total from td_CostSum where cosu_Name='整体工程'"))
             OpenAs(3, a(1))
             ms = Doing(Sub() ImportTender(zb))
             Assert.Contains("导入成功！", ms)
@@ -983,5 +985,18 @@ Public Class TenderTests
         Assert.Contains("文件不存在！", ms)
         Assert.Contains("***检测错误***", boxes(2))
         Assert.Contains("***检测通过！***", boxes(3))
+    End Sub
+
+    ' 杭州临安 (78) writes the 编制人 as the tender file's writer and the 招标人 as its investor.
+    <Fact>
+    Public Sub HZLATender_WritesTheWriterAndTheInvestor()
+        OpenAs(2, "78")
+        Dim lj = Wj("临安.招标清单")
+        Doing(Sub()
+                  TenderBill()
+                  SetInfo("BZRY", "张三")
+                  ExportTender(lj)
+              End Sub)
+        Assert.Equal({"张三|某水利局"}, Rows(lj, "select Proj_Writer,proj_Investor from td_Project"))
     End Sub
 End Class
