@@ -999,4 +999,29 @@ Public Class TenderTests
               End Sub)
         Assert.Equal({"张三|某水利局"}, Rows(lj, "select Proj_Writer,proj_Investor from td_Project"))
     End Sub
+
+    ' 杭州建德 (86) 更新: a row the bidder added under the bill's last item stays under it, after it.
+    <Fact>
+    Public Sub HZJDUpdate_KeepsARowAddedUnderTheLastItem()
+        Dim zb = TenderFile("86", "建德.招标清单")
+        OpenAs(3, "86")
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           With garvidor.FXMQD.GridM
+                               .AddItem("", True)
+                               .Cell(.Rows - 1, 5).Tag = 4
+                               .Cell(.Rows - 1, 6).Text = "暂列明细"
+                               garvidor.XMQDJLS()
+                           End With
+                           UI.Messages.Clear()
+                           Reply(Sub(f)
+                                     Type(f, "TextBox1", zb)
+                                     Type(f, "TextBox2", Wj("更新.qzp"))
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("更新成功！", ms)
+        UI.Run(Sub() Assert.Equal({"1:暂列金额:1", ":暂列明细:"}, Shown().Skip(Shown().Count - 2)))
+    End Sub
 End Class
