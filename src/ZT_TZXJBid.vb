@@ -99,6 +99,7 @@ Public Class ZT_TZXJBid
 
         connectdatebase()
 
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
         OutProject()
@@ -187,6 +188,10 @@ Public Class ZT_TZXJBid
         Tenderfrm.ProgressBar1.Value = 90
         OutMachineryAnalysis_Bid()
         UpdateBidFile()
+        Catch
+            Closeconnectdatebase()
+            Throw
+        End Try
 
         Tenderfrm.ProgressBar1.Value = 95
         ' The connection is closed before compressing, so the database file is no longer held
@@ -488,6 +493,7 @@ Public Class ZT_TZXJBid
             strUUIDTemp(bHIndex) = "00000000-0000-0000-0000-000000000000"
             strTreedx(bHIndex) = "001"
             For i = 1 To m_Root.FindNode(AIndex + 1).ChildrenCount
+                tMeasure = 0
                 iL = Int(.Cell(i + AIndex, 5).Tag)
                 If bHIndex > iL Then
                     For j = iL + 1 To 19
@@ -737,8 +743,8 @@ Public Class ZT_TZXJBid
 
             fVal = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             strSqlTemp = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            ' The whole-project row also carries fPrj, not row 1's own total.
-            strSqlTemp = strSqlTemp + "('" + SqlText(ZT_PGuid) + "','00000000-0000-0000-0000-000000000000',1,'整体工程'," + CStr(fPrj) + ")"
+            ' The whole-project row carries row 1's own total.
+            strSqlTemp = strSqlTemp + "('" + SqlText(ZT_PGuid) + "','00000000-0000-0000-0000-000000000000',1,'整体工程'," + CStr(fVal) + ")"
             CNN.Execute(strSqlTemp)
         End With
         Return True
@@ -760,7 +766,7 @@ Public Class ZT_TZXJBid
                 ' usage.
                 If .Cell(I, GRID_COL("用量")).DoubleValue <> 0 Or .Cell(I, 1).Text = "C0030" Or .Cell(I, 1).Text = "C0031" Or .Cell(I, 1).Text = "C0100" _
                     Or .Cell(I, 1).Text = "C0101" Or .Cell(I, 1).Text = "C0102" Or .Cell(I, 1).Text = "C0103" _
-                    Or .Cell(I, 1).Text = "C01004" Or .Cell(I, 1).Text = "C0105" Or .Cell(I, 1).Text = "C0106" Or .Cell(I, GRID_COL("暂定材料")).Text = "暂定价材料" Then
+                    Or .Cell(I, 1).Text = "C0104" Or .Cell(I, 1).Text = "C0105" Or .Cell(I, 1).Text = "C0106" Or .Cell(I, GRID_COL("暂定材料")).Text = "暂定价材料" Then
                     iT = GetBasictypeByCode(.Cell(I, 1).Text)
                     ' The GUID is written back so the row keeps this ID in later exports.
                     If .Cell(I, 1).Tag = "" Then
@@ -1097,7 +1103,7 @@ Public Class ZT_TZXJBid
                     strMgUid = ""
                 ElseIf DEMC(.Cell(I, 23).Text) And Not strMgUid = "" Then
                     bH = 1
-                    strBgUid = .Cell(I, 1).Tag
+                    strBgUid = .Cell(aNode.Parent.AbsIndex - 1, 1).Tag
                     strAnalysis = .Cell(I, 41).Text
                     '数量
                     Dim strDemand As String
@@ -1380,7 +1386,7 @@ Public Class ZT_TZXJBid
                     strSqltemp = strSqltemp + ",'" & StrConAnalysis(8) + "'," + StrConAnalysis(9) + "," & StrConAnalysis(10) + "," & StrConAnalysis(11)
                     strSqltemp = strSqltemp + ",'" & StrConAnalysis(12) + "'," + StrConAnalysis(13) + "," & StrConAnalysis(14) + "," & StrConAnalysis(15)
                     strSqltemp = strSqltemp + ",'" & StrConAnalysis(16) + "'," + StrConAnalysis(17) + "," & StrConAnalysis(18) + "," & StrConAnalysis(19)
-                    strSqltemp = strSqltemp + ",'" & StrConAnalysis(20) + "'," + StrConAnalysis(21) + "," & StrConAnalysis(22) + "," & StrConAnalysis(23)
+                    strSqltemp = strSqltemp + ",'" & StrConAnalysis(20) + "'," + StrConAnalysis(21) + "," & StrConAnalysis(23) + "," & StrConAnalysis(22)
                     strSqltemp = strSqltemp + "," + CStr(.Cell(I, 10).DoubleValue) + ")"
                     CNN.Execute(strSqltemp)
                     iBH = iBH + 1
