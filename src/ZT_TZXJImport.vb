@@ -36,6 +36,13 @@ Public Class ZT_TZXJImport
         ' False means there is no project row or the area does not match the template. The import
         ' stops before any bill sections are added.
         If Not ImportTenderFile() Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
         Call ImportManageNode()
@@ -258,7 +265,7 @@ Public Class ZT_TZXJImport
                 If RECORDSET1.Fields("buno_Type").Value.ToString = "2" Then
                     ' A quantity is filled only for buno_Type "2". A null amount gives an empty
                     ' cell; anything else goes through Val.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RECORDSET1.Fields("buno_Amount").Value), "", Val(RECORDSET1.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RECORDSET1.Fields("buno_Amount").Value), "", CStr(Val(RECORDSET1.Fields("buno_Amount").Value)))
                 End If
                 If RECORDSET1.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -328,7 +335,7 @@ Public Class ZT_TZXJImport
                 .Cell(.Rows - 1, 10).Text = RECORDSET1.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RECORDSET1.Fields("meno_JobContent").Value.ToString
                 If RECORDSET1.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RECORDSET1.Fields("meno_Amount").Value), "", Val(RECORDSET1.Fields("meno_Amount").Value)) '工程数量定额单位
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RECORDSET1.Fields("meno_Amount").Value), "", CStr(Val(RECORDSET1.Fields("meno_Amount").Value))) '工程数量定额单位
                 End If
 
                 .Cell(.Rows - 1, 20).Text = RECORDSET1.Fields("meno_Memo").Value.ToString
@@ -368,7 +375,7 @@ Public Class ZT_TZXJImport
                 .Cell(.Rows - 1, 5).Text = RECORDSET1.Fields("otno_Code").Value.ToString
                 .Cell(.Rows - 1, 6).Text = RECORDSET1.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RECORDSET1.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RECORDSET1.Fields("otno_Amount").Value), "", Val(RECORDSET1.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(RECORDSET1.Fields("otno_Amount").Value), "", CStr(Val(RECORDSET1.Fields("otno_Amount").Value)))
                 .Cell(.Rows - 1, 15).Text = RECORDSET1.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = RECORDSET1.Fields("otno_Total").Value.ToString
                 .Cell(.Rows - 1, 20).Text = RECORDSET1.Fields("otno_Memo").Value.ToString
@@ -433,6 +440,7 @@ LoopExit:
                     If RECORDSET1.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = RECORDSET1.Fields("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = CStr(1)
                     End If
                     FCLKGrid.Row(Rpos).Locked = True
                 End With
