@@ -51,6 +51,7 @@ Class ZT_TZXJTender
 
         Call connectdatebase()
 
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
 
@@ -119,12 +120,17 @@ Class ZT_TZXJTender
 
 
         UpdateTenderFile()
+        Catch
+            Call Closeconnectdatebase()
+            Throw
+        End Try
         Tenderfrm.ProgressBar1.Value = 90
         Call Closeconnectdatebase()
 
         '压缩文件
         If Not ZipZTFile(ZT_TempPath, FileName) Then
             MsgBox("压缩失败！")
+            mysuccess = False
         End If
 
 
@@ -582,7 +588,7 @@ Class ZT_TZXJTender
                 If .Cell(i, 21).Tag = "1" Or .Cell(i, 21).Tag = "2" Or .Cell(i, 21).Tag = "11" Then
                     tpCost = .Cell(i, 17).DoubleValue + .Cell(i, 18).DoubleValue
                     ' Only type 1 rows accumulate, e.g. 1000 + 250 + 50 = 1300. That sum is
-                    ' written for both the unit row and the whole-project row.
+                    ' written for the unit row; the whole-project row takes row 1's total.
                     tpvalue = tpvalue + tpCost
                     ASQL = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
                     ASQL = ASQL & "('" & ZT_PGuid & "','" & .Cell(i, 1).Tag & "',1,'" & SqlText(.Cell(i, 6).Text) & "'," & tpCost & ")"
@@ -606,7 +612,7 @@ Class ZT_TZXJTender
             CNN.Execute(ASQL)
             tpCost = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             ASQL = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            ASQL = ASQL & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & tpvalue & ")"
+            ASQL = ASQL & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & tpCost & ")"
             CNN.Execute(ASQL)
         End With
         Return True
