@@ -91,6 +91,10 @@ Public Class ZT_TZXJUpdateTender
             Exit Sub
         End If
 
+        If Not ImportTenderFile() Then
+            Closeconnectdatebase()
+            Exit Sub
+        End If
         '执行更新代码
         FXMQD.GridM.AutoRedraw = False
         ' Keeps only the header row and row 1; ImportManageNode fills row 1 as the root.
@@ -98,7 +102,6 @@ Public Class ZT_TZXJUpdateTender
 
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
-        If Not ImportTenderFile() Then Exit Sub
         ImportManageNode()
 
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -257,13 +260,13 @@ Public Class ZT_TZXJUpdateTender
                     If .Cell(i, 15).Text = "" Then .Cell(i, 15).Text = AGrid.Cell(ARow, 15).Text
                     If .Cell(i, 16).Text = "" Then .Cell(i, 16).Text = AGrid.Cell(ARow, 16).Text
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
-                        If AGrid.Cell(i, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 0) Then
+                        If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) Then
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
 
                     ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then
-                        If AGrid.Cell(i, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(i, 15).Tag, 1) Then
+                        If AGrid.Cell(ARow, 15).Tag <> "" And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) Then
                             .Cell(i, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(i, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
@@ -289,14 +292,19 @@ Public Class ZT_TZXJUpdateTender
         Dim mystr(20) As String
         With FXMQD.GridM
             k = .Cell(ANewRow, 5).Tag
+            j = .Rows
             For i = ANewRow + 1 To .Rows - 1
-                j = i
                 If Val(.Cell(i, 5).Tag) <= k Then
+                    j = i
                     Exit For
                 End If
             Next
 
-            .InsertRow(j, 1)
+            If j = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(j, 1)
+            End If
             For i = 1 To .Cols - 1
                 .Cell(j, i).Text = AGrid.Cell(ARow, i).Text
                 .Cell(j, i).Tag = AGrid.Cell(ARow, i).Tag
@@ -505,7 +513,7 @@ Public Class ZT_TZXJUpdateTender
                 .Cell(.Rows - 1, 19).Text = RSTTemp.Fields("buno_JobContent").Value.ToString
                 ' Quantity is filled only for type "2" rows. A null amount leaves the cell blank.
                 If RSTTemp.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTTemp.Fields("buno_Amount").Value), "", Val(RSTTemp.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTTemp.Fields("buno_Amount").Value), "", CStr(Val(RSTTemp.Fields("buno_Amount").Value)))
                 End If
                 If RSTTemp.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -586,7 +594,7 @@ Public Class ZT_TZXJUpdateTender
                 .Cell(.Rows - 1, 10).Text = RSTTemp.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RSTTemp.Fields("meno_JobContent").Value.ToString
                 If RSTTemp.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTTemp.Fields("meno_Amount").Value), "", Val(RSTTemp.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTTemp.Fields("meno_Amount").Value), "", CStr(Val(RSTTemp.Fields("meno_Amount").Value)))
                 End If
                 '19.11东北定额增加
                 .Cell(.Rows - 1, 20).Text = RSTTemp.Fields("meno_Memo").Value.ToString
@@ -642,7 +650,7 @@ Public Class ZT_TZXJUpdateTender
 
                 .Cell(.Rows - 1, 10).Text = RSTTemp.Fields("otno_Unit").Value.ToString
 
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTTemp.Fields("otno_Amount").Value), "", Val(RSTTemp.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTTemp.Fields("otno_Amount").Value), "", CStr(Val(RSTTemp.Fields("otno_Amount").Value)))
 
                 .Cell(.Rows - 1, 15).Text = RSTTemp.Fields("otno_Price").Value.ToString
 
