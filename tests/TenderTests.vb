@@ -384,6 +384,8 @@ Public Class TenderTests
     <InlineData("91")>
     <InlineData("92")>
     <InlineData("57")>
+    <InlineData("118")>
+    <InlineData("54")>
     Public Sub TenderAndBid_KeepMeasuresOtherItemsAndBidder(ByVal area As String)
         Dim zb = TenderFile(area, "招标清单")
         OpenAs(3, area)
@@ -407,9 +409,9 @@ Public Class TenderTests
         Assert.Equal({"某建设公司"}, Rows(tb, "select biin_Name from td_BidInfo"))
         Assert.Contains("施工导流", Rows(tb, "select meno_Name from td_MeasuresNode_Bid"))
         Assert.Contains("暂列金额", Rows(tb, "select otno_Name from td_OtherNode_Bid"))
-        ' The tender and the bid file carry the cost summary (工程造价汇总表) their export announces.
+        ' The tender and the bid file carry the cost summary (工程造价汇总表) their export announces; the bid's total is on it.
         Assert.Contains("整体工程", Rows(zb, "select cosu_Name from td_CostSum"))
-        Assert.Contains("整体工程", Rows(tb, "select cosu_Name from td_CostSum_Bid"))
+        Assert.Contains(Rows(tb, "select biin_Total from td_BidInfo").Single(), Rows(tb, "select cosu_Total from td_CostSum_Bid"))
     End Sub
 
     ' J27: 安吉 XML: the tender file and its 控制价 file pass DZJK\hzaj.xsd, the bid project imports the tender file,
