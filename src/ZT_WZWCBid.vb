@@ -70,6 +70,7 @@ Public Class ZT_WZWCBid
         ' that copy is copied out at the end.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         '---------------------------------导出项目
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
@@ -123,6 +124,7 @@ Public Class ZT_WZWCBid
         '          工程造价汇总表
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
         Tenderfrm.ProgressBar1.Value = 50
         OutBidInfo()
@@ -152,6 +154,10 @@ Public Class ZT_WZWCBid
         OutMachineryAnalysis_Bid()
         UpdateBidFile() '----因导出原因 更新投标数据库的标题
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            Throw
+        End Try
         ' The connection is closed before the temp file is copied, so the copy gets a file the
         ' connection no longer holds.
         Closeconnectdatebase()
@@ -481,6 +487,7 @@ Public Class ZT_WZWCBid
                 AryNo(lastLeave) = .Cell(AIndex + X, 1).Tag
                 ArySign(lastLeave) = GetTreedxIndex(ArySign(lastLeave - 1), Idx)
                 '------判断工料机输出标记-----计算是否需要计算暂定价----
+                jgprice = 0
                 If _
                     .Cell(AIndex + X, 3).Text <> "" And
                     .Cell(AIndex + X, 6).Text <> "" And
@@ -712,8 +719,9 @@ Public Class ZT_WZWCBid
 
     ''' <summary>
     ''' Writes cost summary rows. Sections with signs 1, 2 and 11 get type 1, sign 4 gets type 2,
-    ''' and sign 5 gets type 3. The unit and whole-project rows both take TotalPrice, which is the
-    ''' sum of the type-1 sections only. For sections of 100, 50 and 20 both rows get 170.
+    ''' and sign 5 gets type 3. The unit row takes TotalPrice, which is the sum of the type-1
+    ''' sections only: for sections of 100, 50 and 20 it gets 170. The whole-project row takes
+    ''' row 1's total.
     ''' </summary>
     Public Function OutCostSum() As Boolean
         Dim i As Integer
@@ -756,7 +764,7 @@ Public Class ZT_WZWCBid
             TotAmount = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             str1 = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             str1 = str1 & "('" & ZT_PGuid & "','" & NoGuid
-            str1 = str1 & "',1,'整体工程'," & TotalPrice & ")"
+            str1 = str1 & "',1,'整体工程'," & TotAmount & ")"
             CNN.Execute(str1)
 
         End With
@@ -1144,7 +1152,7 @@ Public Class ZT_WZWCBid
                 ElseIf DEMC(.Cell(i, 23).Text) And Not MgGuid = "" Then
 
                     ANum = 1
-                    MBGuid = .Cell(i, 1).Tag
+                    MBGuid = .Cell(ANode.Parent.AbsIndex - 1, 1).Tag
                     id = .Cell(i, 41).Text
                     If .Cell(i, 12).DoubleValue = 0 Then
                         iCkPrice = 1
