@@ -37,6 +37,7 @@ Public Class ZT_WZWCTender
         Tenderfrm.ProgressBar1.Value = 10
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         OutProject()
@@ -99,11 +100,14 @@ Public Class ZT_WZWCTender
 
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
+        Finally
         ' The connection is closed before the temp file is copied, so the copy gets a database the
         ' connection no longer holds.
         Closeconnectdatebase()
+        End Try
 
         ' The target file is written even when mysuccess is False; the temp copy is only deleted
         ' on success.
@@ -441,7 +445,7 @@ Public Class ZT_WZWCTender
 
             str1 = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             str1 = str1 & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            str1 = str1 & "('" & ZT_PGuid & "','" & PGuid & "','" & .Cell(AIndex, 1).Tag & "','','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text)
+            str1 = str1 & "('" & ZT_PGuid & "','" & PGuid & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text)
             str1 = str1 & "','" & SqlText(.Cell(AIndex, 10).Text) & "','1'"
             ' The section row has otno_Type 5, otno_PaySign 2 and an empty parent ID.
             str1 = str1 & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
@@ -549,7 +553,7 @@ Public Class ZT_WZWCTender
             For i = 1 To .Rows - 1
                 If .Cell(i, 21).Tag = "1" Or .Cell(i, 21).Tag = "2" Or .Cell(i, 21).Tag = "11" Then
                     ' A section's cost is column 17 plus column 18. Permanent sections tagged 1, 2
-                    ' and 11 also add to PerTotalValue, which is written for both 单位工程 and 整体工程.
+                    ' and 11 also add to PerTotalValue, which is written for 单位工程.
                     ' Example: sections of 100 + 20 and 50 + 0 give 170.
                     mTotalValue = .Cell(i, 17).DoubleValue + .Cell(i, 18).DoubleValue
                     PerTotalValue = PerTotalValue + mTotalValue
@@ -579,7 +583,7 @@ Public Class ZT_WZWCTender
             CNN.Execute(str1)
             mTotalValue = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             str1 = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            str1 = str1 & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & PerTotalValue & ")"
+            str1 = str1 & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & mTotalValue & ")"
             CNN.Execute(str1)
         End With
         Return True
