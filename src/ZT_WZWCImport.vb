@@ -35,6 +35,10 @@ Public Class ZT_WZWCImport
         ' Only a missing project record or an area mismatch stops the import. Every later section
         ' failure just clears mysuccess and the remaining sections still run.
         If ImportTenderFile() = False Then
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
         ImportManageNode()
@@ -148,6 +152,7 @@ Public Class ZT_WZWCImport
 
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -275,7 +280,7 @@ Public Class ZT_WZWCImport
                 ' A quantity is copied only for buno_Type "2". A null amount leaves the cell
                 ' empty.
                 If ZT_RST.Fields("buno_Type").Value.ToString() = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(ZT_RST.Fields("buno_Amount").Value) = True, "", Val(ZT_RST.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(ZT_RST.Fields("buno_Amount").Value) = True, "", CStr(Val(ZT_RST.Fields("buno_Amount").Value)))
                 End If
                 ' Bid and equipment prices are shown only for provisional-price items, and only
                 ' when non-null and non-zero.
@@ -352,7 +357,7 @@ Public Class ZT_WZWCImport
                 .Cell(.Rows - 1, 10).Text = ZT_RST.Fields("meno_Unit").Value.ToString()
                 .Cell(.Rows - 1, 19).Text = ZT_RST.Fields("meno_JobContent").Value.ToString()
                 If ZT_RST.Fields("meno_Type").Value.ToString() = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(ZT_RST.Fields("meno_Amount").Value) = True, "", Val(ZT_RST.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(ZT_RST.Fields("meno_Amount").Value) = True, "", CStr(Val(ZT_RST.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = ZT_RST.Fields("meno_Memo").Value.ToString()
             End With
@@ -393,7 +398,7 @@ Public Class ZT_WZWCImport
                     .Cell(.Rows - 1, 5).Text = ZT_RST.Fields("otno_Code").Value.ToString()
                     .Cell(.Rows - 1, 6).Text = ZT_RST.Fields("otno_Name").Value.ToString()
                     .Cell(.Rows - 1, 10).Text = ZT_RST.Fields("otno_Unit").Value.ToString()
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(ZT_RST.Fields("otno_Amount").Value) = True, "", Val(ZT_RST.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(ZT_RST.Fields("otno_Amount").Value) = True, "", CStr(Val(ZT_RST.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = ZT_RST.Fields("otno_Price").Value.ToString()
                     .Cell(.Rows - 1, 17).Text = ZT_RST.Fields("otno_Total").Value.ToString()
                     .Cell(.Rows - 1, 20).Text = ZT_RST.Fields("otno_Memo").Value.ToString()
@@ -477,7 +482,7 @@ Public Class ZT_WZWCImport
                         .Cell(i, 3).Text = ZT_RST.Fields("bali_Spec").Value.ToString()
                         .Cell(i, 4).Text = ZT_RST.Fields("bali_Unit").Value.ToString()
                         .Cell(i, 8).Text = ZT_RST.Fields("bali_Price").Value.ToString()
-                        If Val(ZT_RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(ZT_RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = ZT_RST.Fields("bali_PriceHyder").Value.ToString()
                         End If
                         .Cell(i, GRID_COL("备注")).Text = ZT_RST.Fields("bali_Memo").Value.ToString()
@@ -503,13 +508,14 @@ Public Class ZT_WZWCImport
                     .Cell(.Rows - 1, 3).Text = ZT_RST.Fields("bali_Spec").Value.ToString()
                     .Cell(.Rows - 1, 4).Text = ZT_RST.Fields("bali_Unit").Value.ToString()
                     .Cell(.Rows - 1, 8).Text = ZT_RST.Fields("bali_Price").Value.ToString()
-                    If Val(ZT_RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(ZT_RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = ZT_RST.Fields("bali_PriceHyder").Value.ToString()
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = ZT_RST.Fields("bali_Memo").Value.ToString()
                     If ZT_RST.Fields("bali_State").Value.ToString() = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = ZT_RST.Fields("bali_BasicListID").Value.ToString()
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1
                     End If
                     .Row(i).Locked = True
                 End If
@@ -552,7 +558,8 @@ Public Class ZT_WZWCImport
         ZT_strSql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(ZT_strSql, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        ' Errors are suppressed, so a missing project or memo leaves the text box unchanged.
+        ' Errors are suppressed, so a missing project or memo leaves the text box empty.
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
         FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
 
 
