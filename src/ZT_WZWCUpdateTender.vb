@@ -101,15 +101,16 @@ Public Class ZT_WZWCUpdateTender
         'import basicList
         'Set LockTag for all project bill list grid
         'refresh 
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        If Not ImportTenderFile() Then
+            ModuleZTcontrol.Closeconnectdatebase()
+            Exit Sub
+        End If
         FXMQD.GridM.AutoRedraw = False
         ' This keeps the header and row 1, which ImportManageNode fills as the top node.
         ' Everything below is rebuilt from the tender.
         FXMQD.GridM.Rows = 2
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        If Not ImportTenderFile() Then
-            Exit Sub
-        End If
         ImportManageNode()
 
         '################################
@@ -306,13 +307,18 @@ Public Class ZT_WZWCUpdateTender
             ' Find the end of the parent's subtree, which is the first later row at the same or a
             ' higher level. Inserting there keeps carried rows in their original order under the
             ' parent.
+            IRow = .Rows
             For INO = ANewRow + 1 To .Rows - 1
-                IRow = INO
                 If Val(.Cell(INO, 5).Tag) <= ITaxLevel Then
+                    IRow = INO
                     Exit For
                 End If
             Next
-            .InsertRow(IRow, 1)
+            If IRow = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(IRow, 1)
+            End If
             For INO = 1 To .Cols - 1
                 .Cell(IRow, INO).Text = AGrid.Cell(ARow, INO).Text
                 .Cell(IRow, INO).Tag = AGrid.Cell(ARow, INO).Tag
@@ -376,13 +382,14 @@ Public Class ZT_WZWCUpdateTender
         If RST.RecordCount > 0 Then
             With FXMQD.GridM
                 ' The top row takes the ID of the node with mano_Type 1. When no such node exists,
-                ' only a message is shown and the function still returns True.
+                ' a message is shown, the update is marked failed and the function still returns True.
                 .Cell(1, 1).Tag = RST.Fields("mano_ManageNodeID").Value.ToString
                 .Cell(1, 20).Tag = 1
                 .Cell(1, 22).Tag = 1
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         ImportManageNode = True
@@ -511,7 +518,7 @@ Public Class ZT_WZWCUpdateTender
                 .Cell(.Rows - 1, 19).Text = RecordSet1.Fields("buno_JobContent").Value.ToString
                 ' Quantity is filled only for buno_Type "2". Other nodes leave column 12 empty.
                 If RecordSet1.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RecordSet1.Fields("buno_Amount").Value), "", Val(RecordSet1.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RecordSet1.Fields("buno_Amount").Value), "", CStr(Val(RecordSet1.Fields("buno_Amount").Value)))
                 End If
                 ' For provisional-price items, prices are shown only when they are non-zero.
                 If RecordSet1.Fields("buno_BudgetType").Value.ToString = "1" Then
@@ -583,7 +590,7 @@ Public Class ZT_WZWCUpdateTender
                 .Cell(.Rows - 1, 10).Text = RecordSet1.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RecordSet1.Fields("meno_JobContent").Value.ToString
                 If RecordSet1.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RecordSet1.Fields("meno_Amount").Value), "", Val(RecordSet1.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RecordSet1.Fields("meno_Amount").Value), "", CStr(Val(RecordSet1.Fields("meno_Amount").Value)))
                 End If
                 .Cell(.Rows - 1, 20).Text = RecordSet1.Fields("meno_Memo").Value.ToString
             End With
@@ -622,7 +629,7 @@ Public Class ZT_WZWCUpdateTender
                     .Cell(.Rows - 1, 3).Text = RecordSet1.Fields("otno_Idx").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RecordSet1.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RecordSet1.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RecordSet1.Fields("otno_Amount").Value), "", Val(RecordSet1.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RecordSet1.Fields("otno_Amount").Value), "", CStr(Val(RecordSet1.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = RecordSet1.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = RecordSet1.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = RecordSet1.Fields("otno_Memo").Value.ToString
@@ -673,17 +680,17 @@ Public Class ZT_WZWCUpdateTender
         End If
         Dim GRID1 As Grid = FCLK.GRID1
         RecordSet1.Open(strSQL, CNN, CursorTypeEnum.adOpenUnspecified, LockTypeEnum.adLockUnspecified)
+        With GRID1
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
+        End With
+        GRID1.AutoRedraw = True
+        GRID1.Refresh()
         Do While Not RecordSet1.EOF
             Found = False
-            With GRID1
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
-            End With
-            GRID1.AutoRedraw = True
-            GRID1.Refresh()
             With GRID1
                 For i = 1 To .Rows - 1
                     ' Materials are matched by the code in column 1. Every matching row is
@@ -693,7 +700,7 @@ Public Class ZT_WZWCUpdateTender
                         .Cell(i, 3).Text = RecordSet1.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RecordSet1.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RecordSet1.Fields("bali_Price").Value.ToString
-                        If Val(RecordSet1.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RecordSet1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RecordSet1.Fields("bali_PriceHyder").Value.ToString
                         End If
 
@@ -715,7 +722,7 @@ Public Class ZT_WZWCUpdateTender
                     .Cell(.Rows - 1, 3).Text = RecordSet1.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RecordSet1.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RecordSet1.Fields("bali_Price").Value.ToString
-                    If Val(RecordSet1.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RecordSet1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RecordSet1.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RecordSet1.Fields("bali_Memo").Value.ToString
@@ -770,7 +777,8 @@ Public Class ZT_WZWCUpdateTender
             RST.Close()
         End If
         RST.Open(mysql, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        ' Errors are skipped, so a tender without a project record leaves the text as it was.
+        ' Errors are skipped, so a tender without a project record leaves the text empty.
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
         FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
 
     End Function
