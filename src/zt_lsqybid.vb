@@ -81,6 +81,7 @@ Public Class ZT_LSQYBid
         '03:开始数据导出
         ''''''''''''''''''''''''''''''''''''''''''
         connectdatebase()
+        Try
         '1.导出项目划分表
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
@@ -137,6 +138,7 @@ Public Class ZT_LSQYBid
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出工程造价汇总表..."
         Tenderfrm.ProgressBar1.Value = 45
+        OutCostSum()
 
         '7、导出项目信息表
         Tenderfrm.Label2.Text = "正在导出投标信息表 ..."
@@ -171,6 +173,10 @@ Public Class ZT_LSQYBid
         UpdateBidFile()
 
         Tenderfrm.ProgressBar1.Value = 95
+        Catch
+            Closeconnectdatebase()
+            Throw
+        End Try
         ''''''''''''''''''''''''''''''''''''''''''
         '04:拷贝模板文件到指定位置
         ''''''''''''''''''''''''''''''''''''''''''
@@ -500,6 +506,7 @@ Public Class ZT_LSQYBid
                 End If
                 strTagGUID(j) = .Cell((m + AIndex), 1).Tag
                 strDTag(j) = GetTreedxIndex(strDTag(j - 1), intCount)
+                dblsign = 0
                 If .Cell(m + AIndex, 3).Text <> "" And .Cell(m + AIndex, 6).Text <> "" And .Cell(m + AIndex, 12).Text = "" Then
                     dblsign = 1
                 ElseIf .Cell(m + AIndex, 3).Text <> "" And .Cell(m + AIndex, 6).Text <> "" And .Cell(m + AIndex, 12).Text <> "" And (Not (DEMC(.Cell(m + AIndex, 23).Text))) Then
@@ -727,7 +734,7 @@ Public Class ZT_LSQYBid
 
             dblSign1 = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             strTemp = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            strTemp += "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & dblPrice & ")"
+            strTemp += "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & dblSign1 & ")"
             CNN.Execute(strTemp)
         End With
 
@@ -750,7 +757,7 @@ Public Class ZT_LSQYBid
                 ' provisional-price material, or when its code is one of those listed. Listed
                 ' codes are exported even with zero usage, and several are the codes
                 ' OutMachineryAnalysis_Bid breaks out per machine.
-                If .Cell(dblCount, GRID_COL("用量")).DoubleValue <> 0 Or .Cell(dblCount, 1).Text = "C0030" Or .Cell(dblCount, 1).Text = "C0031" Or .Cell(dblCount, 1).Text = "C0100" Or .Cell(dblCount, 1).Text = "C0101" Or .Cell(dblCount, 1).Text = "C0102" Or .Cell(dblCount, 1).Text = "C0103" Or .Cell(dblCount, 1).Text = "C01004" Or .Cell(dblCount, 1).Text = "C0105" Or .Cell(dblCount, 1).Text = "C0106" Or .Cell(dblCount, GRID_COL("暂定材料")).Text = "暂定价材料" Then
+                If .Cell(dblCount, GRID_COL("用量")).DoubleValue <> 0 Or .Cell(dblCount, 1).Text = "C0030" Or .Cell(dblCount, 1).Text = "C0031" Or .Cell(dblCount, 1).Text = "C0100" Or .Cell(dblCount, 1).Text = "C0101" Or .Cell(dblCount, 1).Text = "C0102" Or .Cell(dblCount, 1).Text = "C0103" Or .Cell(dblCount, 1).Text = "C0104" Or .Cell(dblCount, 1).Text = "C0105" Or .Cell(dblCount, 1).Text = "C0106" Or .Cell(dblCount, GRID_COL("暂定材料")).Text = "暂定价材料" Then
                     intType = GetBasictypeByCode(.Cell(dblCount, 1).Text)
                     ' A GUID generated for a material, machine or concrete row is kept in the grid
                     ' tag, and later analysis tables reuse it.
@@ -1072,7 +1079,7 @@ Public Class ZT_LSQYBid
                     strgj = ""
                 ElseIf DEMC(.Cell(i, 23).Text) And strgj <> "" Then
                     intajile = 1
-                    strJMGUID = .Cell(i, 1).Tag
+                    strJMGUID = .Cell(pnodet.Parent.AbsIndex - 1, 1).Tag
                     jxjcjdcss = .Cell(i, 41).Text
                     If (.Cell(i, 12).DoubleValue) = 0 Then
                         strDA = 1
@@ -1331,7 +1338,7 @@ Public Class ZT_LSQYBid
                     strja += ",'" & strxj(8) & "'," & strxj(9) & "," & strxj(10) & "," & strxj(11)
                     strja += ",'" & strxj(12) & "'," & strxj(13) & "," & strxj(14) & "," & strxj(15)
                     strja += ",'" & strxj(16) & "'," & strxj(17) & "," & strxj(18) & "," & strxj(19)
-                    strja += ",'" & strxj(20) & "'," & strxj(21) & "," & strxj(22) & "," & strxj(23)
+                    strja += ",'" & strxj(20) & "'," & strxj(21) & "," & strxj(23) & "," & strxj(22)
                     strja += "," & .Cell(i, 10).DoubleValue & ",'" & SqlText(.Cell(i, 7).Text) & "')"
                     CNN.Execute(strja)
                     intNum = intNum + 1
