@@ -1026,4 +1026,54 @@ Public Class TenderTests
         Assert.Contains("更新成功！", ms)
         UI.Run(Sub() Assert.Equal({"1:暂列金额:1", ":暂列明细:"}, Shown().Skip(Shown().Count - 2)))
     End Sub
+
+    ' J26/J25 嘉兴桐乡 (102) and 温州文成 (108): the bid file's 整体工程 cost is the whole bid's total, and 更新 keeps the
+    ' row the bidder added under the bill's last item, after it.
+    <Theory>
+    <InlineData("102")>
+    <InlineData("108")>
+    Public Sub BidAndUpdate_WholeCostAndARowUnderTheLastItem(ByVal area As String)
+        OpenAs(2, area)
+        Dim zb = Wj("招标清单")
+        Dim zb2 = Wj("招标清单(更新)")
+        Doing(Sub()
+                  TenderBill()
+                  ExportTender(zb)
+                  garvidor.FXMQD.GridM.Cell(3, 12).Text = "6000"
+                  ExportTender(zb2)
+              End Sub)
+        OpenAs(3, area)
+        Dim tb = Wj("组价文件")
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           Reply(Sub(f)
+                                     Click(f, "Button2")
+                                     Click(f, "Button1")
+                                 End Sub,
+                                 Sub(f)
+                                     Type(f, "TextBox1", tb)
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok, Ok, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.OutZJMenuItem.PerformClick()
+                           UI.Answers.Clear()
+                           With garvidor.FXMQD.GridM                         ' a quota under 暂列金额, the last row
+                               .AddItem("", True)
+                               .Cell(.Rows - 1, 5).Tag = 4
+                               .Cell(.Rows - 1, 5).Text = "10001"
+                               .Cell(.Rows - 1, 6).Text = "人工挖土"
+                               .Cell(.Rows - 1, 12).Text = "2"
+                               garvidor.XMQDJLS()
+                           End With
+                           UI.Messages.Clear()
+                           Reply(Sub(f)
+                                     Type(f, "TextBox1", zb2)
+                                     Type(f, "TextBox2", Wj("更新.qzp"))
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Equal({"50000"}, Rows(tb, "select cosu_Total from td_CostSum_Bid where cosu_Name='整体工程'"))
+        Assert.Equal({"更新成功！"}, ms)
+        UI.Run(Sub() Assert.Equal({":分类分项工程:", "1:场地平整:6000", "1:暂列金额:1", ":人工挖土:2"}, Shown().Where(Function(r, i) i = 0 OrElse i = 2 OrElse i >= 9)))
+    End Sub
 End Class
