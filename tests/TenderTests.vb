@@ -789,9 +789,12 @@ Public Class TenderTests
     Public Sub ImportTender_RefusesAFileOfAnotherArea()
         Dim zb = TenderFile("33", "诸暨.招标清单")
         OpenAs(3, "49")
+        Dim bill As List(Of String) = Nothing
+        UI.Run(Sub() bill = Shown())
         Dim ms = Doing(Sub() ImportTender(zb))
         Assert.Contains("模板与招标文件地区不一致！（模板地区ID:49;招标文件地区ID:33）", ms)
         Assert.DoesNotContain("导入成功！", ms)
+        UI.Run(Sub() Assert.Equal(bill, Shown()))                      ' the refused file leaves the bill as it was
         UI.Run(Sub() Assert.True(garvidor.My.MyProject.Forms.FrmMAIN.ImportZBMenuItem.Enabled))
     End Sub
 
@@ -1075,5 +1078,35 @@ Public Class TenderTests
         Assert.Equal({"50000"}, Rows(tb, "select cosu_Total from td_CostSum_Bid where cosu_Name='整体工程'"))
         Assert.Equal({"更新成功！"}, ms)
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "1:场地平整:6000", "1:暂列金额:1", ":人工挖土:2"}, Shown().Where(Function(r, i) i = 0 OrElse i = 2 OrElse i >= 9)))
+    End Sub
+
+    ' J23/J26 台州 (69), 三门 (49), 临海 (56), 天台 (79): the bid file carries the cost summary, whose 整体工程 is the whole
+    ' bill's total (其他项目 included); the tender file of 三门, 临海 and 天台 carries one too.
+    <Theory>
+    <InlineData("69")>
+    <InlineData("49")>
+    <InlineData("56")>
+    <InlineData("79")>
+    Public Sub TZBidFile_CarriesTheCostSummary(ByVal area As String)
+        Dim zb = TenderFile(area, "招标清单")
+        If area <> "69" Then Assert.Contains("整体工程", Rows(zb, "select cosu_Name from td_CostSum"))
+        OpenAs(3, area)
+        Dim tb = Wj("组价文件")
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           SetInfo("BZSJ", "2024-06-01")
+                           SetInfo("TBRMC", "某建设公司")
+                           Reply(Sub(f)
+                                     Click(f, "Button2")
+                                     Click(f, "Button1")
+                                 End Sub,
+                                 Sub(f)
+                                     Type(f, "TextBox1", tb)
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok, Ok, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.OutZJMenuItem.PerformClick()
+                       End Sub)
+        Assert.Contains("导出成功！", ms)
+        Assert.Equal({"50000"}, Rows(tb, "select cosu_Total from td_CostSum_Bid where cosu_Name='整体工程'"))
     End Sub
 End Class
