@@ -294,13 +294,18 @@ Public Class ZT_TZUpdateTender
             ' The new row goes after the subtree of ANewRow, before the first later row whose
             ' level is not deeper. Its level is the parent level plus Alevel; e.g. 3 + 1 = 4.
             ABeginNum = .Cell(ANewRow, 5).Tag
+            ResultSub = .Rows
             For mInserRow = ANewRow + 1 To .Rows - 1
-                ResultSub = mInserRow
                 If Val(.Cell(mInserRow, 5).Tag) <= ABeginNum Then
+                    ResultSub = mInserRow
                     Exit For
                 End If
             Next
-            .InsertRow(ResultSub, 1)
+            If ResultSub = .Rows Then
+                .AddItem("", True)
+            Else
+                .InsertRow(ResultSub, 1)
+            End If
             For I = 1 To .Cols - 1
                 .Cell(ResultSub, I).Text = AGrid.Cell(ARow, I).Text
                 .Cell(ResultSub, I).Tag = AGrid.Cell(ARow, I).Tag
