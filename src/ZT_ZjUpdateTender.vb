@@ -318,14 +318,20 @@ Public Class ZT_ZjUpdateTender
 
         ' The parent's subtree ends at the first later row whose level is not deeper than the
         ' parent's. For example, a parent at row 10, level 2, with rows 11-12 at level 3 and row
-        ' 13 at level 2, gives Allindex 13. If no such row follows, Allindex keeps the last row
-        ' visited.
+        ' 13 at level 2, gives Allindex 13. If no such row follows, the row is added at the end.
+        Allindex = GridM.Rows
         For rowindex = ANewRow + 1 To GridM.Rows - 1
-            Allindex = rowindex
-            If Val(GridM.Cell(rowindex, 5).Tag) <= mylevel Then Exit For
+            If Val(GridM.Cell(rowindex, 5).Tag) <= mylevel Then
+                Allindex = rowindex
+                Exit For
+            End If
         Next
 
-        GridM.InsertRow(Allindex, 1)
+        If Allindex = GridM.Rows Then
+            GridM.AddItem("", True)
+        Else
+            GridM.InsertRow(Allindex, 1)
+        End If
 
         For rowindex = 1 To GridM.Cols - 1
             GridM.Cell(Allindex, rowindex).Text = AGrid.Cell(ARow, rowindex).Text
