@@ -774,7 +774,7 @@ Public Function UpdateBidinfo() As Boolean
 
         strSql = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
         strSql = strSql & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程',"
-        strSql = strSql & AllTotal & ")"
+        strSql = strSql & AllTa & ")"
         CNN.Execute(strSql)
 
         m_Grid = Nothing
@@ -1435,7 +1435,7 @@ Public Function UpdateBidinfo() As Boolean
                     strinstnet = strinstnet & ",'" & AMentionList(8) & "'," & AMentionList(9) & "," & AMentionList(10) & "," & AMentionList(11)
                     strinstnet = strinstnet & ",'" & AMentionList(12) & "'," & AMentionList(13) & "," & AMentionList(14) & "," & AMentionList(15)
                     strinstnet = strinstnet & ",'" & AMentionList(16) & "'," & AMentionList(17) & "," & AMentionList(18) & "," & AMentionList(19)
-                    strinstnet = strinstnet & ",'" & AMentionList(20) & "'," & AMentionList(21) & "," & AMentionList(22) & "," & AMentionList(23)
+                    strinstnet = strinstnet & ",'" & AMentionList(20) & "'," & AMentionList(21) & "," & AMentionList(23) & "," & AMentionList(22)
 
                     strinstnet = strinstnet & "," & .Cell(i, 10).DoubleValue & ",'" & SqlText(.Cell(i, 7).Text) & "')"
                     CNN.Execute(strinstnet)
