@@ -613,8 +613,8 @@ Public Class ZT_ZJTender
             t = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             tempstr = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
 
-            ' The whole-project row takes the same permanent-works Total as the unit row.
-            tempstr = tempstr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & Total & ")"
+            ' The whole-project row takes the whole bill's total t.
+            tempstr = tempstr & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & t & ")"
             CNN.Execute(tempstr)
         End With
         Return True
