@@ -449,6 +449,7 @@ Public Class DJFXB_BBSL
                                         ' components with a positive price difference go to the 补差
                                         ' list.
                                         If DSHFL = 40 Then
+                                            Bh02 = New String() {}
                                             With FHNTK.BG_HNT
                                                 For KK = 1 To .Rows - 1
                                                     '找到与输入的框内拌料相对应的数据
@@ -909,11 +910,10 @@ Public Class DJFXB_BBSL
                     For k = 1 To FCGXT.Grid1.Cols - 1
                         If FCGXT.Grid1.Cell(j, k).Text = "{BCMC}" Then
                             pd = True
-                            ' HS is raised once for the whole supplementary section, not once per
-                            ' line.
-                            HS = HS + 1
+                            ' HS is raised once per line of the supplementary section.
                             m = 0
                             For x = 1 To My.Forms.FrmMAIN.bg_cg1.Rows - 1
+                                HS = HS + 1
                                 m = m + 1
                                 Select Case FCGXT.ComboBox7.Text
                                     Case "显示电算号"
