@@ -430,8 +430,8 @@ Public Class DJFXB_CQSL
                                             If DSHFL = 40 Then
                                                 ' The mix comes from the first BG_HNT row, starting
                                                 ' at row 2, whose column 1 equals the code. If no
-                                                ' row matches, A3 keeps the mix of the last concrete
-                                                ' found.
+                                                ' row matches, A3 is empty.
+                                                A3 = New String() {}
                                                 With FHNTK.BG_HNT
                                                     For KK = 2 To .Rows - 1
                                                         If .Cell(KK, 1).text = SZ(x * szgs) Then
@@ -980,13 +980,12 @@ Public Class DJFXB_CQSL
                             ' filled for this item.
                             If .Cell(j, k).text = "{BCMC}" Then
                                 pd = True
-                                ' HS grows once for this section as a whole, not once per
-                                ' difference line.
-                                HS = HS + 1
+                                ' HS grows once per difference line.
                                 '-------------------------------------------------
                                 m = 0
                                 For x = 1 To FrmMAIN.bg_cg1.Rows - 1
                                     '分过补差的要得到补差的名称单位、数量、单价然后插入行
+                                    HS = HS + 1
                                     m = m + 1
                                     Select Case FCGXT.ComboBox7.Text
                                         Case "显示电算号"
