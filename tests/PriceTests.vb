@@ -796,6 +796,11 @@ Public Class PriceTests
                        .Cell(2, 3).SetFocus()
                        .Cell(1, 4).SetFocus()
                        Assert.Equal("0|0.87", .Cell(2, 4).Text & "|" & garvidor.FCLK.GRID1.Cell(2, 8).Text)
+                       ' Both pumps cleared: no water price is left, not the old 0.87.
+                       .Cell(1, 2).Text = "" : .Cell(2, 2).Text = ""
+                       .Cell(2, 3).SetFocus()
+                       .Cell(1, 4).SetFocus()
+                       Assert.Equal("0|0", garvidor.FSJK.Label42.Text & "|" & garvidor.FCLK.GRID1.Cell(2, 8).Text)
                    End With
                End Sub)
     End Sub
