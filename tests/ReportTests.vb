@@ -597,6 +597,20 @@ Public Class ReportTests
                    Dim rows = Sheet(c.Grid1)
                    Assert.Contains("C0001|人工|工日|0.168|85|14.28", rows)
                    Assert.Contains("|单价合计||||14.28", rows)
+                   ' 按单位数量分析: a 基础单价 item's fees are scaled by its own quota's unit (10), not the bill quota's (100).
+                   With garvidor.FJCDJ.GridM
+                       .Rows = 1
+                       For Each r In {"1|", "2|浙江水利建筑", "1|"}
+                           .AddItem("", True) : .Cell(.Rows - 1, 5).Tag = r.Split("|"c)(0) : .Cell(.Rows - 1, 23).Text = r.Split("|"c)(1)
+                       Next
+                       .Cell(1, 6).Text = "C20混凝土" : .Cell(1, 12).Text = "1"
+                       .Cell(2, 12).Text = "1" : .Cell(2, 28).Text = "10" : .Cell(2, 27).Text = "5000"
+                       garvidor.JCDJTREE()
+                       c.CheckBox1.Checked = True
+                       garvidor.CLSJCL.qddjfxb()
+                       c.CheckBox1.Checked = False
+                       Assert.Equal("5000", .Cell(1, 27).Text.Split(","c)(0))
+                   End With
                End Sub)
     End Sub
 
