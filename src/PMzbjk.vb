@@ -685,7 +685,7 @@ Public Class PMzbjk
                                                 .Cell(.Rows - 1, 22).Tag = 1
                                                 .Cell(.Rows - 1, 35).Tag = nd4.Attributes("Variable").Value
                                                 .Cell(.Rows - 1, 3).Text = nd4.Attributes("OrdCode").Value
-                                                .Cell(.Rows - 1, 5).Text = nd1.Attributes("Code").Value
+                                                .Cell(.Rows - 1, 5).Text = nd4.Attributes("Code").Value
                                                 .Cell(.Rows - 1, 6).Text = nd4.Attributes("Name").Value
                                                 .Cell(.Rows - 1, 20).Text = nd4.Attributes("Remark").Value
                                             Next
@@ -703,7 +703,7 @@ Public Class PMzbjk
                                                 .Cell(.Rows - 1, 36).Tag = nd4.Attributes("Type").Value
                                                 .Cell(.Rows - 1, 35).Tag = nd4.Attributes("Variable").Value
                                                 .Cell(.Rows - 1, 3).Text = nd4.Attributes("OrdCode").Value
-                                                .Cell(.Rows - 1, 5).Text = nd1.Attributes("Code").Value
+                                                .Cell(.Rows - 1, 5).Text = nd4.Attributes("Code").Value
                                                 .Cell(.Rows - 1, 6).Text = nd4.Attributes("Name").Value
                                                 .Cell(.Rows - 1, 20).Text = nd4.Attributes("Remark").Value
                                                 .Cell(.Rows - 1, 10).Text = nd4.Attributes("Unit").Value
@@ -736,7 +736,7 @@ Public Class PMzbjk
                                     .Cell(.Rows - 1, 35).Tag = nd3.Attributes("Variable").Value
                                     .Cell(.Rows - 1, 3).Text = nd3.Attributes("OrdCode").Value
                                     .Cell(.Rows - 1, 36).Tag = nd3.Attributes("Type").Value
-                                    .Cell(.Rows - 1, 5).Text = nd1.Attributes("Code").Value
+                                    .Cell(.Rows - 1, 5).Text = nd3.Attributes("Code").Value
                                     .Cell(.Rows - 1, 6).Text = nd3.Attributes("Name").Value
                                     .Cell(.Rows - 1, 20).Text = nd3.Attributes("Remark").Value
                                     .Cell(.Rows - 1, 10).Text = nd3.Attributes("Unit").Value
