@@ -246,6 +246,7 @@ Partial Public Class F_TQDE
 
             If XTGZMS = 4 Then
                 TJ_QTFY = 0
+                Dim QTFY_HJ As Double = 0
                 For I = 1 To .Rows - 1
                     Select Case DM.gljfl(.Cell(I, 1).Text)
                         Case 26
@@ -255,10 +256,11 @@ Partial Public Class F_TQDE
                             TJ_QTFY = FormatNumber(TJ_ZJGCF * .Cell(I, 6).DoubleValue * .Cell(I, 7).DoubleValue / 100, 2, TriState.True, TriState.False, TriState.False) '计取管理费(质量流量)
                             .Cell(I, 15).Text = TJ_QTFY
                             .Cell(I, 16).Text = TJ_QTFY
+                            QTFY_HJ = QTFY_HJ + .Cell(I, 16).DoubleValue
                     End Select
                 Next
 
-                TJ_ZJGCF = TJ_ZJGCF + TJ_QTFY
+                TJ_ZJGCF = TJ_ZJGCF + QTFY_HJ
             End If
 
             Grid2.Cell(1, 6).Text = FormatNumber(Val(TJ_ZJGCF), 2, TriState.True, TriState.False, TriState.False)
