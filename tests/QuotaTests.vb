@@ -74,6 +74,19 @@ Public Class QuotaTests
                        Assert.Equal("17.00", .GridM.Cell(5, 15).Text)   ' 1700 / 100m3 × 单价优化系数 1, before any 重新计算
                        .Grid1.Cell(1, 6).Text = "16.8"
                        Assert.StartsWith("1428,", .GridM.Cell(5, 27).Text)
+                       Dim was = garvidor.XTGZMS
+                       garvidor.XTGZMS = 4                           ' mode 4: each 主要材料费 row (type 26) charges its % of the direct cost
+                       FCLK.GRID1.AddItem("", True)
+                       FCLK.GRID1.Cell(FCLK.GRID1.Rows - 1, 1).Text = "C0040"
+                       FCLK.GRID1.Cell(FCLK.GRID1.Rows - 1, 2).Text = "主要材料费"
+                       .Grid1.AddItem("C0040", True)
+                       .Grid1.AddItem("C0040", True)
+                       For r = .Grid1.Rows - 2 To .Grid1.Rows - 1
+                           .Grid1.Cell(r, 6).SetFocus() : .Grid1.Cell(r, 6).Text = "1"
+                           .Grid1.Cell(r, 7).SetFocus() : .Grid1.Cell(r, 7).Text = "10"
+                       Next
+                       garvidor.XTGZMS = was
+                       Assert.Equal("1713.60", .Grid3.Cell(1, 6).Text)   ' 1428 + 10% + 10%
                    End With
                End Sub)
     End Sub
