@@ -84,13 +84,16 @@ Public Class ToolsTests
         Dim m = UI.Main()
         Dim xml = IO.Path.Combine(IO.Path.GetTempPath(), "tools-" & Guid.NewGuid().ToString("N") & ".xml")
         IO.File.Copy(IO.Path.Combine(Application.StartupPath, "定额库", "浙江水利建筑", "浙江水利建筑.xml"), xml)
-        Dim codes = "", had = "", after = ""
+        Dim codes = "", had = "", after = "", again = ""
         Try
             Dlg(Of ZDEHSK)(Sub() m.编辑换算库ToolStripMenuItem.PerformClick(),
                            Sub(z)
                                UI.Answers.Enqueue(Pick(xml))
                                z.Button1.PerformClick()
                                codes = Rows(z.Grid1)
+                               UI.Answers.Enqueue(Pick(xml))                          ' opened again: the list is not doubled
+                               z.Button1.PerformClick()
+                               again = Rows(z.Grid1)
                                z.Grid1.Cell(2, 1).SetFocus()
                                Raise(z.Grid1, "OnClick", EventArgs.Empty)
                                had = Rows(z.Grid2)                                   ' 10002 already has a conversion in the data
@@ -112,6 +115,7 @@ Public Class ToolsTests
             IO.File.Delete(xml)
         End Try
         Assert.Equal("DEH10001|||;DEH10002|||;DEH40001|||", codes)
+        Assert.Equal(codes, again)
         Assert.Equal("含水率大于25%||RG,*,1.1|", had)
         Assert.Equal(had & ";冻土|1|DE,*,1.2|", after)
         Assert.Contains("保存完成！", UI.Messages)
