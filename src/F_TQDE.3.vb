@@ -263,7 +263,9 @@ Partial Public Class F_TQDE
                     Case 10, 20, 21, 22, 23, 24, 25, 26, 27, 50
                         temps = CGCLCX(tempz)
                         If temps Is Nothing Then ZJCL(tempz, a, 0)
-                        ZCLT = CGCLCX(tempz).Split("┆")
+                        temps = CGCLCX(tempz)
+                        If temps Is Nothing Then Continue For
+                        ZCLT = temps.Split("┆")
                         .Cell(i, 2).Text = ZCLT(0) & ZCLT(1)
                         .Cell(i, 3).Text = ZCLT(2)
 
