@@ -154,6 +154,19 @@ Public Class TenderTests
         UI.Answers.Clear()
     End Sub
 
+    ''' <summary>导出组价文件: 检查, then 生成组价文件 and Tenderfrm's 开始导出 to the path; its messages answered.</summary>
+    Private Shared Sub ExportBid(ByVal tb As String)
+        Reply(Sub(f)
+                  Click(f, "Button2")
+                  Click(f, "Button1")
+              End Sub,
+              Sub(f)
+                  Type(f, "TextBox1", tb)
+                  Click(f, "Button2")
+              End Sub, Ok, Ok, Ok, Ok, Ok)
+        garvidor.My.MyProject.Forms.FrmMAIN.OutZJMenuItem.PerformClick()
+    End Sub
+
     ''' <summary>导入招标文件: Tenderfrm's path and 开始导入; its messages answered.</summary>
     Private Shared Sub ImportTender(ByVal lj As String)
         Reply(Sub(f)
@@ -395,15 +408,7 @@ Public Class TenderTests
                            Assert.Equal({"四:施工临时工程:", "1:施工导流:1", "五:其他项目:", "1:暂列金额:1"}, Shown().Skip(6))
                            SetInfo("BZSJ", "2024-06-01")
                            SetInfo("TBRMC", "某建设公司")
-                           Reply(Sub(f)
-                                     Click(f, "Button2")
-                                     Click(f, "Button1")
-                                 End Sub,
-                                 Sub(f)
-                                     Type(f, "TextBox1", tb)
-                                     Click(f, "Button2")
-                                 End Sub, Ok, Ok, Ok, Ok, Ok)
-                           garvidor.My.MyProject.Forms.FrmMAIN.OutZJMenuItem.PerformClick()
+                           ExportBid(tb)
                        End Sub)
         Assert.Contains("导出成功！", ms)
         Assert.Equal({"某建设公司"}, Rows(tb, "select biin_Name from td_BidInfo"))
@@ -1049,15 +1054,7 @@ Public Class TenderTests
         Dim tb = Wj("组价文件")
         Dim ms = Doing(Sub()
                            ImportTender(zb)
-                           Reply(Sub(f)
-                                     Click(f, "Button2")
-                                     Click(f, "Button1")
-                                 End Sub,
-                                 Sub(f)
-                                     Type(f, "TextBox1", tb)
-                                     Click(f, "Button2")
-                                 End Sub, Ok, Ok, Ok, Ok, Ok)
-                           garvidor.My.MyProject.Forms.FrmMAIN.OutZJMenuItem.PerformClick()
+                           ExportBid(tb)
                            UI.Answers.Clear()
                            With garvidor.FXMQD.GridM                         ' a quota under 暂列金额, the last row
                                .AddItem("", True)
@@ -1096,15 +1093,7 @@ Public Class TenderTests
                            ImportTender(zb)
                            SetInfo("BZSJ", "2024-06-01")
                            SetInfo("TBRMC", "某建设公司")
-                           Reply(Sub(f)
-                                     Click(f, "Button2")
-                                     Click(f, "Button1")
-                                 End Sub,
-                                 Sub(f)
-                                     Type(f, "TextBox1", tb)
-                                     Click(f, "Button2")
-                                 End Sub, Ok, Ok, Ok, Ok, Ok)
-                           garvidor.My.MyProject.Forms.FrmMAIN.OutZJMenuItem.PerformClick()
+                           ExportBid(tb)
                        End Sub)
         Assert.Contains("导出成功！", ms)
         Assert.Equal({"50000"}, Rows(tb, "select cosu_Total from td_CostSum_Bid where cosu_Name='整体工程'"))
