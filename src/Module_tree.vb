@@ -793,7 +793,7 @@ Module Module_tree
                     gbcell = .Cell(oldrow, 2).Tag
                     objNode = m_Tree2.FindNode(oldrow + 1)
                     If objNode Is Nothing Then Exit Sub
-                    If objNode.Level <= 1 Then Exit Sub '不能升到顶级以上
+                    If objNode.Level <= 2 Then Exit Sub '不能升到顶级
                     num = objNode.ChildrenCount '节点的子节点个数
                     nexnum = oldrow + num
                     While Not objNode.NextNode Is Nothing
@@ -826,7 +826,7 @@ Module Module_tree
                     oldrow = .ActiveCell.Row
                     objNode = m_Tree6.FindNode(oldrow + 1)
                     If objNode Is Nothing Then Exit Sub
-                    If objNode.Level <= 1 Then Exit Sub '不能升到顶级以上
+                    If objNode.Level <= 2 Then Exit Sub '不能升到顶级
                     num = objNode.ChildrenCount
                     nexnum = oldrow + num
                     While Not objNode.NextNode Is Nothing
