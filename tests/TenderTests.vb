@@ -414,9 +414,9 @@ Public Class TenderTests
         Assert.Equal({"某建设公司"}, Rows(tb, "select biin_Name from td_BidInfo"))
         Assert.Contains("施工导流", Rows(tb, "select meno_Name from td_MeasuresNode_Bid"))
         Assert.Contains("暂列金额", Rows(tb, "select otno_Name from td_OtherNode_Bid"))
-        ' The tender and the bid file carry the cost summary (工程造价汇总表) their export announces; the bid's total is on it.
+        ' The tender and the bid file carry the cost summary (工程造价汇总表) their export announces; its 整体工程 is the bid's total.
         Assert.Contains("整体工程", Rows(zb, "select cosu_Name from td_CostSum"))
-        Assert.Contains(Rows(tb, "select biin_Total from td_BidInfo").Single(), Rows(tb, "select cosu_Total from td_CostSum_Bid"))
+        Assert.Equal(Rows(tb, "select biin_Total from td_BidInfo"), Rows(tb, "select cosu_Total from td_CostSum_Bid where cosu_Name='整体工程'"))
     End Sub
 
     ' J27: 安吉 XML: the tender file and its 控制价 file pass DZJK\hzaj.xsd, the bid project imports the tender file,
