@@ -34,7 +34,6 @@ Public Class ZT_HuZDQImport
             YNCX = True
             cxjsing = False
             YNsrdeh = True
-            If RST.State = 1 Then RST.Close()
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
@@ -133,7 +132,7 @@ Public Class ZT_HuZDQImport
 
 
     ''' <summary>
-    ''' Always returns True; a missing type-1 node only shows a message.
+    ''' Always returns True; a missing type-1 node shows a message and marks the import failed.
     ''' </summary>
     Function ImportManageNode() As Boolean
         Dim StrSQL As String
@@ -150,6 +149,7 @@ Public Class ZT_HuZDQImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -453,7 +453,7 @@ Public Class ZT_HuZDQImport
                         .Cell(aRow, 8).Text = myrst.Fields("bali_Price").Value.ToString
                         ' The upper price is written only when non-zero, so a zero in the file
                         ' leaves the grid's existing value.
-                        If (Val(myrst.Fields("bali_PriceHyder").Value) <> 0) Then
+                        If (Val(myrst.Fields("bali_PriceHyder").Value.ToString) <> 0) Then
                             .Cell(aRow, 7).Text = myrst.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(aRow, GRID_COL("备注")).Text = myrst.Fields("bali_Memo").Value.ToString
@@ -479,7 +479,7 @@ Public Class ZT_HuZDQImport
                     .Cell(.Rows - 1, 3).Text = myrst.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = myrst.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = myrst.Fields("bali_Price").Value.ToString
-                    If (Val(myrst.Fields("bali_PriceHyder").Value) <> 0) Then
+                    If (Val(myrst.Fields("bali_PriceHyder").Value.ToString) <> 0) Then
                         .Cell(aRow, 7).Text = myrst.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = myrst.Fields("bali_Memo").Value.ToString
