@@ -32,22 +32,20 @@ Public Class ZT_JXHNImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
-        FXMQD.GridM.AutoRedraw = False
-        ' Keeps header row 0 and row 1, which ImportManageNode fills as the project root. All
-        ' imported sections are appended after it.
-        FXMQD.GridM.Rows = 2
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
             YNCX = True
             cxjsing = False
             YNsrdeh = True
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        FXMQD.GridM.AutoRedraw = False
+        ' Keeps header row 0 and row 1, which ImportManageNode fills as the project root. All
+        ' imported sections are appended after it.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         Dim mytemp As String
@@ -149,8 +147,9 @@ Public Class ZT_JXHNImport
                 .Cell(1, 22).Tag = 1
             End With
         Else
-            ' This only warns; the function returns True either way.
+            ' This warns and marks the import failed; the function returns True either way.
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -459,7 +458,7 @@ ERR1:       End While
                         .Cell(I, 4).Text = RSTBuget.Fields("bali_Unit").Value.ToString
                         .Cell(I, 8).Text = RSTBuget.Fields("bali_Price").Value.ToString
                         '20100316添加市场指导价
-                        If Val(RSTBuget.Fields("bali_PriceHyder").Value) Then
+                        If Val(RSTBuget.Fields("bali_PriceHyder").Value.ToString) Then
                             .Cell(I, 7).Text = RSTBuget.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(I, GRID_COL("备注")).Text = RSTBuget.Fields("bali_Memo").Value.ToString
@@ -480,7 +479,7 @@ ERR1:       End While
                     .Cell(.Rows - 1, 4).Text = RSTBuget.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RSTBuget.Fields("bali_Price").Value.ToString
                     '20100316添加市场指导价
-                    If Val(RSTBuget.Fields("bali_PriceHyder").Value) Then
+                    If Val(RSTBuget.Fields("bali_PriceHyder").Value.ToString) Then
                         .Cell(I, 7).Text = RSTBuget.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RSTBuget.Fields("bali_Memo").Value.ToString
