@@ -16,8 +16,8 @@ Public Class ZT_JXTXImport
         Dim ASource As String
         ASource = Tenderfrm.TextBox1.Text
 
-        ' Reset on every click. Only a missing type 1, 2 or 11 manage node clears it. The other
-        ' importers always return True.
+        ' Reset on every click. Only a missing manage node (the type 1 root or spec type 1, 2 or
+        ' 11) clears it. The importers always return True.
         mysuccess = True
         initPath()
 
@@ -30,19 +30,22 @@ Public Class ZT_JXTXImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
+        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        Tenderfrm.ProgressBar1.Value = 20
+        If ImportTenderFile() = False Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         'Clear
         FXMQD.GridM.AutoRedraw = False
 
         ' This keeps the header and row 1. Everything from earlier content is dropped before new
         ' rows are appended.
         FXMQD.GridM.Rows = 2
-        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        Tenderfrm.ProgressBar1.Value = 20
-        If ImportTenderFile() = False Then
-            Closeconnectdatebase()
-            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
-            Exit Sub
-        End If
 
         ImportManageNode()
 
