@@ -82,6 +82,8 @@ Public Class ZT_HuZDQUpdateTender
             Exit Sub
         End If
         If ImportTenderFile() = False Then
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
@@ -147,7 +149,7 @@ Public Class ZT_HuZDQUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 90
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
-        ' mysuccess is cleared only by a missing permanent-works node. Redraw and locking are
+        ' mysuccess is cleared only by a missing manage node. Redraw and locking are
         ' restored only on success.
         If mysuccess = True Then
             myAL.Clear()
@@ -360,7 +362,7 @@ Public Class ZT_HuZDQUpdateTender
     End Function
     ''' <summary>
     ''' Writes the type-1 management node ID into the root row. It returns True even when the node
-    ''' is missing; only a message is shown.
+    ''' is missing; a message is shown and the update is marked failed.
     ''' </summary>
     Public Function ImportManageNode() As Boolean
         Dim strSql As String = "select * from td_ManageNode  where mano_Type=1"
@@ -374,6 +376,7 @@ Public Class ZT_HuZDQUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -654,7 +657,7 @@ Public Class ZT_HuZDQUpdateTender
                     grid.Cell(i, 3).Text = rst.Fields("bali_Spec").Value.ToString
                     grid.Cell(i, 4).Text = rst.Fields("bali_Unit").Value.ToString
                     grid.Cell(i, 8).Text = rst.Fields("bali_Price").Value.ToString
-                    If Val(rst.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(rst.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         grid.Cell(i, 7).Text = rst.Fields("bali_PriceHyder").Value.ToString
                     End If
                     grid.Cell(i, GRID_COL("备注")).Text = rst.Fields("bali_Memo").Value.ToString
@@ -675,7 +678,7 @@ Public Class ZT_HuZDQUpdateTender
                 grid.Cell(grid.Rows - 1, 3).Text = rst.Fields("bali_Spec").Value.ToString
                 grid.Cell(grid.Rows - 1, 4).Text = rst.Fields("bali_Unit").Value.ToString
                 grid.Cell(grid.Rows - 1, 8).Text = rst.Fields("bali_Price").Value.ToString
-                If Val(rst.Fields("bali_PriceHyder").Value) <> 0 Then
+                If Val(rst.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                     grid.Cell(i, 7).Text = rst.Fields("bali_PriceHyder").Value.ToString
                 End If
                 grid.Cell(grid.Rows - 1, GRID_COL("备注")).Text = rst.Fields("bali_Memo").Value.ToString
