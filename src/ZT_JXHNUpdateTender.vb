@@ -103,7 +103,8 @@ Public Class ZT_JXHNUpdateTender
         ' The area check is in ImportTenderFile, so a template from a different area stops the
         ' update before any list is loaded.
         If ImportTenderFile() = False Then
-            If RST.State = 1 Then RST.Close()
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
@@ -408,7 +409,7 @@ Public Class ZT_JXHNUpdateTender
 
     ''' <summary>
     ''' Puts the tender's root management node on row 1. It returns True even when the node is
-    ''' missing, so that case does not stop the update.
+    ''' missing, so that case does not stop the update, but marks it failed.
     ''' </summary>
     Public Function ImportManageNode() As Boolean
         Dim sql As String
@@ -429,6 +430,7 @@ Public Class ZT_JXHNUpdateTender
         Else
 
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
 
@@ -764,7 +766,7 @@ Public Class ZT_JXHNUpdateTender
                         .Cell(i, 4).Text = rs.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = rs.Fields("bali_Price").Value.ToString
 
-                        If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = rs.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = rs.Fields("bali_Memo").Value.ToString
@@ -790,7 +792,7 @@ Public Class ZT_JXHNUpdateTender
                     .Cell(.Rows - 1, 4).Text = rs.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = rs.Fields("bali_Price").Value.ToString
 
-                    If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = rs.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = rs.Fields("bali_Memo").Value.ToString
