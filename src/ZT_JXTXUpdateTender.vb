@@ -68,7 +68,7 @@ Public Class ZT_JXTXUpdateTender
         ' overwrites it later. A tender with no project row returns "" and fails this check. The
         ' grid has not been touched yet at this point.
         If ZT_PGuid <> ZTGuid Then MsgBox("标底文件并非出自同一标底，请重新导入组价！") : Closeconnectdatebase() : Exit Sub
-        If ImportTenderFile() = False Then Closeconnectdatebase() : Exit Sub
+        If ImportTenderFile() = False Then cxjsing = False : YNsrdeh = True : Closeconnectdatebase() : Exit Sub
 
 
         ' Redraw is switched back on only in the success branch below.
