@@ -40,11 +40,9 @@ Public Class ZT_HuZDQTender
         initPath()
         Tenderfrm.Label2.Text = "正在准备导出数据..."
         Tenderfrm.ProgressBar1.Value = 10
-        Dim connClosed As Boolean = False
-        Dim copied As Boolean = False
-        Try
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         OutProject()
@@ -83,18 +81,17 @@ Public Class ZT_HuZDQTender
         Tenderfrm.ProgressBar1.Value = 80
         OutCostSum()
         UpdateTenderFile()
+        Catch
+            Closeconnectdatebase()
+            If My.Computer.FileSystem.FileExists(ZT_TempPath) Then My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Throw
+        End Try
         Tenderfrm.ProgressBar1.Value = 90
         Closeconnectdatebase()
-        connClosed = True
 
         ' This copy runs whether or not mysuccess is set. The temp file is deleted only on
         ' success, or when an exception stops the export.
         FileCopy(ZT_TempPath, FilePath)
-        copied = True
-        Finally
-            If Not connClosed AndAlso CNN.State <> 0 Then Closeconnectdatebase()
-            If Not copied AndAlso My.Computer.FileSystem.FileExists(ZT_TempPath) Then My.Computer.FileSystem.DeleteFile(ZT_TempPath)
-        End Try
         Tenderfrm.ProgressBar1.Value = 100
         If mysuccess = True Then
             Tenderfrm.Label2.Text = "导出成功！"
@@ -414,7 +411,7 @@ Public Class ZT_HuZDQTender
             If .Cell(AIndex, 1).Tag = "" Then .Cell(AIndex, 1).Tag = Guid.NewGuid.ToString.ToUpper
             strSQL = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             strSQL += "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            strSQL = strSQL & "('" & ZT_PGuid & "','" & BG2GUID & "','" & .Cell(AIndex, 1).Tag & "','" & "" & "','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text)
+            strSQL = strSQL & "('" & ZT_PGuid & "','" & BG2GUID & "','" & .Cell(AIndex, 1).Tag & "','" & "00000000-0000-0000-0000-000000000000" & "','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text)
             strSQL = strSQL & "','" & SqlText(.Cell(AIndex, 10).Text) & "','1'"
             strSQL = strSQL & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
             CNN.Execute(strSQL)
