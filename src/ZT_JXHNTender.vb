@@ -452,7 +452,7 @@ Public Class ZT_JXHNTender
     ''' <summary>
     ''' Other items hang under a fixed root 根 (code 001) and then the section row (code 001001, Type
     ''' 5, PaySign 2). Child index codes therefore start from 001001. The section row's parent is
-    ''' empty, not the all-zero root ID.
+    ''' the all-zero root ID.
     ''' </summary>
     Function OutOtherNode(ByVal AIndex As Integer) As Boolean
         Dim i, j As Integer
@@ -481,7 +481,7 @@ Public Class ZT_JXHNTender
             End If
             SqlRecord = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             SqlRecord = SqlRecord & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            SqlRecord = SqlRecord & "('" & ZT_PGuid & "','" & ManageNodeID & "','" & .Cell(AIndex, 1).Tag & "','','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
+            SqlRecord = SqlRecord & "('" & ZT_PGuid & "','" & ManageNodeID & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
             SqlRecord = SqlRecord & ",'" & SqlText(.Cell(AIndex, 10).Text) & "','1'"
             SqlRecord = SqlRecord & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
             CNN.Execute(SqlRecord)
