@@ -512,7 +512,7 @@ Public Class ZT_JXHNBid
             sql = sql & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
             sql = sql & "('" & ZT_PGuid _
                     & "','" & Amanguid & "','" & _
-                    SqlText(.Cell(AIndex, 1).Tag) & "','','001001','"
+                    SqlText(.Cell(AIndex, 1).Tag) & "','00000000-0000-0000-0000-000000000000','001001','"
 
             sql = sql & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
             sql = sql & ",'" & SqlText(.Cell(AIndex, 10).Text) & "','1'," & .Cell(AIndex, 15).DoubleValue
