@@ -19,24 +19,25 @@ Public Class ZT_LSLQImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
-        ' Redraw stays off during the bulk inserts and is turned back on before the refresh near
-        ' the end.
-        FXMQD.GridM.AutoRedraw = False
-        ' This keeps only the header row and row 1. ImportManageNode writes the root tags into row
-        ' 1, and every imported node is appended after it.
-        FXMQD.GridM.Rows = 2
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         ' Only a missing project row, a missing version row or a region mismatch stops the import
         ' here. Later failures just clear mysuccess, so every missing node is reported before the
         ' final failure message.
         If ImportTenderFile() = False Then
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        ' Redraw stays off during the bulk inserts and is turned back on before the refresh near
+        ' the end.
+        FXMQD.GridM.AutoRedraw = False
+        ' This keeps only the header row and row 1. ImportManageNode writes the root tags into row
+        ' 1, and every imported node is appended after it.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         ' Spec types 1, 2 and 11 are imported in this order, which sets their order in the grid.
@@ -118,7 +119,7 @@ Public Class ZT_LSLQImport
         My.Computer.FileSystem.DeleteFile(ZT_TempPath)
     End Sub
     ''' <summary>
-    ''' This always returns True and never clears mysuccess; a missing node only shows a message.
+    ''' This always returns True; a missing node shows a message and clears mysuccess.
     ''' </summary>
     Public Function ImportManageNode() As Boolean
         Dim sql As String
@@ -466,8 +467,7 @@ Public Class ZT_LSLQImport
                         End If
 
                         .Cell(RowBasicListImporting, GRID_COL("备注")).Text = RSTBasicList.Fields.Item("bali_Memo").Value.ToString
-                        ' Only rows already in the grid get 主材 set to 1; appended provisional
-                        ' materials do not.
+                        ' Provisional materials get 主材 set to 1, here and in appended rows.
                         If RSTBasicList.Fields.Item("bali_State").Value.ToString = "2" Then
                             .Cell(RowBasicListImporting, GRID_COL("暂定材料")).Text = "暂定价材料"
                             .Cell(RowBasicListImporting, GRID_COL("招标材料GUID")).Text = RSTBasicList.Fields.Item("bali_BasicListID").Value.ToString
