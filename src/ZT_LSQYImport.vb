@@ -23,23 +23,24 @@ Public Class ZT_LSQYImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
+        My.Forms.Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        My.Forms.Tenderfrm.ProgressBar1.Value = 20
+        ' A failed project or region check returns here before the end of this method, so the
+        ' locking and success message below do not run.
+        If Not ImportTenderFile() Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         ' Redraw stays off while thousands of rows may be appended, and is turned back on at 65
         ' only after the recalculations.
         FXMQD.GridM.AutoRedraw = False
         ' Truncating to two rows keeps only the header and row 1. ImportManageNode writes its tags
         ' into row 1, and every later step appends below it, so this must come first.
         FXMQD.GridM.Rows = 2
-        My.Forms.Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        My.Forms.Tenderfrm.ProgressBar1.Value = 20
-        ' A failed project or region check returns here before the end of this method, so the
-        ' locking and success message below do not run.
-        If Not ImportTenderFile() Then
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
-            Closeconnectdatebase()
-            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
-            Exit Sub
-        End If
         ImportManageNode()
 
         My.Forms.Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
