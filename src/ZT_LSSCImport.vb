@@ -34,25 +34,26 @@ Public Class ZT_LSSCImport
         cxjsing = True
         YNsrdeh = False
 
-        ' Redraw stays off while rows are appended and is restored after the level pass.
-        FXMQD.GridM.AutoRedraw = False
-
-        ' Two rows are kept: the header and row 1, which ImportManageNode tags with the
-        ' mano_Type=1 node.
-        FXMQD.GridM.Rows = 2
-
-
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
 
         ' Only a failure here stops the import outright, before any grid rows are added. A missing
         ' discipline node just marks the import as failed and carries on.
         If Not ImportTenderFile() Then
-            FXMQD.GridM.AutoRedraw = True
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+
+        ' Redraw stays off while rows are appended and is restored after the level pass.
+        FXMQD.GridM.AutoRedraw = False
+
+        ' Two rows are kept: the header and row 1, which ImportManageNode tags with the
+        ' mano_Type=1 node.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         avalue = GetGuidByAtype(1)
@@ -490,8 +491,8 @@ Public Class ZT_LSSCImport
                         End If
 
                         .Cell(i, GRID_COL("备注")).Text = RSTsoure.Fields("bali_Memo").Value.ToString
-                        ' State "2" marks a provisional-price material and stores its source id.
-                        ' Only already-existing rows are also flagged as main material.
+                        ' State "2" marks a provisional-price material, stores its source id and
+                        ' flags it as main material, here and in appended rows.
                         If RSTsoure.Fields("bali_State").Value.ToString = "2" Then
                             .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料"
                             .Cell(i, GRID_COL("招标材料GUID")).Text = RSTsoure.Fields("bali_BasicListID").Value.ToString
