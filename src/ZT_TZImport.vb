@@ -141,8 +141,8 @@ Public Class ZT_TZImport
     End Sub
 
     ''' <summary>
-    ''' Tags the root row 1 with the first type-1 management node. This always returns True, even
-    ''' when the node is missing.
+    ''' Tags the root row 1 with the first type-1 management node. This always returns True; a
+    ''' missing node shows a message and clears mysuccess.
     ''' </summary>
     Function ImportManageNode() As Boolean
 
@@ -158,6 +158,7 @@ Public Class ZT_TZImport
                 .Cell(1, 22).Tag = 1
             Else
                 MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+                mysuccess = False
             End If
         End With
         RST.Close()
@@ -316,7 +317,7 @@ Public Class ZT_TZImport
                 If rs.Fields("buno_Type").Value.ToString = "2" Then
                     ' Quantity is filled only for type "2" rows. A DBNull amount leaves the cell
                     ' empty.
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("buno_Amount").Value), "", Val(rs.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("buno_Amount").Value), "", CStr(Val(rs.Fields("buno_Amount").Value)))
                 End If
                 '暂列标记
                 If rs.Fields("buno_BudgetType").Value.ToString = "1" Then
@@ -410,7 +411,7 @@ Public Class ZT_TZImport
                 .Cell(.Rows - 1, 19).Text = rs.Fields("meno_JobContent").Value.ToString
                 '工程量
                 If rs.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("meno_Amount").Value), "", Val(rs.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("meno_Amount").Value), "", CStr(Val(rs.Fields("meno_Amount").Value)))
                 End If
 
                 '备注
@@ -475,7 +476,7 @@ Public Class ZT_TZImport
                 .Cell(.Rows - 1, 10).Text = rs.Fields("otno_Unit").Value.ToString
 
                 '工程量
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("otno_Amount").Value), "", Val(rs.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("otno_Amount").Value), "", CStr(Val(rs.Fields("otno_Amount").Value)))
                 '综合单价
                 .Cell(.Rows - 1, 15).Text = rs.Fields("otno_Price").Value.ToString
                 '合价
@@ -540,7 +541,7 @@ Public Class ZT_TZImport
                 .Cell(.Rows - 1, 10).Text = rs.Fields("ahno_Unit").Value.ToString
 
                 '工程量
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rs.Fields("ahno_Amount").Value), "", Val(rs.Fields("ahno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(rs.Fields("ahno_Amount").Value), "", CStr(Val(rs.Fields("ahno_Amount").Value)))
                 '单价
                 If Not IsDBNull(rs.Fields("ahno_BidPriceHyder").Value) Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
@@ -614,7 +615,7 @@ Public Class ZT_TZImport
                         .Cell(aIdxLen, 3).Text = rs.Fields("bali_Spec").Value.ToString
                         .Cell(aIdxLen, 4).Text = rs.Fields("bali_Unit").Value.ToString
                         .Cell(aIdxLen, 8).Text = rs.Fields("bali_Price").Value.ToString
-                        If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(aIdxLen, 7).Text = rs.Fields("bali_PriceHyder").Value.ToString
                         End If
                         ' GRID_COL looks these columns up by header text, so the headers must keep
@@ -639,7 +640,7 @@ Public Class ZT_TZImport
                     .Cell(.Rows - 1, 3).Text = rs.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = rs.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = rs.Fields("bali_Price").Value.ToString
-                    If Val(rs.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(aIdxLen, 7).Text = rs.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = rs.Fields("bali_Memo").Value.ToString
