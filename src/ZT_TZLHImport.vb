@@ -130,8 +130,8 @@ Public Class ZT_TZLHImport
 
     Function ImportManageNode() As Boolean
         Dim strsql As String
-        ' This always returns True, even when the node is missing. A missing node only shows a
-        ' message.
+        ' This always returns True, even when the node is missing. A missing node shows a
+        ' message and clears mysuccess.
         strsql = "select * from td_ManageNode  where mano_Type=1"
         ' The shared RST may still be open from an earlier query, for example one that returned
         ' early, so it is closed before reopening.
@@ -147,6 +147,7 @@ Public Class ZT_TZLHImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         ImportManageNode = True
