@@ -92,16 +92,17 @@ Public Class ZT_LSLQUpdateTender
             Exit Sub
         End If
 
-        FXMQD.GridM.AutoRedraw = False
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' ImportTenderFile also re-reads ZT_PGuid and rejects a tender whose region differs from
         ' the template's ZT_AreaID.
         If Not ImportTenderFile() Then
-            FXMQD.GridM.AutoRedraw = True
+            cxjsing = False
+            YNsrdeh = True
             ModuleZTcontrol.Closeconnectdatebase()
             Exit Sub
         End If
+        FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1, which ImportManageNode fills. Every imported row is appended
         ' below them.
         FXMQD.GridM.Rows = 2
