@@ -97,6 +97,8 @@ Public Class ZT_LSQYUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' Also rejects a tender whose area ID differs from ZT_AreaID.
         If ImportTenderFile() = False Then
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
