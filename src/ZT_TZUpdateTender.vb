@@ -96,15 +96,20 @@ Public Class ZT_TZUpdateTender
             Exit Sub
         End If
 
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        '获取项目划分表
+        If Not ImportTenderFile() Then
+            Module1.cxjsing = False
+            Module1.YNsrdeh = True
+            Closeconnectdatebase()
+            Exit Sub
+        End If
         FXMQD.GridM.AutoRedraw = False
 
         ' Two rows are kept: the header and row 1, which ImportManageNode tags as the project
         ' root.
         FXMQD.GridM.Rows = 2
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        '获取项目划分表
-        If Not ImportTenderFile() Then Exit Sub
         Call ImportManageNode()
 
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -369,7 +374,8 @@ Public Class ZT_TZUpdateTender
 
     End Function
     ''' <summary>
-    ''' Tags row 1 with the mano_Type=1 node ID. It returns True even when that node is missing.
+    ''' Tags row 1 with the mano_Type=1 node ID. It returns True even when that node is missing,
+    ''' but then shows a message and clears mysuccess.
     ''' </summary>
     Public Function ImportManageNode() As Boolean
         Dim mstrsql As String
@@ -385,6 +391,7 @@ Public Class ZT_TZUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -504,7 +511,7 @@ Public Class ZT_TZUpdateTender
                 ' A quantity is filled only for type "2" rows; a null amount leaves the cell
                 ' blank.
                 If RS2.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RS2.Fields("buno_Amount").Value), "", Val(RS2.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RS2.Fields("buno_Amount").Value), "", CStr(Val(RS2.Fields("buno_Amount").Value)))
                 End If
                 ' For provisional-price items, a price is copied only when it is non-null and
                 ' non-zero.
@@ -574,7 +581,7 @@ Public Class ZT_TZUpdateTender
                 .Cell(.Rows - 1, 10).Text = RS2.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RS2.Fields("meno_JobContent").Value.ToString
                 If RS2.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RS2.Fields("meno_Amount").Value), "", Val(RS2.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RS2.Fields("meno_Amount").Value), "", CStr(Val(RS2.Fields("meno_Amount").Value)))
                 End If
 
                 .Cell(.Rows - 1, 20).Text = RS2.Fields("meno_Memo").Value.ToString
@@ -610,7 +617,7 @@ Public Class ZT_TZUpdateTender
                     .Cell(.Rows - 1, 3).Text = RS2.Fields("otno_Idx").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RS2.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RS2.Fields("otno_Unit").Value.ToString
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RS2.Fields("otno_Amount").Value), "", Val(RS2.Fields("otno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RS2.Fields("otno_Amount").Value), "", CStr(Val(RS2.Fields("otno_Amount").Value)))
                     .Cell(.Rows - 1, 15).Text = RS2.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = RS2.Fields("otno_Total").Value.ToString
                     .Cell(.Rows - 1, 20).Text = RS2.Fields("otno_Memo").Value.ToString
@@ -648,7 +655,7 @@ Public Class ZT_TZUpdateTender
                 .Cell(.Rows - 1, 5).Text = RS2.Fields("ahno_Code").Value.ToString
                 .Cell(.Rows - 1, 6).Text = RS2.Fields("ahno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RS2.Fields("ahno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RS2.Fields("ahno_Amount").Value), "", Val(RS2.Fields("ahno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(RS2.Fields("ahno_Amount").Value), "", CStr(Val(RS2.Fields("ahno_Amount").Value)))
                 .Cell(.Rows - 1, 15).Text = RS2.Fields("ahno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = RS2.Fields("ahno_Total").Value.ToString
                 ' Any non-null upper price marks the row provisional, even zero, and overwrites
@@ -717,7 +724,7 @@ Public Class ZT_TZUpdateTender
                         .Cell(i, 3).Text = RS2.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RS2.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RS2.Fields("bali_Price").Value.ToString
-                        If Val(RS2.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RS2.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RS2.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RS2.Fields("bali_Memo").Value.ToString
@@ -741,7 +748,7 @@ Public Class ZT_TZUpdateTender
                     .Cell(.Rows - 1, 3).Text = RS2.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RS2.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RS2.Fields("bali_Price").Value.ToString
-                    If Val(RS2.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RS2.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RS2.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RS2.Fields("bali_Memo").Value.ToString
