@@ -82,6 +82,8 @@ Public Class ZT_TZLHUpdateTender
         End If
 
         If Not ImportTenderFile() Then
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
@@ -383,7 +385,8 @@ Public Class ZT_TZLHUpdateTender
 
 #Region "导入"
     ''' <summary>
-    ''' Puts the tender root node id on row 1. Always returns True, even when the node is missing.
+    ''' Puts the tender root node id on row 1. Always returns True; a missing node shows a message
+    ''' and clears mysuccess.
     ''' </summary>
     Public Function ImportManageNode() As Boolean
         Dim sqlstr As String
@@ -398,6 +401,7 @@ Public Class ZT_TZLHUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -530,7 +534,7 @@ Public Class ZT_TZLHUpdateTender
                 If RSTT.Fields("buno_Type").Value.ToString = "2" Then
                     ' Quantity is filled only for type 2 nodes. A null quantity leaves the cell
                     ' blank.
-                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTT.Fields("buno_Amount").Value), "", Val(RSTT.Fields("buno_Amount").Value).ToString)
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTT.Fields("buno_Amount").Value), "", CStr(Val(RSTT.Fields("buno_Amount").Value)))
                 End If
                 ' Provisional-price items: a zero or null price leaves its cell blank.
                 If RSTT.Fields("buno_BudgetType").Value.ToString = "1" Then
@@ -604,7 +608,7 @@ Public Class ZT_TZLHUpdateTender
 
                 .Cell(.Rows - 1, 19).Text = RSTT.Fields("meno_JobContent").Value.ToString
                 If RSTT.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RSTT.Fields("meno_Amount").Value), "", Val(RSTT.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTT.Fields("meno_Amount").Value), "", CStr(Val(RSTT.Fields("meno_Amount").Value)))
 
                 End If
 
@@ -649,7 +653,7 @@ Public Class ZT_TZLHUpdateTender
                     .Cell(.Rows - 1, 3).Text = RSTT.Fields("otno_Idx").Value.ToString
                     .Cell(.Rows - 1, 6).Text = RSTT.Fields("otno_Name").Value.ToString
                     .Cell(.Rows - 1, 10).Text = RSTT.Fields("otno_Unit").Value.ToString '单位
-                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTT.Fields("otno_Amount").Value), "", Val(RSTT.Fields("otno_Amount").Value).ToString)
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RSTT.Fields("otno_Amount").Value), "", CStr(Val(RSTT.Fields("otno_Amount").Value)))
 
                     .Cell(.Rows - 1, 15).Text = RSTT.Fields("otno_Price").Value.ToString
                     .Cell(.Rows - 1, 17).Text = RSTT.Fields("otno_Total").Value.ToString
@@ -714,7 +718,7 @@ Public Class ZT_TZLHUpdateTender
                     .Cell(.Rows - 1, 3).Text = RSTT.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RSTT.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RSTT.Fields("bali_Price").Value.ToString
-                    If Val(RSTT.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = RSTT.Fields("bali_PriceHyder").Value.ToString
+                    If Not IsDBNull(RSTT.Fields("bali_PriceHyder").Value) AndAlso Val(RSTT.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = RSTT.Fields("bali_PriceHyder").Value.ToString
 
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RSTT.Fields("bali_Memo").Value.ToString
                     If RSTT.Fields("bali_State").Value.ToString = "2" Then
