@@ -610,10 +610,10 @@ Public Class ZT_LSSCBid
             qtjs = .Cell(AIndex, 17).DoubleValue
             ff1 = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             ff1 = ff1 & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            ' The "other" heading gets a real GUID, an empty ParentID and idx "001001", so its
+            ' The "other" heading gets a real GUID, the all-zero ParentID and idx "001001", so its
             ' children hang under it. The synthetic root with the all-zero ID and idx "001" is
             ' written only after the children.
-            ff1 = ff1 & "('" & ZT_PGuid & "','" & fguid & "','" & SqlText(.Cell(AIndex, 1).Tag) & "','','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','"
+            ff1 = ff1 & "('" & ZT_PGuid & "','" & fguid & "','" & SqlText(.Cell(AIndex, 1).Tag) & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','"
             ff1 = ff1 & SqlText(.Cell(AIndex, 6).Text) & "','" & SqlText(.Cell(AIndex, 10).Text) & "','1',"
             ff1 = ff1 & .Cell(AIndex, 15).DoubleValue
             ff1 = ff1 & "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
