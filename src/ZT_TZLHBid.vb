@@ -636,7 +636,7 @@ Public Class ZT_TZLHBid
         With FXMQD.GridM
             mzGUID = "00000000-0000-0000-0000-000000000000"
             ' Unlike the other bill tables, the section row here keeps its own GUID, generated if
-            ' empty, and is written with IdxCode 001001 and an empty parent. Its children hang
+            ' empty, and is written with IdxCode 001001 and the all-zero parent. Its children hang
             ' under that GUID through CodeList.
             If .Cell(AIndex, 1).Tag = "" Then
                 .Cell(AIndex, 1).Tag = System.Guid.NewGuid().ToString().ToUpper()
