@@ -807,8 +807,8 @@ Public Class ZT_TZSMBid
             End If
         Next
 
-        ' Both closing rows carry VTotal, which adds up only the sign 1, 2 and 11 sections.
-        ' Temporary and other works are not included in them.
+        ' The unit row carries VTotal, which adds up only the sign 1, 2 and 11 sections. The
+        ' whole-project row carries VRate, row 1's total.
         ASql = "INSERT INTO td_CostSum_Bid (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
         ASql &= "('" & SqlText(ZT_PGuid) & "','" & SqlText(rv_all.Cell(1, 1).Tag) & "',1,'单位工程'," & VTotal & ")"
         CNN.Execute(ASql)
