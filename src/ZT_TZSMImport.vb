@@ -6,8 +6,8 @@ Imports FlexCell
 ''' </summary>
 Public Class ZT_TZSMImport
     ''' <summary>
-    ''' Cleared when any of the three specialty management nodes is missing. It decides whether the
-    ''' grids are locked and the form closed.
+    ''' Cleared when the type-1 node or any of the three specialty management nodes is missing. It
+    ''' decides whether the grids are locked and the form closed.
     ''' </summary>
     Private mysuccess As Boolean
     Public Sub Button_Click()
@@ -47,8 +47,7 @@ Public Class ZT_TZSMImport
         ' Keeps the header and row 1, which ImportManageNode fills with the specialty node. Every
         ' imported row is appended after it, in the order the import steps run.
         FXMQD.GridM.Rows = 2
-        ' Always returns True. A missing type-1 node only shows a message and does not clear
-        ' mysuccess.
+        ' Always returns True. A missing type-1 node shows a message and clears mysuccess.
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         ' Specialty types 1, 2 and 11 are appended in this order. A missing node clears mysuccess
@@ -147,6 +146,7 @@ Public Class ZT_TZSMImport
             t_GridM = Nothing
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -272,7 +272,7 @@ Public Class ZT_TZSMImport
                 ' Only type "2" rows carry a quantity. DBNull leaves the cell empty, and Val turns
                 ' other text into a number.
                 If t_Recordset.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(t_Recordset.Fields("buno_Amount").Value), "", Val(t_Recordset.Fields("buno_Amount").Value)) '数量
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(t_Recordset.Fields("buno_Amount").Value), "", CStr(Val(t_Recordset.Fields("buno_Amount").Value))) '数量
                 End If
                 ' Budget type "1" marks the row provisional. Each price is copied only when it is
                 ' non-null and non-zero.
@@ -346,7 +346,7 @@ Public Class ZT_TZSMImport
                 .Cell(.Rows - 1, 10).Text = t_Recordset.Fields("meno_Unit").Value.ToString '单位
                 .Cell(.Rows - 1, 19).Text = t_Recordset.Fields("meno_JobContent").Value.ToString
                 If t_Recordset.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(t_Recordset.Fields("meno_Amount").Value), "", Val(t_Recordset.Fields("meno_Amount").Value)) '数量
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(t_Recordset.Fields("meno_Amount").Value), "", CStr(Val(t_Recordset.Fields("meno_Amount").Value))) '数量
                 End If
                 .Cell(.Rows - 1, 20).Text = t_Recordset.Fields("meno_Memo").Value.ToString '备注
             End With
@@ -386,7 +386,7 @@ Public Class ZT_TZSMImport
                     .Cell(.Rows - 1, 5).Text = t_Recordset.Fields("otno_Code").Value.ToString '编码
                     .Cell(.Rows - 1, 6).Text = t_Recordset.Fields("otno_Name").Value.ToString '名称
                     .Cell(.Rows - 1, 10).Text = t_Recordset.Fields("otno_Unit").Value.ToString '单位
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(t_Recordset.Fields("otno_Amount").Value), "", Val(t_Recordset.Fields("otno_Amount").Value)) '数量
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(t_Recordset.Fields("otno_Amount").Value), "", CStr(Val(t_Recordset.Fields("otno_Amount").Value))) '数量
                     .Cell(.Rows - 1, 15).Text = t_Recordset.Fields("otno_Price").Value.ToString '综合单价
                     .Cell(.Rows - 1, 17).Text = t_Recordset.Fields("otno_Total").Value.ToString '合价
                     .Cell(.Rows - 1, 20).Text = t_Recordset.Fields("otno_Memo").Value.ToString '备注
@@ -466,7 +466,7 @@ Public Class ZT_TZSMImport
                     t_ZBClGrid.Cell(Alevel, 8).Text = t_Recordset.Fields("bali_Price").Value.ToString '原始价格
                     ' A zero or empty provisional price leaves any price already in column 7 of a
                     ' matched row unchanged.
-                    If Val(t_Recordset.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(t_Recordset.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         t_ZBClGrid.Cell(Alevel, 7).Text = t_Recordset.Fields("bali_PriceHyder").Value.ToString '暂定价
                     End If
                     t_ZBClGrid.Cell(Alevel, GRID_COL("备注")).Text = t_Recordset.Fields("bali_Memo").Value.ToString '备注
@@ -488,7 +488,7 @@ Public Class ZT_TZSMImport
                 t_ZBClGrid.Cell(t_ZBClGrid.Rows - 1, 3).Text = t_Recordset.Fields("bali_Spec").Value.ToString '规格
                 t_ZBClGrid.Cell(t_ZBClGrid.Rows - 1, 4).Text = t_Recordset.Fields("bali_Unit").Value.ToString '单位
                 t_ZBClGrid.Cell(t_ZBClGrid.Rows - 1, 8).Text = t_Recordset.Fields("bali_Price").Value.ToString '原始价格
-                If Val(t_Recordset.Fields("bali_PriceHyder").Value) <> 0 Then
+                If Val(t_Recordset.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                     t_ZBClGrid.Cell(Alevel, 7).Text = t_Recordset.Fields("bali_PriceHyder").Value.ToString '暂定价
                 End If
                 t_ZBClGrid.Cell(t_ZBClGrid.Rows - 1, GRID_COL("备注")).Text = t_Recordset.Fields("bali_Memo").Value.ToString '备注
