@@ -85,6 +85,8 @@ Public Class ZT_TZSMUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If Not ImportTenderFile() Then
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
@@ -354,8 +356,7 @@ Public Class ZT_TZSMUpdateTender
         End With
     End Function
     ''' <summary>
-    ''' This always returns True. A missing root only shows a message and leaves mysuccess
-    ''' unchanged.
+    ''' This always returns True. A missing root shows a message and clears mysuccess.
     ''' </summary>
     Function ImportManageNode() As Boolean
         Dim sql As String
@@ -370,6 +371,7 @@ Public Class ZT_TZSMUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -548,7 +550,7 @@ L0:
                 .Cell(.Rows - 1, 10).Text = rst("meno_Unit").Value.ToString    'Unit
                 .Cell(.Rows - 1, 19).Text = rst("meno_JobContent").Value.ToString
                 If rst("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(rst("meno_Amount").Value), "", Val(rst("meno_Amount").Value))    'PQty
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(rst("meno_Amount").Value), "", Val(rst("meno_Amount").Value).ToString)    'PQty
                 End If
                 .Cell(.Rows - 1, 20).Text = rst("meno_Memo").Value.ToString 'Memo
 
@@ -674,7 +676,7 @@ L0:
                         .Cell(i, 8).Text = rst("bali_Price").Value.ToString    'price
                         ' The bid price is written only when nonzero, so a zero keeps the existing
                         ' cell value.
-                        If Val(rst("bali_PriceHyder").Value) <> 0 Then  'PriceHyder
+                        If Val(rst("bali_PriceHyder").Value.ToString) <> 0 Then  'PriceHyder
                             .Cell(i, 7).Text = rst("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = rst("bali_Memo").Value.ToString    'note
@@ -694,7 +696,7 @@ L0:
                     .Cell(.Rows - 1, 3).Text = rst("bali_Spec").Value.ToString    'Mode
                     .Cell(.Rows - 1, 4).Text = rst("bali_Unit").Value.ToString    'Unit
                     .Cell(.Rows - 1, 8).Text = rst("bali_Price").Value.ToString    'price
-                    If Val(rst("bali_PriceHyder").Value) <> 0 Then  'PriceHyder
+                    If Val(rst("bali_PriceHyder").Value.ToString) <> 0 Then  'PriceHyder
                         .Cell(i, 7).Text = rst("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = rst("bali_Memo").Value.ToString    'note
