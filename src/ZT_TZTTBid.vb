@@ -474,7 +474,7 @@ Public Class ZT_TZTTBid
             tsGuid(j) = "00000000-0000-0000-0000-000000000000"
             tsdxIndex(j) = "001"
             For i = 1 To m_Root.FindNode(AIndex + 1).ChildrenCount
-                night = -1
+                night = 0
                 tsnextlevel = Int(.Cell(i + AIndex, 5).Tag)
                 If j > tsnextlevel Then
                     For ii = tsnextlevel + 1 To 19
