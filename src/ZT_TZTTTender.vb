@@ -550,7 +550,7 @@ Public Class ZT_TZTTTender
         sqlBudgetNode = sqlBudgetNode & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
 
         ' A fixed root row "根" with the all-zero GUID is written first, and the division row
-        ' follows it at code "001001" with an empty parent.
+        ' follows it at code "001001" with the all-zero GUID as parent.
         sqlBudgetNode = sqlBudgetNode & "('" & ZT_PGuid & "','" & meno_ManageNodeGUID & "','00000000-0000-0000-0000-000000000000','','001','根','qt'"
 
         sqlBudgetNode = sqlBudgetNode & ",'根','1'"
