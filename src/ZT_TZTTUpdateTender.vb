@@ -109,7 +109,8 @@ Public Class ZT_TZTTUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' A failed project or region check ends the update here, before the grid is cut back.
         If Not ImportTenderFile() Then
-            If RST.State = 1 Then RST.Close()
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
@@ -118,8 +119,8 @@ Public Class ZT_TZTTUpdateTender
         ' it, and every import below appends after it.
         FXMQD.GridM.Rows = 2  '每节点只默认一空行
 
-        ' ImportManageNode always returns True, so a missing root node shows a message but does
-        ' not fail the update.
+        ' ImportManageNode always returns True. A missing root node shows a message and marks the
+        ' update as failed.
         ImportManageNode()
 
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -435,6 +436,7 @@ Public Class ZT_TZTTUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -586,7 +588,7 @@ Public Class ZT_TZTTUpdateTender
                 .Cell(.Rows - 1, 19).Text = RST.Fields("buno_JobContent").Value.ToString
                 ' The quantity is filled only for buno_Type "2" rows; a null amount leaves it
                 ' blank.
-                If RST.Fields("buno_Type").Value.ToString = "2" Then .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value))
+                If RST.Fields("buno_Type").Value.ToString = "2" Then .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("buno_Amount").Value), "", CStr(Val(RST.Fields("buno_Amount").Value)))
                 If RST.Fields("buno_BudgetType").Value.ToString = "1" Then
                     .Cell(.Rows - 1, 23).Text = "暂定价项目"
                     If Not IsDBNull(RST.Fields("buno_BidPriceHyder").Value) Then
@@ -656,7 +658,7 @@ line20:
                 .Cell(.Rows - 1, 7).Text = RST.Fields("meno_JobIdentity").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RST.Fields("meno_Unit").Value.ToString
                 .Cell(.Rows - 1, 19).Text = RST.Fields("meno_JobContent").Value.ToString
-                If RST.Fields("meno_Type").Value.ToString = "2" Then .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("meno_Amount").Value), "", Val(RST.Fields("meno_Amount").Value))
+                If RST.Fields("meno_Type").Value.ToString = "2" Then .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("meno_Amount").Value), "", CStr(Val(RST.Fields("meno_Amount").Value)))
                 .Cell(.Rows - 1, 20).Text = RST.Fields("meno_Memo").Value.ToString
             End With
             RST.MoveNext()
@@ -698,7 +700,7 @@ line20:
                 .Cell(.Rows - 1, 3).Text = RST.Fields("otno_Idx").Value.ToString
                 .Cell(.Rows - 1, 6).Text = RST.Fields("otno_Name").Value.ToString
                 .Cell(.Rows - 1, 10).Text = RST.Fields("otno_Unit").Value.ToString
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("otno_Amount").Value), "", Val(RST.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("otno_Amount").Value), "", CStr(Val(RST.Fields("otno_Amount").Value)))
                 .Cell(.Rows - 1, 15).Text = RST.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = RST.Fields("otno_Total").Value.ToString
                 .Cell(.Rows - 1, 20).Text = RST.Fields("otno_Memo").Value.ToString
@@ -770,7 +772,7 @@ Line20:
                         .Cell(i, 3).Text = RST.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RST.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RST.Fields("bali_Price").Value.ToString
-                        If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
@@ -793,7 +795,7 @@ Line20:
                     .Cell(.Rows - 1, 3).Text = RST.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RST.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RST.Fields("bali_Price").Value.ToString
-                    If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
