@@ -576,11 +576,11 @@ Public Class ZT_TZXJBid
             TotalPrice = .Cell(AIndex, 17).DoubleValue
             strSqlTemp = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             strSqlTemp = strSqlTemp + "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            ' The header gets an empty parent, index code 001001, otno_Type 5, otno_Source 1 and
-            ' otno_PaySign 2.
+            ' The header gets the all-zero parent, index code 001001, otno_Type 5, otno_Source 1
+            ' and otno_PaySign 2.
             strSqlTemp = strSqlTemp + "('" + SqlText(ZT_PGuid) + "','" + strBudgetNodeID + "','" + SqlText(.Cell(AIndex,
                   1).Tag) +
-                      "','" + "','001001" + "','" + SqlText(.Cell(AIndex, 3).Text) + "','" + SqlText(.Cell(AIndex, 6).Text) + "'"
+                      "','" + "00000000-0000-0000-0000-000000000000','001001" + "','" + SqlText(.Cell(AIndex, 3).Text) + "','" + SqlText(.Cell(AIndex, 6).Text) + "'"
             strSqlTemp = strSqlTemp + ",'" + SqlText(.Cell(AIndex, 10).Text) + "','1'," + CStr(.Cell(AIndex, 15).DoubleValue)
             strSqlTemp = strSqlTemp + "," + CStr(.Cell(AIndex, 17).DoubleValue) + ",'" + SqlText(.Cell(AIndex,
                   20).Text) + "',5,1,2)"
