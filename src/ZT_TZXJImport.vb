@@ -25,12 +25,6 @@ Public Class ZT_TZXJImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
-        ' Redraw stays off during the bulk AddItem calls. It is turned back on only after XMQDJLS
-        ' and Jllevel have run.
-        FXMQD.GridM.AutoRedraw = False
-        ' Resetting to two rows leaves the header plus row 1. ImportManageNode writes row 1's
-        ' tags, and every section after that appends below it.
-        FXMQD.GridM.Rows = 2
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         ' False means there is no project row or the area does not match the template. The import
@@ -39,12 +33,16 @@ Public Class ZT_TZXJImport
             YNCX = True
             cxjsing = False
             YNsrdeh = True
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        ' Redraw stays off during the bulk AddItem calls. It is turned back on only after XMQDJLS
+        ' and Jllevel have run.
+        FXMQD.GridM.AutoRedraw = False
+        ' Resetting to two rows leaves the header plus row 1. ImportManageNode writes row 1's
+        ' tags, and every section after that appends below it.
+        FXMQD.GridM.Rows = 2
         Call ImportManageNode()
 
         '导入永久工程量清单表-----------------------------------------------------
@@ -109,7 +107,7 @@ Public Class ZT_TZXJImport
 
         freshAmount()
         Tenderfrm.ProgressBar1.Value = 100
-        ' Only reached as True when all three spec manage nodes were found.
+        ' Only reached as True when the type-1 node and all three spec manage nodes were found.
         If mysuccess Then
             LockFXMQD_GridM()
             LockProjectInfo()
@@ -139,8 +137,8 @@ Public Class ZT_TZXJImport
         SQLstr = "select * from td_ManageNode  where mano_Type=1"
         If RST.State = 1 Then RST.Close()
         RST.Open(SQLstr, CNN, 3, 1)
-        ' Row 1 takes the first type-1 manage node. If none exists this only warns, and the
-        ' function still returns True.
+        ' Row 1 takes the first type-1 manage node. If none exists this warns and marks the import
+        ' failed, and the function still returns True.
         If RST.RecordCount > 0 Then
             With FXMQD.GridM
                 .Cell(1, 1).Tag = RST.Fields("mano_ManageNodeID").Value.ToString
@@ -149,6 +147,7 @@ Public Class ZT_TZXJImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         ImportManageNode = True
@@ -409,7 +408,7 @@ LoopExit:
                     FCLKGrid.Cell(Rpos, 8).Text = RECORDSET1.Fields("bali_Price").Value.ToString
 
                     ' A zero or null price limit leaves column 7 unchanged.
-                    If Val(RECORDSET1.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RECORDSET1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         FCLKGrid.Cell(Rpos, 7).Text = RECORDSET1.Fields("bali_PriceHyder").Value.ToString
                     End If
 
@@ -432,7 +431,7 @@ LoopExit:
                     .Cell(.Rows - 1, 4).Text = RECORDSET1.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RECORDSET1.Fields("bali_Price").Value.ToString
 
-                    If Val(RECORDSET1.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RECORDSET1.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         FCLKGrid.Cell(Rpos, 7).Text = RECORDSET1.Fields("bali_PriceHyder").Value.ToString
                     End If
 
