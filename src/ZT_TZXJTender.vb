@@ -476,7 +476,7 @@ Class ZT_TZXJTender
         End If
         ASQL = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
         ASQL = ASQL & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-        ASQL = ASQL & "('" & ZT_PGuid & "','" & oth_ManageNodeID & "','" & FXMQD.GridM.Cell(AIndex, 1).Tag & "','','001001','" & SqlText(FXMQD.GridM.Cell(AIndex, 3).Text) & "','"
+        ASQL = ASQL & "('" & ZT_PGuid & "','" & oth_ManageNodeID & "','" & FXMQD.GridM.Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(FXMQD.GridM.Cell(AIndex, 3).Text) & "','"
         ASQL = ASQL & SqlText(FXMQD.GridM.Cell(AIndex, 6).Text) & "','" & SqlText(FXMQD.GridM.Cell(AIndex, 10).Text) & "','1'"
         ASQL = ASQL & ",'" & SqlText(FXMQD.GridM.Cell(AIndex, 20).Text) & "',5,2)"
         CNN.Execute(ASQL)
