@@ -91,7 +91,11 @@ Public Class ZT_TZXJUpdateTender
             Exit Sub
         End If
 
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
         If Not ImportTenderFile() Then
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
@@ -100,8 +104,6 @@ Public Class ZT_TZXJUpdateTender
         ' Keeps only the header row and row 1; ImportManageNode fills row 1 as the root.
         FXMQD.GridM.Rows = 2
 
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
         ImportManageNode()
 
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -164,8 +166,8 @@ Public Class ZT_TZXJUpdateTender
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
 
-        ' mysuccess is cleared only when one of the three manage nodes is missing. Grid redraw is
-        ' turned back on, and the lists cleared, only in this branch.
+        ' mysuccess is cleared only when the root or one of the three manage nodes is missing.
+        ' Grid redraw is turned back on, and the lists cleared, only in this branch.
         If mysuccess Then
             myAL.Clear()
             myhf.Clear()
@@ -374,7 +376,7 @@ Public Class ZT_TZXJUpdateTender
         ' 导入节点基本信息
         Dim tempsql As String
         ' Row 1 takes the type-1 manage node ID. The method returns True even when the node is
-        ' missing; only a message is shown.
+        ' missing; a message is shown and the update is marked failed.
         tempsql = "select * from td_ManageNode  where mano_Type=1"
         If RST.State = 1 Then RST.Close()
         RST.Open(tempsql, CNN, 3, 1)
@@ -386,7 +388,7 @@ Public Class ZT_TZXJUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
-
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -699,7 +701,7 @@ Public Class ZT_TZXJUpdateTender
 
                         .Cell(i, 8).Text = RSTTemp.Fields("bali_Price").Value.ToString
                         ' A zero or blank upper price keeps the value already in column 7.
-                        If Val(RSTTemp.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RSTTemp.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RSTTemp.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RSTTemp.Fields("bali_Memo").Value.ToString
@@ -725,7 +727,7 @@ Public Class ZT_TZXJUpdateTender
 
 
                     .Cell(.Rows - 1, 8).Text = RSTTemp.Fields("bali_Price").Value.ToString
-                    If Val(RSTTemp.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RSTTemp.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RSTTemp.Fields("bali_PriceHyder").Value.ToString
                     End If
 
