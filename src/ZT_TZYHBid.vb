@@ -502,8 +502,8 @@ Public Class ZT_TZYHBid
         Return True
     End Function
     ''' <summary>
-    ''' The section row gets IdxCode 001001, its own GUID and an empty parent. The "根" root row with
-    ''' the all-zero ID and IdxCode 001 is written last, carrying the section's column-17 total.
+    ''' The section row gets IdxCode 001001, its own GUID and the all-zero parent. The "根" root row
+    ''' with the all-zero ID and IdxCode 001 is written last, carrying the section's column-17 total.
     ''' </summary>
     Public Function OutOtherNode(ByVal AIndex As Integer) As Boolean
         Dim idx As Integer
@@ -537,7 +537,7 @@ Public Class ZT_TZYHBid
 
             aSQL = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             aSQL = aSQL & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            aSQL = aSQL & "('" & ZT_PGuid & "','" & BudgetNodeGuid & "','" & .Cell(AIndex, 1).Tag & "','','" & "001001" & "','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) _
+            aSQL = aSQL & "('" & ZT_PGuid & "','" & BudgetNodeGuid & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','" & "001001" & "','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) _
                 & "','" & SqlText(.Cell(AIndex, 10).Text) & "','" & "1" & "'," & .Cell(AIndex, 15).DoubleValue _
             & "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
             CNN.Execute(aSQL)
