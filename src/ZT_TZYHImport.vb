@@ -36,21 +36,22 @@ Public Class ZT_TZYHImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
+        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        Tenderfrm.ProgressBar1.Value = 20
+        If ImportTenderFile() = False Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         ' Turned off so each AddItem does not repaint. It is turned back on before the totals are
         ' refreshed.
         FXMQD.GridM.AutoRedraw = False
         ' Keeps row 0 and row 1 and drops all other rows. ImportManageNode fills row 1 as the root
         ' of the tree.
         FXMQD.GridM.Rows = 2
-        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        Tenderfrm.ProgressBar1.Value = 20
-        If ImportTenderFile() = False Then
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
-            Closeconnectdatebase()
-            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
-            Exit Sub
-        End If
         ImportManageNode()
 
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -144,8 +145,8 @@ Public Class ZT_TZYHImport
         ' first when State is 1.
         If RST.State = 1 Then RST.Close()
         RST.Open(strsql, CNN, 3, 1)
-        ' Only the first row of type 1 is used. If none is found, a message is shown and True is
-        ' still returned.
+        ' Only the first row of type 1 is used. If none is found, a message is shown, the import is
+        ' marked failed and True is still returned.
         If RST.RecordCount > 0 Then
             With FXMQD.GridM
                 .Cell(1, 1).Tag = RST.Fields("mano_ManageNodeID").Value.ToString
@@ -154,6 +155,7 @@ Public Class ZT_TZYHImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
