@@ -508,7 +508,7 @@ Public Class ZT_TZYHTender
             End If
             OtherNodeStr = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             OtherNodeStr += "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            OtherNodeStr += "('" & ZT_PGuid & "','" & ManageNodeID & "','" & .Cell(AIndex, 1).Tag & "','','001001','"
+            OtherNodeStr += "('" & ZT_PGuid & "','" & ManageNodeID & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','"
             OtherNodeStr += SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
             OtherNodeStr += ",'" & SqlText(.Cell(AIndex, 10).Text) & "','1'"
             OtherNodeStr += ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
