@@ -98,6 +98,8 @@ Public Class ZT_TZYHUpdateTender
         ' A region mismatch or a missing project record ends the update here, before GridM is
         ' cut to two rows.
         If ImportTenderFile() = False Then
+            cxjsing = False
+            YNsrdeh = True
             Call Closeconnectdatebase()
             Exit Sub
         End If
@@ -385,7 +387,8 @@ Public Class ZT_TZYHUpdateTender
 
 
     ''' <summary>
-    ''' Always returns True. A missing type-1 node only shows a message, and row 1 keeps no node ID.
+    ''' Always returns True. A missing type-1 node shows a message and marks the update failed, and
+    ''' row 1 keeps no node ID.
     ''' </summary>
     Function ImportManageNode() As Boolean
         Dim valueSQL As String
@@ -400,6 +403,7 @@ Public Class ZT_TZYHUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
