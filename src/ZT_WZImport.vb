@@ -32,10 +32,6 @@ Public Class ZT_WZImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
-        ' Redraw is suspended while thousands of rows may be appended, and turned back on before
-        ' the final refresh.
-        FXMQD.GridM.AutoRedraw = False
-
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
 
@@ -45,12 +41,13 @@ Public Class ZT_WZImport
             YNCX = True
             cxjsing = False
             YNsrdeh = True
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        ' Redraw is suspended while thousands of rows may be appended, and turned back on before
+        ' the final refresh.
+        FXMQD.GridM.AutoRedraw = False
         ' Rows is cut to 2, which drops every earlier bill row. Row 1 is kept for the root node
         ' that ImportManageNode tags.
         FXMQD.GridM.Rows = 2
