@@ -574,7 +574,7 @@ Public Class ZT_WZWCBid
             tStr = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             tStr = tStr & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
             tStr = tStr & "('" & ZT_PGuid & "','" & NoGuid & "','" & SqlText(.Cell(AIndex, 1).Tag) & "'"
-            tStr = tStr & ",'','001001','" & SqlText(.Cell(AIndex, 3).Text) & "'"
+            tStr = tStr & ",'" & NoGuid & "','001001','" & SqlText(.Cell(AIndex, 3).Text) & "'"
             tStr = tStr & ",'" & SqlText(.Cell(AIndex, 6).Text) & "','" & SqlText(.Cell(AIndex, 10).Text) & "','1'," & .Cell(AIndex, 15).DoubleValue
             tStr = tStr & "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
             CNN.Execute(tStr)  '------输出第二级节点 及部分明细节点
