@@ -15,32 +15,32 @@ Public Class ZT_WZWCImport
         initPath()
         Tenderfrm.Label2.Text = "正在准备导出数据..."
         Tenderfrm.ProgressBar1.Value = 10
-        ' The import reads from a copy of the tender file. The copy is deleted at the end of a run
-        ' that reaches the final step.
+        ' The import reads from a copy of the tender file. The copy is deleted at the end of the
+        ' run, and also when the tender file is refused.
         FileCopy(ZT_FilePath, ZT_TempPath)
         connectdatebase()
         YNCX = False
         cxjsing = True
         YNsrdeh = False
-        ' Redraw stays off while rows are added in bulk and is turned back on only after the tree
-        ' pass.
-        FXMQD.GridM.AutoRedraw = False
-        ' This leaves only the header and row 1. Row 1 receives the project management node tags
-        ' in ImportManageNode, and every imported row is appended after it.
-        FXMQD.GridM.Rows = 2
-
         '导入招标方项目基本信息
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         ' Only a missing project record or an area mismatch stops the import. Every later section
         ' failure just clears mysuccess and the remaining sections still run.
         If ImportTenderFile() = False Then
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        ' Redraw stays off while rows are added in bulk and is turned back on only after the tree
+        ' pass.
+        FXMQD.GridM.AutoRedraw = False
+        ' This leaves only the header and row 1. Row 1 receives the project management node tags
+        ' in ImportManageNode, and every imported row is appended after it.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
         '导入招标方永久工程量清单表（建设工程）
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -141,8 +141,8 @@ Public Class ZT_WZWCImport
         Dim ZT_strSql As String = "select * from td_ManageNode  where mano_Type=1"
         If RST.State = 1 Then RST.Close()
         RST.Open(ZT_strSql, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        ' A missing specialty root only shows a message. The function returns True in every case,
-        ' so the import continues.
+        ' A missing specialty root shows a message and marks the import failed. The function
+        ' returns True in every case, so the import continues.
         If RST.RecordCount > 0 Then
             With FXMQD.GridM
                 .Cell(1, 1).Tag = RST.Fields("mano_ManageNodeID").Value.ToString()
