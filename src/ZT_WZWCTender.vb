@@ -447,7 +447,7 @@ Public Class ZT_WZWCTender
             str1 = str1 & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
             str1 = str1 & "('" & ZT_PGuid & "','" & PGuid & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text)
             str1 = str1 & "','" & SqlText(.Cell(AIndex, 10).Text) & "','1'"
-            ' The section row has otno_Type 5, otno_PaySign 2 and an empty parent ID.
+            ' The section row has otno_Type 5, otno_PaySign 2 and the all-zero parent ID.
             str1 = str1 & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
 
             CNN.Execute(str1)
