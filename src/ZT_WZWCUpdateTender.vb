@@ -78,7 +78,7 @@ Public Class ZT_WZWCUpdateTender
         FileCopy(ZB1File, ZT_TempPath)
         ModuleZTcontrol.connectdatebase()
         ' These flags stay in their import state until the recalculation below. YNCX is set back
-        ' only when the update succeeds, and exits before that point leave the flags as set here.
+        ' only when the update succeeds, and the project-mismatch exit leaves the flags as set here.
         Module2FHCX.YNCX = False
         cxjsing = True
         YNsrdeh = False
@@ -104,6 +104,8 @@ Public Class ZT_WZWCUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If Not ImportTenderFile() Then
+            cxjsing = False
+            YNsrdeh = True
             ModuleZTcontrol.Closeconnectdatebase()
             Exit Sub
         End If
