@@ -40,18 +40,23 @@ Public Class ZT_ZJImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
-        '要保证导入速度，考虑在插数据的时候不会出发数量计算
-        FXMQD.GridM.AutoRedraw = False
-        ' Only the header and row 1 are kept. ImportManageNode writes the project node into row 1,
-        ' and all imported rows are appended after it.
-        FXMQD.GridM.Rows = 2
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         ' A missing project record, a region mismatch or missing version info stops the import
         ' before any list rows are added.
         If Not ImportTenderFile() Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        '要保证导入速度，考虑在插数据的时候不会出发数量计算
+        FXMQD.GridM.AutoRedraw = False
+        ' Only the header and row 1 are kept. ImportManageNode writes the project node into row 1,
+        ' and all imported rows are appended after it.
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
 
 
@@ -165,10 +170,11 @@ Public Class ZT_ZJImport
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
-        ' A missing management node is only reported here. It does not clear mysuccess, and this
-        ' function returns True in every case.
+        ' A missing management node is reported and clears mysuccess. This function returns True
+        ' in every case.
         Return True
     End Function
     Public Function ImportTenderFile() As Boolean
@@ -339,7 +345,7 @@ Public Class ZT_ZJImport
                 ' The quantity is filled only for type "2" nodes. A null amount leaves the cell
                 ' empty rather than showing 0.
                 If RST.Fields("buno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("buno_Amount").Value), "", Val(RST.Fields("buno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("buno_Amount").Value), "", CStr(Val(RST.Fields("buno_Amount").Value)))
                 End If
                 ' Budget type "1" marks a provisional-price item. Its nonzero upper limits are
                 ' shown as the fixed unit and equipment prices.
@@ -407,7 +413,7 @@ Public Class ZT_ZJImport
                 .Cell(.Rows - 1, 19).Text = RST.Fields("meno_JobContent").Value.ToString
 
                 If RST.Fields("meno_Type").Value.ToString = "2" Then
-                    .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("meno_Amount").Value), "", Val(RST.Fields("meno_Amount").Value))
+                    .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("meno_Amount").Value), "", CStr(Val(RST.Fields("meno_Amount").Value)))
                 End If
 
                 .Cell(.Rows - 1, 20).Text = RST.Fields("meno_Memo").Value.ToString
@@ -452,7 +458,7 @@ Public Class ZT_ZJImport
 
                 .Cell(.Rows - 1, 10).Text = RST.Fields("otno_Unit").Value.ToString
 
-                .Cell(.Rows - 1, 12).Text = IIf(IsDBNull(RST.Fields("otno_Amount").Value), "", Val(RST.Fields("otno_Amount").Value))
+                .Cell(.Rows - 1, 12).Text = If(IsDBNull(RST.Fields("otno_Amount").Value), "", CStr(Val(RST.Fields("otno_Amount").Value)))
                 .Cell(.Rows - 1, 15).Text = RST.Fields("otno_Price").Value.ToString
                 .Cell(.Rows - 1, 17).Text = RST.Fields("otno_Total").Value.ToString
                 .Cell(.Rows - 1, 20).Text = RST.Fields("otno_Memo").Value.ToString
@@ -486,7 +492,7 @@ Public Class ZT_ZJImport
                         .Cell(i, 8).Text = RST.Fields("bali_Price").Value.ToString
                         ' The upper price limit is written only when it is nonzero, so an existing
                         ' value is kept otherwise.
-                        If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
@@ -511,7 +517,7 @@ Public Class ZT_ZJImport
                     .Cell(.Rows - 1, 3).Text = RST.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RST.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RST.Fields("bali_Price").Value.ToString
-                    If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
