@@ -105,16 +105,19 @@ Public Class ZT_ZjUpdateTender
             Exit Sub
         End If
 
+        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        UpdateTenderfrm.ProgressBar1.Value = 20
+        ' Returning here leaves GridM as it was.
+        If ImportTenderFile() = False Then
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            Exit Sub
+        End If
         FXMQD.GridM.AutoRedraw = False
         ' Row 1 is kept for the management node that ImportManageNode writes. Everything below it
         ' is rebuilt from the tender file.
         FXMQD.GridM.Rows = 2
-        UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        UpdateTenderfrm.ProgressBar1.Value = 20
-        ' Returning here skips the AutoRedraw reset and Closeconnectdatebase further down.
-        If ImportTenderFile() = False Then
-            Exit Sub
-        End If
         ImportManageNode()
 
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -412,6 +415,7 @@ Public Class ZT_ZjUpdateTender
             GridM = Nothing
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
@@ -555,7 +559,7 @@ Public Class ZT_ZjUpdateTender
             If rsJ.Fields("buno_Type").Value.ToString = "2" Then
                 ' Only rows with buno_Type "2" get a quantity. A DBNull amount gives an empty cell
                 ' rather than 0.
-                GridM.Cell(GridM.Rows - 1, 12).Text = IIf(IsDBNull(rsJ.Fields("buno_Amount").Value), "", Val(rsJ.Fields("buno_Amount").Value))
+                GridM.Cell(GridM.Rows - 1, 12).Text = If(IsDBNull(rsJ.Fields("buno_Amount").Value), "", CStr(Val(rsJ.Fields("buno_Amount").Value)))
             End If
             If rsJ.Fields("buno_BudgetType").Value.ToString = "1" Then
                 GridM.Cell(GridM.Rows - 1, 23).Text = "暂定价项目"
@@ -610,7 +614,7 @@ Public Class ZT_ZjUpdateTender
             GridM.Cell(GridM.Rows - 1, 10).Text = rsJ.Fields("meno_Unit").Value.ToString          '单位
             GridM.Cell(GridM.Rows - 1, 19).Text = rsJ.Fields("meno_JobContent").Value.ToString    '工作内容
             If rsJ.Fields("meno_Type").Value.ToString = "2" Then
-                GridM.Cell(GridM.Rows - 1, 12).Text = IIf(IsDBNull(rsJ.Fields("meno_Amount").Value), "", Val(rsJ.Fields("meno_Amount").Value))   '数量
+                GridM.Cell(GridM.Rows - 1, 12).Text = If(IsDBNull(rsJ.Fields("meno_Amount").Value), "", CStr(Val(rsJ.Fields("meno_Amount").Value)))   '数量
             End If
             GridM.Cell(GridM.Rows - 1, 20).Text = rsJ.Fields("meno_Memo").Value.ToString          '备注
             GridM = Nothing
@@ -649,7 +653,7 @@ Public Class ZT_ZjUpdateTender
             GridM.Cell(GridM.Rows - 1, 5).Text = rsJ.Fields("otno_Code").Value.ToString           '子目编号
             GridM.Cell(GridM.Rows - 1, 6).Text = rsJ.Fields("otno_Name").Value.ToString           '工程或费用名称
             GridM.Cell(GridM.Rows - 1, 10).Text = rsJ.Fields("otno_Unit").Value.ToString          '单位
-            GridM.Cell(GridM.Rows - 1, 12).Text = IIf(IsDBNull(rsJ.Fields("otno_Amount").Value), "", Val(rsJ.Fields("otno_Amount").Value))   '数量
+            GridM.Cell(GridM.Rows - 1, 12).Text = If(IsDBNull(rsJ.Fields("otno_Amount").Value), "", CStr(Val(rsJ.Fields("otno_Amount").Value)))   '数量
             GridM.Cell(GridM.Rows - 1, 15).Text = rsJ.Fields("otno_Price").Value.ToString          '暂定单价
             GridM.Cell(GridM.Rows - 1, 17).Text = rsJ.Fields("otno_Total").Value.ToString          '暂定合价
             GridM.Cell(GridM.Rows - 1, 20).Text = rsJ.Fields("otno_Memo").Value.ToString          '备注
@@ -695,7 +699,7 @@ Public Class ZT_ZjUpdateTender
                     GridM2.Cell(i, 4).Text = rsJ.Fields("bali_Unit").Value.ToString   '单位
                     GridM2.Cell(i, 8).Text = rsJ.Fields("bali_Price").Value.ToString   '单价
                     ' A zero tender price leaves the existing tender price in place.
-                    If Val(rsJ.Fields("bali_PriceHyder").Value) <> 0 Then GridM2.Cell(i, 7).Text = rsJ.Fields("bali_PriceHyder").Value.ToString   '招标单价
+                    If Val(rsJ.Fields("bali_PriceHyder").Value.ToString) <> 0 Then GridM2.Cell(i, 7).Text = rsJ.Fields("bali_PriceHyder").Value.ToString   '招标单价
                     GridM2.Cell(i, GRID_COL("备注")).Text = rsJ.Fields("bali_Memo").Value.ToString   '备注
                     If rsJ.Fields("bali_State").Value.ToString = "2" Then
                         GridM2.Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料"
@@ -713,7 +717,7 @@ Public Class ZT_ZjUpdateTender
                 GridM2.Cell(GridM2.Rows - 1, 3).Text = rsJ.Fields("bali_Spec").Value.ToString   '规格型号
                 GridM2.Cell(GridM2.Rows - 1, 4).Text = rsJ.Fields("bali_Unit").Value.ToString   '单位
                 GridM2.Cell(GridM2.Rows - 1, 8).Text = rsJ.Fields("bali_Price").Value.ToString   '单价
-                If Val(rsJ.Fields("bali_PriceHyder").Value) <> 0 Then GridM2.Cell(i, 7).Text = rsJ.Fields("bali_PriceHyder").Value.ToString   '招标单价
+                If Val(rsJ.Fields("bali_PriceHyder").Value.ToString) <> 0 Then GridM2.Cell(i, 7).Text = rsJ.Fields("bali_PriceHyder").Value.ToString   '招标单价
                 GridM2.Cell(GridM2.Rows - 1, GRID_COL("备注")).Text = rsJ.Fields("bali_Memo").Value.ToString   '备注
                 If rsJ.Fields("bali_State").Value.ToString = "2" Then
                     GridM2.Cell(GridM2.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
