@@ -158,9 +158,8 @@ Public Class ZT_BELBENIXBid
         garvidor.Tenderfrm.ProgressBar1.Value = 95
         ' CNN is closed before the copy so the copy reads the temp file after the connection
         ' has released it.
-        Closeconnectdatebase()
         Finally
-            If CNN.State <> 0 Then Closeconnectdatebase()
+            Closeconnectdatebase()
         End Try
 
         ' The temp file is copied to the target even when mysuccess is False. The temp file is
@@ -571,7 +570,7 @@ Public Class ZT_BELBENIXBid
 
             mystring = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             mystring += "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            mystring += "('" + SqlText(ZT_PGuid) + "','" + SqlText(Amguid) + "','" + SqlText(.Cell(AIndex, 1).Tag) + "','','001001','" + SqlText(.Cell(AIndex, 3).Text) + "','" + SqlText(.Cell(AIndex, 6).Text)
+            mystring += "('" + SqlText(ZT_PGuid) + "','" + SqlText(Amguid) + "','" + SqlText(.Cell(AIndex, 1).Tag) + "','00000000-0000-0000-0000-000000000000','001001','" + SqlText(.Cell(AIndex, 3).Text) + "','" + SqlText(.Cell(AIndex, 6).Text)
             mystring += "','" + SqlText(.Cell(AIndex, 10).Text) + "','1'," & .Cell(AIndex, 15).DoubleValue
             mystring += "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
             CNN.Execute(mystring)
