@@ -29,22 +29,20 @@ Public Class ZT_BELBENIXImport
         YNCX = False
         cxjsing = True
         YNsrdeh = False
-        ' Redraw is off while rows are added in bulk and is turned back on after the
-        ' recalculation, or when the file check fails. Once the check passes, setting Rows to 2
-        ' leaves row 1, which ImportManageNode tags as the unit-project row.
-        FXMQD.GridM.AutoRedraw = False
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
             YNCX = True
             cxjsing = False
             YNsrdeh = True
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
             closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        ' Redraw is off while rows are added in bulk and is turned back on after the
+        ' recalculation. Setting Rows to 2 leaves row 1, which ImportManageNode tags as the
+        ' unit-project row.
+        FXMQD.GridM.AutoRedraw = False
         FXMQD.GridM.Rows = 2
         ImportManageNode()
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
