@@ -29,28 +29,26 @@ Public Class ZT_EVRELINImport
         End If
         connectdatebase()
 
-        ' The flags are off and redraw is suspended during the bulk fill. Once the file check
-        ' passes, Rows = 2 keeps only the header and row 1, which ImportManageNode tags.
+        ' The flags are off during the bulk fill.
         YNCX = False
         cxjsing = True
         YNsrdeh = False
-        FXMQD.GridM.AutoRedraw = False
 
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         ' This returns False when the project row is missing or the region differs. The rest of
-        ' the import is skipped then.
+        ' the import is skipped then, and the bill is left as it was.
         If Not Me.ImportTenderFile Then
-            If RST.State = 1 Then RST.Close()
             YNCX = True
             cxjsing = False
             YNsrdeh = True
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        ' Redraw is suspended during the bulk fill. Rows = 2 keeps only the header and row 1,
+        ' which ImportManageNode tags.
+        FXMQD.GridM.AutoRedraw = False
         FXMQD.GridM.Rows = 2
 
         Me.ImportManageNode()
