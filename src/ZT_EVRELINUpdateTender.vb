@@ -75,7 +75,6 @@ Public Class ZT_EVRELINUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
-            If RST.State = 1 Then RST.Close()
             cxjsing = False
             YNsrdeh = True
             Closeconnectdatebase()
