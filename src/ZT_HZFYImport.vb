@@ -24,7 +24,6 @@ Public Class ZT_HZFYImport
         ' second call runs only after they are set back to normal.
         cxjsing = True
         YNsrdeh = False
-        FXMQD.GridM.AutoRedraw = False
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         ' Every False path in ImportTenderFile has already shown its own message.
@@ -32,12 +31,11 @@ Public Class ZT_HZFYImport
             YNCX = True
             cxjsing = False
             YNsrdeh = True
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+        FXMQD.GridM.AutoRedraw = False
         ' Only the header and row 1 are kept. ImportManageNode tags row 1 as the specialty root,
         ' and everything else is appended below it.
         FXMQD.GridM.Rows = 2
