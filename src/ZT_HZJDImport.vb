@@ -25,23 +25,23 @@ Public Class ZT_HZJDImport
         Module2FHCX.YNCX = False
         cxjsing = True
         YNsrdeh = False
+        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
+        Tenderfrm.ProgressBar1.Value = 20
+
+        ' Missing project info or a region mismatch stops the import before the bill is cut.
+        If ImportTenderFile() = False Then
+            Module2FHCX.YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            Closeconnectdatebase()
+            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
+            Exit Sub
+        End If
         ' Redraw stays off until every table is imported so the grid is not repainted row by row.
         FXMQD.GridM.AutoRedraw = False
         ' Two rows remain, header and row 1; row 1 receives the unit GUID in ImportManageNode
         ' before any bill rows are appended below it.
         FXMQD.GridM.Rows = 2
-        Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
-        Tenderfrm.ProgressBar1.Value = 20
-
-        ' Missing project info or a region mismatch stops the import before any bill rows are
-        ' added.
-        If ImportTenderFile() = False Then
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
-            Closeconnectdatebase()
-            My.Computer.FileSystem.DeleteFile(ZT_TempPath)
-            Exit Sub
-        End If
 
         Dim mynodeguid As String
 
