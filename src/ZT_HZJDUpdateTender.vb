@@ -83,6 +83,8 @@ Public Class ZT_HZJDUpdateTender
             Exit Sub
         End If
         If Not ImportTenderFile() Then
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
@@ -335,8 +337,8 @@ Public Class ZT_HZJDUpdateTender
         End With
     End Function
     ''' <summary>
-    ''' Tags grid row 1 with the type-1 management node. Returns True even when the node is missing,
-    ''' after showing a message.
+    ''' Tags grid row 1 with the type-1 management node. A missing node shows a message and fails
+    ''' the update; the result is still True.
     ''' </summary>
     Function ImportManageNode() As Boolean
         Dim sCondition As String
@@ -351,7 +353,7 @@ Public Class ZT_HZJDUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
-            
+            mysuccess = False
         End If
         RST.Close()
         Return True
