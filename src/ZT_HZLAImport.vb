@@ -26,21 +26,22 @@ Public Class ZT_HZLAImport
         cxjsing = True
         YNsrdeh = False
 
-        ' Redraw stays off for the whole import and is turned back on before freshAmount. Rows = 2
-        ' keeps the header and row 1, which ImportManageNode then tags.
-        FXMQD.GridM.AutoRedraw = False
-        FXMQD.GridM.Rows = 2
-
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         ' A false result ends the import here, before any bill is loaded.
         If ImportTenderFile() = False Then
-            FXMQD.GridM.AutoRedraw = True
-            FXMQD.GridM.Refresh()
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
             Call Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+
+        ' Redraw stays off for the whole import and is turned back on before freshAmount. Rows = 2
+        ' keeps the header and row 1, which ImportManageNode then tags.
+        FXMQD.GridM.AutoRedraw = False
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
 
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -150,11 +151,12 @@ Public Class ZT_HZLAImport
                 .Cell(1, 22).Tag = 1
             Else
                 MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+                mysuccess = False
             End If
         End With
         RST.Close()
-        ' This returns True even when the type-1 node is missing. The message is the only signal,
-        ' and mysuccess is left untouched.
+        ' This returns True even when the type-1 node is missing. That case shows a message and
+        ' clears mysuccess.
         Return True
     End Function
     Function ImportTenderFile() As Boolean
