@@ -91,7 +91,7 @@ Public Class ZT_HZLAUpdateTender
         Call connectdatebase()
         Dim TenderGuid As String
         ' cxjsing stays True and YNsrdeh stays False through all imports and UpdateZjInfo. They
-        ' are flipped only just before XMQDJLS and Jllevel.
+        ' are flipped back just before XMQDJLS and Jllevel, or when the tender file is refused.
         YNCX = False
         cxjsing = True
         YNsrdeh = False
@@ -111,6 +111,8 @@ Public Class ZT_HZLAUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' A False result ends the update here, before GridM is cut to two rows.
         If Not ImportTenderFile() Then
+            cxjsing = False
+            YNsrdeh = True
             Call Closeconnectdatebase()
             Exit Sub
         End If
@@ -179,8 +181,8 @@ Public Class ZT_HZLAUpdateTender
 
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
-        ' mysuccess becomes False only when one of the three spec manage nodes is missing. The
-        ' other imports always return True.
+        ' mysuccess becomes False only when a manage node is missing. The other imports always
+        ' return True.
         If mysuccess Then
             myAL.Clear()
             myhf.Clear()
@@ -444,13 +446,15 @@ Public Class ZT_HZLAUpdateTender
         If RST.RecordCount > 0 Then
             With FXMQD.GridM
                 ' Only the first manage node of type 1 is used, and its ID becomes the row 1 GUID.
-                ' A missing node gives a message, but the function still returns True.
+                ' A missing node gives a message and fails the update, but the function still
+                ' returns True.
                 .Cell(1, 1).Tag = RST.Fields("mano_ManageNodeID").Value.ToString
                 .Cell(1, 20).Tag = 1
                 .Cell(1, 22).Tag = 1
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         Return True
