@@ -36,21 +36,23 @@ Public Class ZT_HZTLImport
         cxjsing = True
         YNsrdeh = False
 
-        ' Redraw stays off while rows are added in bulk. Rows = 2 leaves the header and row 1,
-        ' which ImportManageNode tags with the chosen unit.
-        FXMQD.GridM.AutoRedraw = False
-        FXMQD.GridM.Rows = 2
-
         Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
 
         ' A template whose area differs from the tender file's area stops the import here.
         If ImportTender() = False Then
-            FXMQD.GridM.AutoRedraw = True
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
         End If
+
+        ' Redraw stays off while rows are added in bulk. Rows = 2 leaves the header and row 1,
+        ' which ImportManageNode tags with the chosen unit.
+        FXMQD.GridM.AutoRedraw = False
+        FXMQD.GridM.Rows = 2
         ImportManageNode()
 
         Tenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -58,7 +60,11 @@ Public Class ZT_HZTLImport
 
         ' With no unit selected, none of the per-unit tables can be queried.
         If DWGCGUID = "" Then
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
             FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
             Closeconnectdatebase()
             My.Computer.FileSystem.DeleteFile(ZT_TempPath)
             Exit Sub
