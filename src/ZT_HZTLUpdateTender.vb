@@ -80,6 +80,8 @@ Public Class ZT_HZTLUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
+            cxjsing = False
+            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
