@@ -12,7 +12,7 @@ Public Class ZT_HZYHImport
             Dim ZTFileName As String
             ZTFileName = Tenderfrm.TextBox1.Text
 
-            ' Only a missing spec-type node sets this to False. The import still goes on for the
+            ' Only a missing manage node sets this to False. The import still goes on for the
             ' remaining sections, and the grid is locked and the form closed only when it stays
             ' True.
             mysuccess = True
@@ -35,12 +35,6 @@ Public Class ZT_HZYHImport
             cxjsing = True
             YNsrdeh = False
 
-            ' Rows = 2 keeps only the header and row 1. ImportManageNode tags row 1 with the
-            ' project's manage-node ID, and every section is then appended below it.
-            With FXMQD.GridM
-                .AutoRedraw = False
-                .Rows = 2
-            End With
             Tenderfrm.Label2.Text = "正在导入项目划分表 ..."
             Tenderfrm.ProgressBar1.Value = 20
 
@@ -50,12 +44,17 @@ Public Class ZT_HZYHImport
                 YNCX = True
                 cxjsing = False
                 YNsrdeh = True
-                FXMQD.GridM.AutoRedraw = True
-                FXMQD.GridM.Refresh()
                 Call Closeconnectdatebase()
                 My.Computer.FileSystem.DeleteFile(ZT_TempPath)
                 Exit Sub
             End If
+
+            ' Rows = 2 keeps only the header and row 1. ImportManageNode tags row 1 with the
+            ' project's manage-node ID, and every section is then appended below it.
+            With FXMQD.GridM
+                .AutoRedraw = False
+                .Rows = 2
+            End With
 
             Call ImportManageNode()
 
@@ -178,7 +177,7 @@ Public Class ZT_HZYHImport
         Else
 
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
-
+            mysuccess = False
         End If
         RST.Close()
 
@@ -482,7 +481,7 @@ Public Class ZT_HZYHImport
                         .Cell(i, 4).Text = Rs.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = Rs.Fields("bali_Price").Value.ToString
                         ' A zero tender price leaves column 7 as it was.
-                        If Val(Rs.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = Rs.Fields("bali_PriceHyder").Value.ToString
+                        If Val(Rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then .Cell(i, 7).Text = Rs.Fields("bali_PriceHyder").Value.ToString
                         .Cell(i, GRID_COL("备注")).Text = Rs.Fields("bali_Memo").Value.ToString
                         ' State "2" marks a provisional-price material. It keeps the tender row's
                         ' ID and is set as a main material.
@@ -503,7 +502,7 @@ Public Class ZT_HZYHImport
                     .Cell(.Rows - 1, 3).Text = Rs.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = Rs.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = Rs.Fields("bali_Price").Value.ToString
-                    If Val(Rs.Fields("bali_PriceHyder").Value) <> 0 Then .Cell(i, 7).Text = Rs.Fields("bali_PriceHyder").Value.ToString
+                    If Val(Rs.Fields("bali_PriceHyder").Value.ToString) <> 0 Then .Cell(i, 7).Text = Rs.Fields("bali_PriceHyder").Value.ToString
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = Rs.Fields("bali_Memo").Value.ToString
                     If Rs.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
