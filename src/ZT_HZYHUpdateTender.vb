@@ -81,6 +81,8 @@ Public Class ZT_HZYHUpdateTender
             Exit Sub
         End If
         If Not ImportTenderFile() Then
+            cxjsing = False
+            YNsrdeh = True
             Call Closeconnectdatebase()
             Exit Sub
         End If
@@ -333,8 +335,8 @@ Public Class ZT_HZYHUpdateTender
         End With
     End Function
     ''' <summary>
-    ''' Puts the tender's manage node (mano_Type 1) on row 1. A missing node is only reported, and
-    ''' the function still returns True.
+    ''' Puts the tender's manage node (mano_Type 1) on row 1. A missing node is reported and fails
+    ''' the update, and the function still returns True.
     ''' </summary>
     Public Function ImportManageNode() As Boolean
         Dim BGUID As String, SQL As String
@@ -349,6 +351,7 @@ Public Class ZT_HZYHUpdateTender
             End With
         Else
             MsgBox("招标文件管理节点不正确！（缺少专业节点）")
+            mysuccess = False
         End If
         RST.Close()
         ImportManageNode = True
@@ -597,7 +600,7 @@ Public Class ZT_HZYHUpdateTender
                         .Cell(i, 3).Text = RST.Fields("bali_Spec").Value.ToString
                         .Cell(i, 4).Text = RST.Fields("bali_Unit").Value.ToString
                         .Cell(i, 8).Text = RST.Fields("bali_Price").Value.ToString
-                        If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                        If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                             .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
@@ -617,7 +620,7 @@ Public Class ZT_HZYHUpdateTender
                     .Cell(.Rows - 1, 3).Text = RST.Fields("bali_Spec").Value.ToString
                     .Cell(.Rows - 1, 4).Text = RST.Fields("bali_Unit").Value.ToString
                     .Cell(.Rows - 1, 8).Text = RST.Fields("bali_Price").Value.ToString
-                    If Val(RST.Fields("bali_PriceHyder").Value) <> 0 Then
+                    If Val(RST.Fields("bali_PriceHyder").Value.ToString) <> 0 Then
                         .Cell(i, 7).Text = RST.Fields("bali_PriceHyder").Value.ToString
                     End If
                     .Cell(.Rows - 1, GRID_COL("备注")).Text = RST.Fields("bali_Memo").Value.ToString
