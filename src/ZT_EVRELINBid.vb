@@ -637,7 +637,7 @@ Public Class ZT_EVRELINBid
 
         mystr = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
         mystr = mystr & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-        mystr = mystr & "(?,?,?,'','001001',?"
+        mystr = mystr & "(?,?,?,'00000000-0000-0000-0000-000000000000','001001',?"
         mystr = mystr & ",?,?,'1',?"
         mystr = mystr & ",?,?,1,1,2)"
         ExecuteCommand(mystr, ZT_PGuid, BNGuid, Gridtemp.Cell(AIndex, 1).Tag, Gridtemp.Cell(AIndex, 3).Text,
