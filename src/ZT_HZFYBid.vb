@@ -492,7 +492,7 @@ Public Class ZT_HZFYBid
             Anowprice = .Cell(AIndex, 17).DoubleValue
             Asql = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             Asql = Asql & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            Asql = Asql & "('" & ZT_PGuid & "','" & Amguid & "','" & SqlText(.Cell(AIndex, 1).Tag) & "','','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
+            Asql = Asql & "('" & ZT_PGuid & "','" & Amguid & "','" & SqlText(.Cell(AIndex, 1).Tag) & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
             Asql = Asql & ",'" & SqlText(.Cell(AIndex, 10).Text) & "','1'," & .Cell(AIndex, 15).DoubleValue() & "," & .Cell(AIndex, 17).DoubleValue() & ",'" & SqlText(.Cell(AIndex, 20).Text) _
              & "',5,1,2)"
             CNN.Execute(Asql)
