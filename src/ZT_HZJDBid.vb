@@ -669,7 +669,7 @@ Public Class ZT_HZJDBid
             mysql = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             mysql = mysql + "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
 
-            mysql = mysql + "('" + ZT_PGuid + "','" + SqlText(Acode) + "','" + SqlText(.Cell(AIndex, 1).Tag) + "','','001001','" + SqlText(.Cell(AIndex, 3).Text) + "','" + SqlText(.Cell(AIndex, 6).Text)
+            mysql = mysql + "('" + ZT_PGuid + "','" + SqlText(Acode) + "','" + SqlText(.Cell(AIndex, 1).Tag) + "','00000000-0000-0000-0000-000000000000','001001','" + SqlText(.Cell(AIndex, 3).Text) + "','" + SqlText(.Cell(AIndex, 6).Text)
             mysql = mysql + "','" + SqlText(.Cell(AIndex, 10).Text) & "','1'," & .Cell(AIndex, 15).DoubleValue
 
             mysql = mysql + "," & .Cell(AIndex, 17).DoubleValue & ",'" + SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
