@@ -529,8 +529,8 @@ Public Class ZT_HZLABid
     End Function
     ''' <summary>
     ''' Writes the other-items section. The section row is written first with index code 001001 and
-    ''' an empty parent, then its children under it, and last a root row named 根 with the all-zero
-    ''' id and code 001.
+    ''' the all-zero parent, then its children under it, and last a root row named 根 with the
+    ''' all-zero id and code 001.
     ''' </summary>
     Public Function OutOtherNode(ByVal AIndex As Integer) As Boolean
         Dim ASQL As String
@@ -562,7 +562,7 @@ Public Class ZT_HZLABid
             ATotal = .Cell(AIndex, 17).DoubleValue
             ASQL = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             ASQL = ASQL & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            ASQL = ASQL & "('" & ZT_PGuid & "','" & Guid2 & "','" & .Cell(AIndex, 1).Tag & "','','" & "001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text)
+            ASQL = ASQL & "('" & ZT_PGuid & "','" & Guid2 & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','" & "001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text)
             ASQL = ASQL & "','" & SqlText(.Cell(AIndex, 10).Text) & "','" & "1'," & .Cell(AIndex, 15).DoubleValue
             ASQL = ASQL & "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
             CNN.Execute(ASQL)
