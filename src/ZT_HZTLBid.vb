@@ -516,7 +516,7 @@ Public Class ZT_HZTLBid
             ' otno_PaySign, while the child and sign-6 inserts list PaySign first, so keep each
             ' values list in step with its own column list.
             str += "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            str += "('" & SqlText(ZT_PGuid) & "','" & SqlText(preoutlplace) & "','" & SqlText(.Cell(AIndex, 1).Tag) & "',''"
+            str += "('" & SqlText(ZT_PGuid) & "','" & SqlText(preoutlplace) & "','" & SqlText(.Cell(AIndex, 1).Tag) & "','00000000-0000-0000-0000-000000000000'"
             str += ",'001001','" & SqlText(.Cell(AIndex, 3).Text) & "','"
             str += SqlText(.Cell(AIndex, 6).Text) & "','" & SqlText(.Cell(AIndex, 10).Text) & "','1'," & .Cell(AIndex, 15).DoubleValue
             str += "," & .Cell(AIndex, 17).DoubleValue & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,1,2)"
