@@ -634,7 +634,7 @@ Public Class ZT_HZYHBid
 
             sql = "INSERT INTO td_OtherNode_Bid (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             sql = sql & "otno_Unit,otno_Amount,otno_Price,otno_Total,otno_Memo,otno_Type,otno_Source,otno_PaySign) values "
-            sql = sql & "('" & ZT_PGuid & "','" & currrentguid & "','" & .cell(AIndex, 1).tag & "','','001001','" & SqlText(idxstr) & "','" & SqlText(.cell(AIndex, 6).Text) & "','" & SqlText(.cell(AIndex, 10).Text) & "','1'," & .cell(AIndex, 15).doublevalue
+            sql = sql & "('" & ZT_PGuid & "','" & currrentguid & "','" & .cell(AIndex, 1).tag & "','00000000-0000-0000-0000-000000000000','001001','" & SqlText(idxstr) & "','" & SqlText(.cell(AIndex, 6).Text) & "','" & SqlText(.cell(AIndex, 10).Text) & "','1'," & .cell(AIndex, 15).doublevalue
             sql = sql & "," & .cell(AIndex, 17).doublevalue & ",'" & SqlText(.cell(AIndex, 20).Text) & "',5,1,2)"
 
 
