@@ -443,7 +443,7 @@ Public Class ZT_EVRELINTender
 
             stDml = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             stDml = stDml & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            stDml = stDml & "('" & ZT_PGuid & "','" & Parentid & "','" & .Cell(AIndex, 1).Tag & "','','001001','"
+            stDml = stDml & "('" & ZT_PGuid & "','" & Parentid & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','"
             stDml = stDml & SqlStr(.Cell(AIndex, 3).Text) & "','" & SqlStr(.Cell(AIndex, 6).Text) & "','" & SqlStr(.Cell(AIndex, 10).Text) & "','1'"
             stDml = stDml & ",'" & SqlStr(.Cell(AIndex, 20).Text) & "',1,2)"
             CNN.Execute(stDml)
