@@ -672,8 +672,8 @@ Public Class ZT_HZJDTender
     End Function
 
     ''' <summary>
-    ''' Writes a fixed root "根" (001). The section row at AIndex is written as 001001, with an empty
-    ''' ParentID and type 5. The following rows are numbered under 001001.
+    ''' Writes a fixed root "根" (001). The section row at AIndex is written as 001001, with the
+    ''' all-zero ParentID and type 5. The following rows are numbered under 001001.
     ''' </summary>
     Public Function OutOtherNode(ByVal AIndex As Integer) As Boolean
         Dim i, m As Integer
@@ -715,7 +715,7 @@ Public Class ZT_HZJDTender
             ''-----------根下面的子节点-----------
             Sqlstr = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             Sqlstr = Sqlstr & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            Sqlstr = Sqlstr & "('" & ZT_PGuid & "','" & strUnitSql & "','" & .Cell(AIndex, 1).Tag & "','','001001','" & EscapeSql(.Cell(AIndex, 3).Text) & "','" & EscapeSql(.Cell(AIndex, 6).Text)
+            Sqlstr = Sqlstr & "('" & ZT_PGuid & "','" & strUnitSql & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000','001001','" & EscapeSql(.Cell(AIndex, 3).Text) & "','" & EscapeSql(.Cell(AIndex, 6).Text)
             Sqlstr = Sqlstr & "','" & EscapeSql(.Cell(AIndex, 10).Text) & "','1'"
 
             Sqlstr = Sqlstr & ",'" & EscapeSql(.Cell(AIndex, 20).Text) & "',5,2)"
