@@ -472,7 +472,7 @@ Public Class ZT_HZLATender
 
             Tempstr = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             Tempstr = Tempstr & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            Tempstr = Tempstr & "('" & ZT_PGuid & "','" & tempcode & "','" & .Cell(AIndex, 1).Tag & "','" & "" & "','" & "001001" & "','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
+            Tempstr = Tempstr & "('" & ZT_PGuid & "','" & tempcode & "','" & .Cell(AIndex, 1).Tag & "','" & "00000000-0000-0000-0000-000000000000" & "','" & "001001" & "','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "'"
             Tempstr = Tempstr & ",'" & SqlText(.Cell(AIndex, 10).Text) & "','1'"
             Tempstr = Tempstr & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
             CNN.Execute(Tempstr)
