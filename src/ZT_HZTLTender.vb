@@ -572,9 +572,9 @@ Public Class ZT_HZTLTender
             '   插入子节点
             Sql = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name," _
                               + "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            ' The section row is written at 001001 with an empty parent ID, type 5 and pay sign 2.
-            ' Its children are numbered under 001001.
-            Sql = Sql + "('" + ZT_PGuid + "','" + myDai + "','" + .Cell(AIndex, 1).Tag + "','','001001','" + SqlText(.Cell(AIndex, 3).Text) + "','" + SqlText(.Cell(AIndex, 6).Text) + "'"
+            ' The section row is written at 001001 with the all-zero parent ID, type 5 and pay
+            ' sign 2. Its children are numbered under 001001.
+            Sql = Sql + "('" + ZT_PGuid + "','" + myDai + "','" + .Cell(AIndex, 1).Tag + "','00000000-0000-0000-0000-000000000000','001001','" + SqlText(.Cell(AIndex, 3).Text) + "','" + SqlText(.Cell(AIndex, 6).Text) + "'"
             Sql = Sql + ",'" + SqlText(.Cell(AIndex, 10).Text) & "','1'"
             Sql = Sql + ",'" + SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
             CNN.Execute(Sql)
