@@ -583,7 +583,7 @@ Public Class ZT_HZYHTender
 
             sqlstr = "INSERT INTO td_OtherNode (otno_ProjectID,otno_ManageNodeID,otno_OtherNodeID,otno_ParentID,otno_IdxCode,otno_Idx,otno_Name,"
             sqlstr = sqlstr & "otno_Unit,otno_Amount,otno_Memo,otno_Type,otno_PaySign) values "
-            sqlstr = sqlstr & "('" & ZT_PGuid & "','" & othe_ParentID & "','" & .Cell(AIndex, 1).Tag & "',''"
+            sqlstr = sqlstr & "('" & ZT_PGuid & "','" & othe_ParentID & "','" & .Cell(AIndex, 1).Tag & "','00000000-0000-0000-0000-000000000000'"
             sqlstr = sqlstr & ",'001001','" & SqlText(.Cell(AIndex, 3).Text) & "','" & SqlText(.Cell(AIndex, 6).Text) & "','" & SqlText(.Cell(AIndex, 10).Text) & "','1'"
 
             sqlstr = sqlstr & ",'" & SqlText(.Cell(AIndex, 20).Text) & "',5,2)"
