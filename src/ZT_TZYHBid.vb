@@ -458,6 +458,7 @@ Public Class ZT_TZYHBid
             arrRootKey(Lparent) = "00000000-0000-0000-0000-000000000000"
             arrRootIdx(Lparent) = "001"
             For i As Integer = 1 To Module_tree.m_Root.FindNode(AIndex + 1).ChildrenCount
+                hymark = 0
                 level = Int(.Cell(i + AIndex, 5).Tag)
                 If Lparent > level Then
                     For K As Integer = level + 1 To 19
@@ -1054,29 +1055,31 @@ Public Class ZT_TZYHBid
                     xuhao = 1
                     ' A referenced bill takes its resource and fee data from the referenced row,
                     ' while amount, unit and memo still come from row i.
-                    If Trim(.Cell(i, 23).Text) = "引用单价" Then
+                    If Trim(.Cell(i, 23).Text) = "引用单价" AndAlso Not GetBillyyPostion(.Cell(i, 15).Tag) Is Nothing Then
                         YJFBIdx = GetBillyyPostion(.Cell(i, 15).Tag).AbsIndex - 1
                     Else
                         YJFBIdx = i
                     End If
                     YJFBGuid = .Cell(YJFBIdx, 37).Text
                     tmpData = Strings.Split(.Cell(YJFBIdx, 27).Text, ",")
+                    PAGuid = GetIdx(TheNode)
                     If Trim(.Cell(YJFBIdx, 37).Text) <> "" Then
-                        PAGuid = GetIdx(TheNode)
                         ' Column 37 holds code,amount pairs. GetTenderBasicInfo(code, 1) supplies
                         ' "|" fields: 0 is the FX ID, 2 the name, 3 the unit and 4 the price.
                         For j = 0 To CInt(YJFBGuid.Split(",").Length / 2 - 1)
                             If YJFBGuid.Split(",").GetValue(j * 2) <> "" Then
                                 '费用
                                 tmpSN = GetTenderBasicInfo(YJFBGuid.Split(",").GetValue(j * 2), 1)
-                                If tmpSN.Split("|").GetValue(3) = "%" And Left(tmpSN.Split("|").GetValue(3), 1) = "C" Then
-                                    tmpSN.Split("|").SetValue("C0030", 1)
-                                    tmpSN.Split("|").SetValue("元", 3)
+                                Dim tmpSNParts() As String = tmpSN.Split("|")
+                                If tmpSNParts(3) = "%" And Left(tmpSNParts(1), 1) = "C" Then
+                                    tmpSNParts(1) = "C0030"
+                                    tmpSNParts(3) = "元"
 
-                                ElseIf tmpSN.Split("|").GetValue(3) = "%" And Left(tmpSN.Split("|").GetValue(3), 1) = "J" Then
-                                    tmpSN.Split("|").SetValue("J0005", 1)
-                                    tmpSN.Split("|").SetValue("元", 3)
+                                ElseIf tmpSNParts(3) = "%" And Left(tmpSNParts(1), 1) = "J" Then
+                                    tmpSNParts(1) = "J0005"
+                                    tmpSNParts(3) = "元"
                                 End If
+                                tmpSN = String.Join("|", tmpSNParts)
                                 aSQL = "INSERT INTO td_PriceAnalysis_Bid (pran_ProjectID,pran_ManageNodeID,pran_BudgetNodeID,pran_QuotaID,pran_BasicListFXID,pran_IdxCode,pran_Idx,pran_Code,pran_Content"
                                 aSQL = aSQL & ",pran_FixAmount,pran_MacName,pran_MacUnit,pran_MacAmount,pran_MacPrice,pran_MacTotal,pran_Type,pran_CostType,pran_Memo) values "
                                 aSQL = aSQL & "('" & ZT_PGuid & "','" & AMGuid & "','" & ABGuid & "','" & "00000000-0000-0000-0000-000000000000'"
