@@ -21,10 +21,13 @@ Public Class dlf_ryjcf
             .Cell(3, 2).Text = t(2)
         End With
 
+        Err.Clear()
         FileOpen(1, Application.StartupPath & "\FLEXGRID\浙江水利\独立费用\HELP\独立费1-2.TXT", OpenMode.Input)
-        Do Until EOF(1)
-            myfilepath = myfilepath & InputString(1, 1)
-        Loop
+        If Err.Number = 0 Then
+            Do Until EOF(1)
+                myfilepath = myfilepath & InputString(1, 1)
+            Loop
+        End If
         FileClose(1)
         TextBox1.Text = myfilepath
     End Sub
