@@ -17,6 +17,7 @@ Public Class hzajBid
 
         Dim str As XmlTextWriter
         str = New XmlTextWriter(LJ, System.Text.Encoding.GetEncoding("UTF-8")) '生成XML文档说明信息(编码集为"UTF-8")
+        Try
         CLCXJS.Jsdjhejzj()
         CompelseBasic()
         PUBRCJID()
@@ -42,7 +43,6 @@ Public Class hzajBid
         Dim Dog_Val As String
         Dim myrow As Short
         Dim myXMQD As Grid
-        Dim checknum As ANCHECK
         myXMQD = FXMQD.GridM
         str.WriteStartElement("Gcxx") '生成工程信息标记
         str.WriteStartElement("Gczjhzb")
@@ -158,7 +158,7 @@ Public Class hzajBid
         With FHNTK.BG_HNT '混凝土砂浆
             For i = 1 To .Rows - 1
                 ' Concrete rows need a quantity and a mix string. PUBRCJID numbers them on
-                ' quantity alone.
+                ' the same test.
                 If .Cell(i, 15).DoubleValue <> 0 And .Cell(i, 12).Text <> "" Then
                     Dim pbs As String() '配比
                     Dim pdlb As Short '安吉的材料的类别
@@ -288,7 +288,9 @@ Public Class hzajBid
         ' The writer must be flushed and closed before adddata, because adddata loads this same
         ' path from disk.
         str.Flush() '将XML缓冲中内容写入XML文件
-        str.Close() '刷新后，关闭XML生成流
+        Finally
+            str.Close() '刷新后，关闭XML生成流
+        End Try
 
         adddata(LJ)
         Tenderfrm.ProgressBar1.Value = 100
@@ -299,7 +301,7 @@ Public Class hzajBid
         ' reports an error.
         If CHECKXML = False Then
             MsgBox("投标XML生成完成,请进入招标清单检查！")
-            checknum = New ANCHECK
+            Dim checknum As New ANCHECK
             checknum.ShowDialog()
         Else
             MsgBox("投标文件错误，请检查！")
@@ -325,7 +327,7 @@ Public Class hzajBid
         End With
         With FHNTK.BG_HNT '混凝土砂浆
             For i = 1 To .Rows - 1
-                If .Cell(i, 15).DoubleValue <> 0 Then
+                If .Cell(i, 15).DoubleValue <> 0 And .Cell(i, 12).Text <> "" Then
                     .Cell(i, 1).Tag = ID
                     ID += 1
                 End If
@@ -333,10 +335,10 @@ Public Class hzajBid
         End With
         With FJXK.GRID1 '机械
             For i = 1 To .Rows - 1
-                ' Machine rows are numbered when col 15 has any text, or when the code is J0005 or
-                ' J0000. J0004 is never numbered.
-                If (.Cell(i, 15).Text <> "" Or .Cell(i, 1).Text = "J0005" Or
-                    .Cell(i, 1).Text = "J0000") And .Cell(i, 1).Text <> "J0004" Then
+                ' Machine rows are numbered when they have a non-zero quantity and a col 12 mix
+                ' string, or when the code is J0005 or J0000, matching the export test.
+                If (.Cell(i, 15).DoubleValue <> 0 And .Cell(i, 12).Text <> "") Or .Cell(i, 1).Text = "J0005" Or
+                    .Cell(i, 1).Text = "J0000" Then
                     .Cell(i, 1).Tag = ID
                     ID += 1
                 End If
@@ -509,7 +511,7 @@ Public Class hzajBid
                     elem = xmldoc.CreateElement("QdxrcjhlMx")
                     elem.SetAttribute("RcjId", GetBasicPrice(mybasics(i * 2)).Split(",").GetValue(0))
                     elem.SetAttribute("Rcjhl", Val(mybasics(i * 2 + 1)))
-                    elem.SetAttribute("Rcjhj", Math.Round(GetBasicPrice(mybasics(i * 2)).Split(",").GetValue(1) * mybasics(i * 2 + 1), 2)) '金额
+                    elem.SetAttribute("Rcjhj", Math.Round(GetBasicPrice(mybasics(i * 2)).Split(",").GetValue(1) * Val(mybasics(i * 2 + 1)), 2)) '金额
                     elem.SetAttribute("Sbbz", "false")
                     elem.SetAttribute("Jgbz", "false")
                     ParentNode.AppendChild(elem)
