@@ -119,7 +119,7 @@ Public Class hzajImport
                 .Cell(gcrow, 20).Tag = 1
                 .Cell(gcrow, 22).Tag = 1
                 nd1 = FindNodeByXmlb(nd, CStr(CInt(i)), "Xmlb")
-                xh = nd1.Attributes("Xh").Value
+                If nd1 Is Nothing Then xh = "" Else xh = nd1.Attributes("Xh").Value
                 If xh = "" Then
                     ' An empty Xh shows as "*" so the number cell is never blank. Every row
                     ' builder below follows the same rule.
@@ -127,7 +127,7 @@ Public Class hzajImport
                 Else
                     .Cell(gcrow, 3).Text = xh
                 End If
-                .Cell(gcrow, 6).Text = nd1.Attributes("Mc").Value
+                If nd1 IsNot Nothing Then .Cell(gcrow, 6).Text = nd1.Attributes("Mc").Value
                 nd = xmldoc.DocumentElement.SelectSingleNode("Gcxx").SelectSingleNode("Qdxm")
                 Parentnode = m_Root.FindNode(i)
                 If Parentnode IsNot Nothing Then
@@ -253,13 +253,13 @@ Public Class hzajImport
             .Cell(.Rows - 1, 20).Tag = 1
             .Cell(.Rows - 1, 22).Tag = 1
             nd1 = FindNodeByXmlb(nd, CStr(4), "Xmlb")
-            xh = nd1.Attributes("Xh").Value
+            If nd1 Is Nothing Then xh = "" Else xh = nd1.Attributes("Xh").Value
             If xh = "" Then
                 .Cell(.Rows - 1, 3).Text = "*"
             Else
                 .Cell(.Rows - 1, 3).Text = xh
             End If
-            .Cell(.Rows - 1, 6).Text = nd1.Attributes("Mc").Value
+            If nd1 IsNot Nothing Then .Cell(.Rows - 1, 6).Text = nd1.Attributes("Mc").Value
             nd2 = xmldoc.DocumentElement.SelectSingleNode("Gcxx").SelectSingleNode("Csxm")
             For j = 0 To nd2.ChildNodes.Count - 1
                 nd3 = nd2.ChildNodes(j)
@@ -356,13 +356,13 @@ Public Class hzajImport
             .Cell(.Rows - 1, 22).Tag = 1
             Dim lxx As Short
             nd1 = FindNodeByXmlb(nd, CStr(5), "Xmlb")
-            xh = nd1.Attributes("Xh").Value
+            If nd1 Is Nothing Then xh = "" Else xh = nd1.Attributes("Xh").Value
             If xh = "" Then
                 .Cell(.Rows - 1, 3).Text = "*"
             Else
                 .Cell(.Rows - 1, 3).Text = xh
             End If
-            .Cell(.Rows - 1, 6).Text = nd1.Attributes("Mc").Value
+            If nd1 IsNot Nothing Then .Cell(.Rows - 1, 6).Text = nd1.Attributes("Mc").Value
             nd2 = xmldoc.DocumentElement.SelectSingleNode("Gcxx").SelectSingleNode("Qtxm")
             For j = 0 To nd2.ChildNodes.Count - 1
                 nd3 = nd2.ChildNodes(j)
@@ -523,8 +523,8 @@ Public Class hzajImport
         End With
     End Sub
     ''' <summary>
-    ''' Returns the first child whose attribute equals Type. If none matches it returns the last
-    ''' child, and Nothing when there are no children. Every child must carry the attribute, or
+    ''' Returns the first child whose attribute equals Type, and Nothing when none matches; callers
+    ''' then leave the title row without a number or name. Every child must carry the attribute, or
     ''' reading Value throws.
     ''' </summary>
     Public Function FindNodeByXmlb(ByVal ParentNode As XmlNode, ByVal Type As String, ByVal Attribute As String) As XmlNode
@@ -536,6 +536,6 @@ Public Class hzajImport
                 Return nd
             End If
         Next i
-        Return nd
+        Return Nothing
     End Function
 End Class
