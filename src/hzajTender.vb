@@ -10,6 +10,7 @@ Public Class hzajTender
     Public XMLOUTPATH As String = Tenderfrm.TextBox1.Text
     Sub out()
         Dim Write As New System.Xml.XmlTextWriter(XMLOUTPATH, System.Text.Encoding.GetEncoding("UTF-8"))
+        Try
         ' Unit prices and the resource numbering must be refreshed before any grid value is
         ' written. GetBasicPrice returns the Tag set by PUBRCJID.
         CLCXJS.Jsdjhejzj() '计算单价合价
@@ -135,7 +136,9 @@ Public Class hzajTender
         Write.Flush()
         ' The writer must be closed before adddata runs. ExportDBQD, CSXM and QTXM each reload the
         ' file from XMLOUTPATH and fill the empty Qdxm, Csxm and Qtxm elements written above.
-        Write.Close()
+        Finally
+            Write.Close()
+        End Try
 
         adddata()
         ' The schema check runs on the finished file, after adddata has saved every section. Its
