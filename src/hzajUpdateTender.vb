@@ -21,9 +21,9 @@ Public Class hzajUpdateTender
     ''' at the old path as the backup. Stpath1 must take the old path before Stpath is overwritten.
     ''' </summary>
     Public Sub Savefile(ByVal AOutPath As String)
-        ' Under On Error Resume Next, a failing load, save or baocun call is passed over and the
-        ' progress bar is still set.
-        On Error Resume Next
+        ' A failing load, save or baocun call restores Stpath, clears mysuccess and ends the
+        ' routine before the progress bar is set.
+        On Error GoTo SaveFailed
         Dim xmlqq As New XmlDocument
         Stpath1 = Stpath
         UpdateTenderfrm.Label2.Text = "新建投标项目..."
@@ -32,6 +32,11 @@ Public Class hzajUpdateTender
         xmlqq.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     Public Sub Button_Click()
         Dim Ahtbh As String
@@ -55,6 +60,7 @@ Public Class hzajUpdateTender
         mysuccess = True
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(Aoutpath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         Dim i As Integer, j As Integer
         ' Snapshot of the bill grid, taken before xmqd cuts GridM down to two rows. UpdateZjInfo
@@ -387,13 +393,13 @@ Public Class hzajUpdateTender
                 .Cell(ArowGridm, 20).Tag = 1
                 .Cell(ArowGridm, 22).Tag = 1
                 nd1 = FindNodeByXmlb(nd, CInt(i), "Xmlb")
-                xh = nd1.Attributes("Xh").Value
+                If nd1 Is Nothing Then xh = "" Else xh = nd1.Attributes("Xh").Value
                 If xh = "" Then
                     .Cell(ArowGridm, 3).Text = "*"
                 Else
                     .Cell(ArowGridm, 3).Text = xh
                 End If
-                .Cell(ArowGridm, 6).Text = nd1.Attributes("Mc").Value
+                If nd1 IsNot Nothing Then .Cell(ArowGridm, 6).Text = nd1.Attributes("Mc").Value
                 nd = xmldoc.DocumentElement.SelectSingleNode("Gcxx").SelectSingleNode("Qdxm")
                 '清单项目
                 nodeaa = m_Root.FindNode(i)
@@ -517,13 +523,13 @@ Public Class hzajUpdateTender
             .Cell(.Rows - 1, 20).Tag = 1
             .Cell(.Rows - 1, 22).Tag = 1
             nd1 = FindNodeByXmlb(nd, CInt(4), "Xmlb")
-            xh = nd1.Attributes("Xh").Value
+            If nd1 Is Nothing Then xh = "" Else xh = nd1.Attributes("Xh").Value
             If xh = "" Then
                 .Cell(.Rows - 1, 3).Text = "*"
             Else
                 .Cell(.Rows - 1, 3).Text = xh
             End If
-            .Cell(.Rows - 1, 6).Text = nd1.Attributes("Mc").Value
+            If nd1 IsNot Nothing Then .Cell(.Rows - 1, 6).Text = nd1.Attributes("Mc").Value
             nd2 = xmldoc.DocumentElement.SelectSingleNode("Gcxx").SelectSingleNode("Csxm")
             '措施项目
             For j = 0 To CShort(nd2.ChildNodes.Count - 1)
@@ -624,13 +630,13 @@ Public Class hzajUpdateTender
             .Cell(.Rows - 1, 20).Tag = 1
             .Cell(.Rows - 1, 22).Tag = 1
             nd1 = FindNodeByXmlb(nd, CInt(5), "Xmlb")
-            xh = nd1.Attributes("Xh").Value
+            If nd1 Is Nothing Then xh = "" Else xh = nd1.Attributes("Xh").Value
             If xh = "" Then
                 .Cell(.Rows - 1, 3).Text = "*"
             Else
                 .Cell(.Rows - 1, 3).Text = xh
             End If
-            .Cell(.Rows - 1, 6).Text = nd1.Attributes("Mc").Value
+            If nd1 IsNot Nothing Then .Cell(.Rows - 1, 6).Text = nd1.Attributes("Mc").Value
             nd2 = xmldoc.DocumentElement.SelectSingleNode("Gcxx").SelectSingleNode("Qtxm")
             For j = 0 To CShort(nd2.ChildNodes.Count - 1)
                 nd3 = nd2.ChildNodes.Item(j)
@@ -801,9 +807,8 @@ Public Class hzajUpdateTender
                 Return name
             End If
         Next i
-        ' When no child matches, the loop leaves the last child here, so that child is returned
-        ' even though it does not match. Nothing comes back only when ParentNode has no children.
-        ' Callers then read Xh and Mc from whatever node is returned.
-        Return name
+        ' When no child matches, Nothing is returned, and callers then leave the title row
+        ' without a number or name.
+        Return Nothing
     End Function
 End Class
