@@ -220,15 +220,15 @@ Partial Public Class KZJ
                 Else
                     Grid1.AddItem("", True)
                     '级次
-                    Grid1.Cell(p + 1, 1).Text = FJXKRGF(p * 5)
+                    Grid1.Cell(Grid1.Rows - 1, 1).Text = FJXKRGF(p * 5)
                     '级差
-                    Grid1.Cell(p + 1, 5).Text = FJXKRGF(p * 5 + 1)
+                    Grid1.Cell(Grid1.Rows - 1, 5).Text = FJXKRGF(p * 5 + 1)
                     '人工费
-                    Grid1.Cell(p + 1, 6).Text = FJXKRGF(p * 5 + 2)
+                    Grid1.Cell(Grid1.Rows - 1, 6).Text = FJXKRGF(p * 5 + 2)
                     '机械费
-                    Grid1.Cell(p + 1, 7).Text = FJXKRGF(p * 5 + 3)
+                    Grid1.Cell(Grid1.Rows - 1, 7).Text = FJXKRGF(p * 5 + 3)
                     '定额编号
-                    Grid1.Cell(p + 1, 17).Text = FJXKRGF(p * 5 + 4)
+                    Grid1.Cell(Grid1.Rows - 1, 17).Text = FJXKRGF(p * 5 + 4)
                 End If
             Next
             Grid1.AutoRedraw = True
@@ -301,7 +301,7 @@ Partial Public Class KZJ
                         Case 10, 20, 21, 22, 23, 24, 25, 26, 50
                             Dim TY
                             TY = CGCLCX(R3W(i * 2 + 1))
-                            If TY Is Nothing Then ZJCL(GLJTYONG1, TextBox3.Text, k)
+                            If TY Is Nothing Then ZJCL(R3W(i * 2 + 1), TextBox3.Text, k)
                             GLJTYONG3 = CGCLCX(R3W(i * 2 + 1)).Split("┆")
                         Case 30, 31, 32, 33, 39
                             Dim TY
