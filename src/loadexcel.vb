@@ -144,9 +144,11 @@ Public Class loadexcel
             Try
                 adoConnection_Excel.Open()
             Catch oleExcept As OleDbException
-                Console.WriteLine(oleExcept.Message)
+                MsgBox(oleExcept.Message)
+                Return Nothing
             Catch ex As Exception
-                Console.WriteLine(ex.Message)
+                MsgBox(ex.Message)
+                Return Nothing
             End Try
             Dim oTable As New DataTable
             oTable = adoConnection_Excel.GetOleDbSchemaTable(System.Data.OleDb.OleDbSchemaGuid.Tables, Nothing)
@@ -189,7 +191,12 @@ Public Class loadexcel
             ' node's earlier children. For example, with active row 5 and 2 existing children, the
             ' new child has count 3 and goes to row 8.
             thisnode = m_Root.FindNode(mrow + 1)
-            If thisnode Is Nothing Then Exit Sub
+            If thisnode Is Nothing Then
+                YNCX = True
+                cxjsing = False
+                YNsrdeh = True
+                Exit Sub
+            End If
             ' Redraw stays off for the whole insert loop and is turned back on only after Jllevel
             ' and CLstsx.Sxym.
             .AutoRedraw = False
@@ -349,6 +356,10 @@ Public Class loadexcel
         On Error Resume Next
         ' The "$" removed for display is added back so that the query reads [Sheet1$].
         Dim ad As DataSet = GetData(TextBox1.Text.Trim(), ToolStripComboBox1.Text & "$")
+        If ad Is Nothing Then
+            Grid1.Rows = 1
+            Exit Sub
+        End If
         Grid0.AutoRedraw = False
         Grid0.DataSource = ad.Tables(0)
         Grid0.AutoRedraw = True
@@ -384,6 +395,10 @@ Public Class loadexcel
             ' Every sheet is filled into the data set, but only Tables(0) is shown here, and it is
             ' the first one filled.
             ad = GetDataFromExcel(OpenFileDialog1.FileName.Trim())
+            If ad Is Nothing Then
+                Grid1.Rows = 1
+                Exit Sub
+            End If
             Grid0.AutoRedraw = False
             Grid0.DataSource = ad.Tables(0)
             Grid0.AutoRedraw = True
