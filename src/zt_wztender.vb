@@ -47,6 +47,7 @@ Public Class ZT_WZTender
         ' template, goes to the target.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
         ' OutProject's result is not checked. An empty date only clears mysuccess and the export
@@ -109,9 +110,12 @@ Public Class ZT_WZTender
         OutBasicList()
         Tenderfrm.Label2.Text = "正在导出招标标底费用汇总表..."
         Tenderfrm.ProgressBar1.Value = 80
+        OutCostSum()
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
-        Closeconnectdatebase()
+        Finally
+            Closeconnectdatebase()
+        End Try
         ' The target is written from ZT_TempPath whether or not mysuccess is still True.
         FileCopy(ZT_TempPath, FileName)
         Tenderfrm.ProgressBar1.Value = 100
@@ -598,15 +602,15 @@ Public Class ZT_WZTender
                     CNN.Execute(myurl)
                 End If
             Next i
-            ' Both the unit project row and the whole project row get mysum, so sections 4 and 5
-            ' are not in those totals.
+            ' The unit project row gets mysum, so sections 4 and 5 are not in that total. The
+            ' whole project row gets the row 1 total.
             myurl = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
             myurl = myurl & "('" & ZT_PGuid & "','" & .Cell(1, 1).Tag & "',1,'单位工程'," & mysum & ")"
             CNN.Execute(myurl)
 
             k_value = .Cell(1, 17).DoubleValue + .Cell(1, 18).DoubleValue
             myurl = "INSERT INTO td_CostSum (cosu_ProjectID,cosu_ManageNodeID,cosu_CostType,cosu_Name,cosu_Total) values "
-            myurl = myurl & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & mysum & ")"
+            myurl = myurl & "('" & ZT_PGuid & "','00000000-0000-0000-0000-000000000000',1,'整体工程'," & k_value & ")"
             CNN.Execute(myurl)
 
         End With
