@@ -1256,7 +1256,7 @@ Public Class ZT_HZJDBid
                     ' fflag numbers the rows of one quota from 1. It is passed to GetTreedxIndex
                     ' for the index code and restarts at each new quota.
                     fflag = 1
-                    ADGuid = .Cell(mynode.Parent.AbsIndex - 1, 1).Tag
+                    ADGuid = .Cell(i, 1).Tag
                     bneed = .Cell(i, 41).Text
                     If .Cell(i, 12).DoubleValue = 0.0# Then
                         schcompamount = CStr(1)

@@ -1067,9 +1067,9 @@ Public Class ZT_HZLABid
                     AMGuid = ""
                 ElseIf DEMC(.Cell(Asign, 23).Text) = True And AMGuid <> "" Then
                     index = 1
-                    ' ABGuid is taken from the quota's parent bill item, while pran_QuotaID is
-                    ' this quota row's own id.
-                    ABGuid = .Cell(ANode.Parent.AbsIndex - 1, 1).Tag
+                    ' ABGuid is taken from this same quota row, so pran_BudgetNodeID and
+                    ' pran_QuotaID hold the same value.
+                    ABGuid = .Cell(Asign, 1).Tag
                     BGuid = .Cell(Asign, 41).Text
                     If .Cell(Asign, 12).DoubleValue = 0 Then
                         ADown = 1

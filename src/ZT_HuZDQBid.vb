@@ -1041,7 +1041,7 @@ Public Class ZT_HuZDQBid
                     ' section tagged 1, 2 or 11. Sections tagged 4 and 5 clear MGUID, so their
                     ' quotas are skipped.
                     j = 1
-                    BGUID = .Cell(TempNode2.Parent.AbsIndex - 1, 1).Tag
+                    BGUID = .Cell(i, 1).Tag
                     strjzcl = .Cell(i, 41).Text
                     If .Cell(i, 12).DoubleValue = 0 Then Dpricestring = 1 Else Dpricestring = .Cell(i, 12).DoubleValue
                     ' Pricearr is re-split from column 25 here, replacing the column 26 split made

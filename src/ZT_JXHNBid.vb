@@ -1070,7 +1070,7 @@ Public Class ZT_JXHNBid
                     Rcode = ""
                 ElseIf DEMC(.Cell(I, 23).Text) And Rcode <> "" Then
                     gljtype = 1
-                    Ccode = .Cell(NewNode.Parent.AbsIndex - 1, 1).Tag
+                    Ccode = .Cell(I, 1).Tag
                     NewText = .Cell(I, 41).Text
                     If .Cell(I, 12).DoubleValue = 0 Then
                         A = 1

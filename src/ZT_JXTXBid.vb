@@ -974,8 +974,8 @@ Public Class ZT_JXTXBid
                     gmNode = ""
                 ElseIf DEMC(.Cell(I, 23).Text) And gmNode <> "" Then
                     PARTR = 1
-                    ' billname is the owning bill's id, written as BudgetNodeID.
-                    billname = .Cell(workNode.Parent.AbsIndex - 1, 1).Tag
+                    ' billname is this row's own id, written as both BudgetNodeID and QuotaID.
+                    billname = .Cell(I, 1).Tag
                     Idx = .Cell(I, 41).Text
                     If .Cell(I, 12).DoubleValue = 0 Then
                         quotaunit = 1

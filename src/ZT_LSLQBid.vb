@@ -1333,7 +1333,7 @@ Public Class ZT_LSLQBid
                     Count = 1
 
 
-                    QuotaID = .Cell(ANode.Parent.AbsIndex - 1, 1).Tag
+                    QuotaID = .Cell(ItemIndex, 1).Tag
 
                     Jobcontent = .Cell(ItemIndex, 41).Text
 

@@ -1201,7 +1201,7 @@ Public Class ZT_LSSCBid
                     ' permanent-works section are exported.
                     If DEMC(.Cell(i, 23).Text) And Not LamanageGuid = "" Then
                         NH = 1
-                        LbudNodeGuid = .Cell(myJobNode.Parent.AbsIndex - 1, 1).Tag
+                        LbudNodeGuid = .Cell(i, 1).Tag
                         LFSXXX = .Cell(i, 41).Text
                         If .Cell(i, 12).DoubleValue = 0 Then
                             jgd = 1

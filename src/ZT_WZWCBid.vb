@@ -1152,7 +1152,7 @@ Public Class ZT_WZWCBid
                 ElseIf DEMC(.Cell(i, 23).Text) And Not MgGuid = "" Then
 
                     ANum = 1
-                    MBGuid = .Cell(ANode.Parent.AbsIndex - 1, 1).Tag
+                    MBGuid = .Cell(i, 1).Tag
                     id = .Cell(i, 41).Text
                     If .Cell(i, 12).DoubleValue = 0 Then
                         iCkPrice = 1

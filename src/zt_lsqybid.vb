@@ -1079,7 +1079,7 @@ Public Class ZT_LSQYBid
                     strgj = ""
                 ElseIf DEMC(.Cell(i, 23).Text) And strgj <> "" Then
                     intajile = 1
-                    strJMGUID = .Cell(pnodet.Parent.AbsIndex - 1, 1).Tag
+                    strJMGUID = .Cell(i, 1).Tag
                     jxjcjdcss = .Cell(i, 41).Text
                     If (.Cell(i, 12).DoubleValue) = 0 Then
                         strDA = 1
