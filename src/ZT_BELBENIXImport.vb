@@ -505,8 +505,8 @@ Public Class ZT_BELBENIXImport
                             .Cell(i, 7).Text = RST1.Fields("bali_PriceHyder").Value.ToString
                         End If
                         .Cell(i, GRID_COL("备注")).Text = RST1.Fields("bali_Memo").Value.ToString
-                        ' State "2" marks a provisional material and keeps its tender ID. On
-                        ' matched rows it is also set as a main material.
+                        ' State "2" marks a provisional material and keeps its tender ID. It
+                        ' is also set as a main material.
                         If RST1.Fields("bali_State").Value.ToString = "2" Then
                             .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料"
                             .Cell(i, GRID_COL("招标材料GUID")).Text = RST1.Fields("bali_BasicListID").Value.ToString
@@ -530,6 +530,7 @@ Public Class ZT_BELBENIXImport
                     If RST1.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = RST1.Fields("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1
                     End If
                     .Row(i).Locked = True
                 End If

@@ -454,7 +454,7 @@ nextt:
                         If RSTK.Fields("bali_State").Value.ToString = "2" Then
                             .Cell(i, GRID_COL("暂定材料")).Text = "暂定价材料"
                             .Cell(i, GRID_COL("招标材料GUID")).Text = RSTK.Fields("bali_BasicListID").Value.ToString
-                            ' The main-material flag is set only on matched rows with state "2".
+                            ' The main-material flag is set on rows with state "2".
                             .Cell(i, GRID_COL("主材")).Text = 1
                         End If
 
@@ -477,6 +477,7 @@ nextt:
                     If RSTK.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = RSTK.Fields("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1
                     End If
                     .Row(i).Locked = True
                 End If

@@ -497,6 +497,7 @@ Public Class ZT_HZFYImport
                     If myT1.Fields("bali_State").Value.ToString = "2" Then
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = myT1.Fields("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1
                     End If
                     .Row(mycount).Locked = True
                 End If

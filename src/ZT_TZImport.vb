@@ -648,6 +648,7 @@ Public Class ZT_TZImport
                         .Cell(.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料"
 
                         .Cell(.Rows - 1, GRID_COL("招标材料GUID")).Text = rs.Fields("bali_BasicListID").Value.ToString
+                        .Cell(.Rows - 1, GRID_COL("主材")).Text = 1
 
                     End If
                     .Row(aIdxLen).Locked = True

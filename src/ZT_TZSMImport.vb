@@ -495,6 +495,7 @@ Public Class ZT_TZSMImport
                 If t_Recordset.Fields("bali_State").Value.ToString = "2" Then
                     t_ZBClGrid.Cell(t_ZBClGrid.Rows - 1, GRID_COL("暂定材料")).Text = "暂定价材料" '暂定材料
                     t_ZBClGrid.Cell(t_ZBClGrid.Rows - 1, GRID_COL("招标材料GUID")).Text = t_Recordset.Fields("bali_BasicListID").Value.ToString
+                    t_ZBClGrid.Cell(t_ZBClGrid.Rows - 1, GRID_COL("主材")).Text = 1
                 End If
                 t_ZBClGrid.Row(Alevel).Locked = True
             End If
