@@ -917,6 +917,16 @@ Public Class TenderTests
         ms = Doing(Sub() ImportTender(zb))
         Assert.Contains("导入成功！", ms)
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:5000"}, Shown().Take(3)))
+        ' A 引用单价 bill whose referenced bill is gone does not stop the bid file.
+        Dim tb = Wj("玉环.组价文件")
+        ms = Doing(Sub()
+                       garvidor.FXMQD.GridM.Cell(4, 23).Text = "引用单价"
+                       garvidor.FXMQD.GridM.Cell(4, 15).Tag = "99"
+                       SetInfo("BZSJ", "2024-06-01")
+                       SetInfo("TBRMC", "某建设公司")
+                       ExportBid(tb)
+                   End Sub)
+        Assert.Contains("导出成功！", ms)
     End Sub
 
     ' 丽水庆元 (96) reports a missing section node only when the tender file lacks it.
@@ -1077,13 +1087,14 @@ Public Class TenderTests
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "1:场地平整:6000", "1:暂列金额:1", ":人工挖土:2"}, Shown().Where(Function(r, i) i = 0 OrElse i = 2 OrElse i >= 9)))
     End Sub
 
-    ' J23/J26 台州 (69), 三门 (49), 临海 (56), 天台 (79): the bid file carries the cost summary, whose 整体工程 is the whole
-    ' bill's total (其他项目 included); the tender file of 三门, 临海 and 天台 carries one too.
+    ' J23/J26 台州 (69), 三门 (49), 临海 (56), 天台 (79), 温州 (116): the bid file carries the cost summary, whose
+    ' 整体工程 is the whole bill's total (其他项目 included); the tender file of all but 台州 carries one too.
     <Theory>
     <InlineData("69")>
     <InlineData("49")>
     <InlineData("56")>
     <InlineData("79")>
+    <InlineData("116")>
     Public Sub TZBidFile_CarriesTheCostSummary(ByVal area As String)
         Dim zb = TenderFile(area, "招标清单")
         If area <> "69" Then Assert.Contains("整体工程", Rows(zb, "select cosu_Name from td_CostSum"))
