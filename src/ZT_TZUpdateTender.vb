@@ -77,12 +77,6 @@ Public Class ZT_TZUpdateTender
 
         connectdatebase()
 
-        ' These flags stay set while the rows load and are flipped back at 144 before the
-        ' recalculations in XMQDJLS and Jllevel.
-        YNCX = False
-        Module1.cxjsing = True
-        YNsrdeh = False
-
         '检查标底文件和项目是否对应
         ATipGuid = GetTenderGuid()
         ' ZT_PGuid still holds the open project's ID here, because ImportTenderFile reassigns it
@@ -100,11 +94,14 @@ Public Class ZT_TZUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         '获取项目划分表
         If Not ImportTenderFile() Then
-            Module1.cxjsing = False
-            Module1.YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        ' These flags stay set while the rows load and are flipped back after UpdateZjInfo,
+        ' before the recalculations in XMQDJLS and Jllevel.
+        YNCX = False
+        Module1.cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
 
         ' Two rows are kept: the header and row 1, which ImportManageNode tags as the project
@@ -188,6 +185,7 @@ Public Class ZT_TZUpdateTender
             UpdateTenderfrm.Dispose()
 
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -254,7 +252,8 @@ Public Class ZT_TZUpdateTender
         SearchRowIDExist = True
     End Function
     ''' <summary>
-    ''' Returns the GridM row whose col 1 tag equals the snapshot row's GUID, or -1. It restores
+    ''' Returns the GridM row whose col 1 tag equals the snapshot row's GUID (the temporary-works
+    ''' root by its col 21 tag "4"), or -1. It restores
     ''' cols 38 and 40, and restores a reference type in col 23 with its target in the col 15 tag
     ''' only if every referenced row still exists.
     ''' </summary>
@@ -262,7 +261,7 @@ Public Class ZT_TZUpdateTender
         Dim mRow As Integer
         With FXMQD.GridM
             For mRow = 1 To .Rows - 1
-                If .Cell(mRow, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(mRow, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(mRow, 21).Tag = "4") Then
                     '更新扩展标识字段
                     .Cell(mRow, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     '查找到相应的行
@@ -552,8 +551,8 @@ Public Class ZT_TZUpdateTender
                 ALevel = Int(RS2.Fields("meno_IdxCode").Value.ToString.Length / 3) + 1
                 .AddItem("", True)
                 If RS2.Fields("meno_IdxCode").Value.ToString = "001" Then
-                    ' A new GUID is made for the temporary-works root on every import, so this
-                    ' row's col 1 tag never equals one from an earlier snapshot.
+                    ' A new GUID is made for the temporary-works root on every import, so
+                    ' SearchRowbyGuid matches this row by its col 21 tag "4" instead.
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
                 Else
@@ -704,16 +703,16 @@ Public Class ZT_TZUpdateTender
         If RS2.State = ObjectStateEnum.adStateOpen Then RS2.Close()
         With FCLK.GRID1
             '清除
+            For i = 1 To .Rows - 1
+                .Cell(i, GRID_COL("暂定材料")).Text = ""
+                .Cell(i, GRID_COL("招标材料GUID")).Text = ""
+                .Locked = False
+            Next
             RS2.Open(mstrsql, Cnn)
             Do While Not RS2.EOF
                 myfound = False
 
 
-                For i = 1 To .Rows - 1
-                    .Cell(i, GRID_COL("暂定材料")).Text = ""
-                    .Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                    .Locked = False
-                Next
                 .AutoRedraw = True
                 .Refresh()
                 For i = 1 To .Rows - 1
