@@ -485,7 +485,7 @@ LoopExit:
         SQLstr = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(SQLstr, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 
 End Class
