@@ -77,11 +77,6 @@ Public Class ZT_TZXJUpdateTender
 
         connectdatebase()
 
-        '计算时 按7.23的方法计算
-        YNCX = False
-        cxjsing = True '判断单价计算
-        YNsrdeh = False
-
         PGuid = GetTenderGuid()
         ' This check runs before the grid is cleared, so a tender from another project leaves the
         ' grid unchanged. The backup copy has already been written by this point.
@@ -94,11 +89,13 @@ Public Class ZT_TZXJUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If Not ImportTenderFile() Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        '计算时 按7.23的方法计算
+        YNCX = False
+        cxjsing = True '判断单价计算
+        YNsrdeh = False
         '执行更新代码
         FXMQD.GridM.AutoRedraw = False
         ' Keeps only the header row and row 1; ImportManageNode fills row 1 as the root.
@@ -167,7 +164,7 @@ Public Class ZT_TZXJUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 100
 
         ' mysuccess is cleared only when the root or one of the three manage nodes is missing.
-        ' Grid redraw is turned back on, and the lists cleared, only in this branch.
+        ' The lists are cleared and the grid locked only in this branch.
         If mysuccess Then
             myAL.Clear()
             myhf.Clear()
@@ -180,6 +177,7 @@ Public Class ZT_TZXJUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
 
@@ -789,7 +787,7 @@ Public Class ZT_TZXJUpdateTender
         tempsql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(tempsql, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 End Class
