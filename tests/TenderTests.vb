@@ -823,6 +823,53 @@ Public Class TenderTests
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:5000"}, Shown().Take(3)))
     End Sub
 
+    ' J25 台州 (69) and 仙居 (74): a tender file of another tender is refused and leaves the bid bill computing (a price
+    ' typed then gives the item's total); 更新 from the tender file keeps every provisional-price material it marks.
+    <Theory>
+    <InlineData("69")>
+    <InlineData("74")>
+    Public Sub TZUpdate_RefusalLeavesTheBillComputingAndEveryProvisionalMaterialStays(ByVal area As String)
+        Dim other = TenderFile(area, "另一标.招标清单")
+        OpenAs(2, area)
+        Dim zb = Wj("招标清单")
+        Doing(Sub()
+                  TenderBill()
+                  With garvidor.FCLK.GRID1
+                      For Each c In {"C0030", "C0031"}
+                          .AddItem("", True)
+                          .Cell(.Rows - 1, 1).Text = c
+                          .Cell(.Rows - 1, garvidor.GRID_COL("暂定材料")).Text = "暂定价材料"
+                      Next
+                  End With
+                  ExportTender(zb)
+              End Sub)
+        OpenAs(3, area)
+        Dim Update = Sub(lj As String)
+                         UI.Messages.Clear()
+                         Reply(Sub(f)
+                                   Type(f, "TextBox1", lj)
+                                   Type(f, "TextBox2", Wj("更新.qzp"))
+                                   Click(f, "Button2")
+                               End Sub, Ok, Ok, Ok)
+                         garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
+                         UI.Answers.Clear()
+                     End Sub
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           Update(other)
+                           garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"
+                       End Sub)
+        Assert.Equal({"标底文件并非出自同一标底，请重新导入组价！"}, ms)
+        UI.Run(Sub() Assert.Equal(60000, garvidor.FXMQD.GridM.Cell(3, 17).DoubleValue))
+        ms = Doing(Sub() Update(zb))
+        Assert.Contains("更新成功！", ms)
+        UI.Run(Sub()
+                   With garvidor.FCLK.GRID1
+                       Assert.Equal(2, Enumerable.Range(1, .Rows - 1).Count(Function(r) .Cell(r, garvidor.GRID_COL("暂定材料")).Text = "暂定价材料"))
+                   End With
+               End Sub)
+    End Sub
+
     ' The 招投标 menus follow the project type and whether a tender file has been imported (UpdateZTMenuItem).
     <Fact>
     Public Sub Menus_FollowTheProjectTypeAndTheImport()
