@@ -142,6 +142,7 @@ Public Class ZT_TZYHTender
 
         If Not ZipZTFile(ZT_TempPath, DESFILE) Then
             MsgBox("压缩失败！")
+            mysuccess = False
         End If
 
         Tenderfrm.ProgressBar1.Value = 100
