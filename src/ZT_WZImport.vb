@@ -505,6 +505,7 @@ Public Class ZT_WZImport
             Return True
         Else
             MsgBox("招标指定分析费用项表不存在！")
+            rs.Close()
             Return False
         End If
 
