@@ -955,10 +955,13 @@ Public Class TenderTests
     <Fact>
     Public Sub ZippedTenderFile_ImportsAndAPlainFileIsRefused()
         Dim zb = TenderFile("55", "玉环.招标清单")
+        ' A file that cannot be packed (its folder is gone) fails the export.
+        Dim ms = Doing(Sub() ExportTender(zb & ".无/玉环.招标清单"))
+        Assert.Equal({"压缩失败！", "导出失败！"}, ms.Where(Function(t) t.StartsWith("压缩") OrElse t.StartsWith("导出")))
         Dim plain = TenderFile("33", "诸暨.招标清单")
         Assert.Equal("PK", IO.File.ReadAllText(zb).Substring(0, 2))
         OpenAs(3, "55")
-        Dim ms = Doing(Sub() ImportTender(plain))
+        ms = Doing(Sub() ImportTender(plain))
         Assert.Contains("解压失败！", ms)
         Assert.Equal("", garvidor.ZT_ZBVersion)
         ms = Doing(Sub() ImportTender(zb))
