@@ -666,6 +666,7 @@ Public Class ZT_WZWCUpdateTender
             ImportOtherCost = True
         Else
             MsgBox("招标指定分析费用项表不存在！")
+            RecordSet1.Close()
             ImportOtherCost = False
         End If
     End Function
