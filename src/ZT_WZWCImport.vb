@@ -457,6 +457,7 @@ Public Class ZT_WZWCImport
             ' No rows here is reported as a missing table. This result is not checked by the
             ' caller.
             MsgBox("招标指定分析费用项表不存在！")
+            ZT_RST.Close()
             Return False
         End If
     End Function
