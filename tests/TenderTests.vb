@@ -399,6 +399,7 @@ Public Class TenderTests
     <InlineData("57")>
     <InlineData("118")>
     <InlineData("54")>
+    <InlineData("108")>
     Public Sub TenderAndBid_KeepMeasuresOtherItemsAndBidder(ByVal area As String)
         Dim zb = TenderFile(area, "招标清单")
         OpenAs(3, area)
