@@ -48,6 +48,7 @@ Public Class ZT_ZJTender
         ' The export works on a copy, so the template file is never written.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -123,9 +124,11 @@ Public Class ZT_ZJTender
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
 
+        Finally
         ' The connection is closed before the temp database is copied, so the file is not held
         ' open during the copy.
         Closeconnectdatebase()
+        End Try
 
         ' The temp file is copied to the target even when the export failed. It is deleted only
         ' after a successful export.
