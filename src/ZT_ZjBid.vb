@@ -511,6 +511,7 @@ Public Function UpdateBidinfo() As Boolean
             kcode(i) = m_Grid.Cell(j + AIndex, 1).Tag
             bcode(i) = GetTreedxIndex(bcode(i - 1), Atype)
 
+            jflag = 0
             If m_Grid.Cell(j + AIndex, 3).Text <> "" And m_Grid.Cell(j + AIndex, 6).Text <> "" And m_Grid.Cell(j + AIndex, 12).Text = "" Then
                 jflag = 1   '有0位置
             ElseIf m_Grid.Cell(j + AIndex, 3).Text <> "" And m_Grid.Cell(j + AIndex, 6).Text <> "" And m_Grid.Cell(j + AIndex, 12).Text <> "" And Not DEMC(m_Grid.Cell(j + AIndex, 23).Text) Then
