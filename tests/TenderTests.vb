@@ -278,7 +278,21 @@ Public Class TenderTests
     ' J24: 导入招标文件 fills the bid project's bill from the tender file, locks what came from it and marks the file imported.
     <Fact>
     Public Sub ImportTender_FillsTheBidBillAndLocksIt()
-        Dim zb = TenderFile("33", "诸暨.招标清单")
+        OpenAs(2, "33")
+        Dim zb = Wj("诸暨.招标清单")
+        Doing(Sub()
+                  TenderBill()
+                  With garvidor.FCLK.GRID1                          ' a material the tender fixes the price of (设定为暂定价)
+                      .AddItem("", True)
+                      .Cell(.Rows - 1, 1).Text = "C9901"
+                      .Cell(.Rows - 1, 2).Text = "闸门"
+                      .Cell(.Rows - 1, 8).Text = "5000"
+                      .Cell(.Rows - 1, garvidor.GRID_COL("用量")).Text = "2"
+                      .Cell(.Rows - 1, 1).SetFocus()
+                  End With
+                  garvidor.FCLK.ZT_SetZDPrieMenuItem.PerformClick()
+                  ExportTender(zb)
+              End Sub)
         OpenAs(3, "33")
         Dim m = UI.Main()
         Assert.True(m.ImportZBMenuItem.Enabled)
@@ -296,6 +310,11 @@ Public Class TenderTests
                    Assert.Equal("1.0", garvidor.ZT_ZBVersion)
                    Assert.False(m.ImportZBMenuItem.Enabled)
                    Assert.Equal("某水利局", m.Grid8.Cell(garvidor.GetPRowbyCode("ZBRMC"), 2).Text)
+                   ' The provisional-price material the bid lacked is added as a main material (主材).
+                   With garvidor.FCLK.GRID1
+                       Dim r = Enumerable.Range(1, .Rows - 1).Single(Function(i) .Cell(i, 1).Text = "C9901")
+                       Assert.Equal("暂定价材料|1", .Cell(r, garvidor.GRID_COL("暂定材料")).Text & "|" & .Cell(r, garvidor.GRID_COL("主材")).Text)
+                   End With
                End Sub)
     End Sub
 
