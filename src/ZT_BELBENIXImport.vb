@@ -577,7 +577,7 @@ Public Class ZT_BELBENIXImport
         MyStrSQL = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(MyStrSQL, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 

@@ -521,8 +521,8 @@ nextt:
         msql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(msql, CNN, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
-        ' Errors here are ignored too, so a missing memo leaves the text box as it was.
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        ' Errors here are ignored too, so a missing project row leaves the text box as it was.
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 

@@ -539,6 +539,6 @@ Public Class ZT_HZFYImport
         If RST.State = 1 Then RST.Close()
         RST.Open(myszsql, CNN, 3, 1)
         ' Any error here, such as an empty project table, leaves the memo box unchanged.
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

@@ -637,6 +637,6 @@ Public Class ZT_HZJDImport
         SQL = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(SQL, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

@@ -554,13 +554,13 @@ Public Class ZT_HZLAImport
         End With
     End Sub
     Function Getzbbzsm() As String
-        ' Errors are ignored, so a missing project row or memo leaves the text box unchanged.
+        ' Errors are ignored, so a missing project row leaves the text box unchanged.
         On Error Resume Next
         Dim sqlstr As String
         sqlstr = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(sqlstr, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 
 

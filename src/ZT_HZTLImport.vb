@@ -660,7 +660,7 @@ Public Class ZT_HZTLImport
         If RST.State = 1 Then RST.Close()
         RST.Open(sql, CNN, 3, 1, -1)
         ' The project memo goes straight into the rich text control.
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 
 End Class

@@ -548,7 +548,7 @@ Public Class ZT_HZYHImport
         End With
     End Sub
     ''' <summary>
-    ''' Fills the tender memo text box from the first project row. Errors such as a null memo are
+    ''' Fills the tender memo text box from the first project row. Errors such as a missing project row are
     ''' swallowed, and no value is returned.
     ''' </summary>
     Public Function Getzbbzsm() As String
@@ -560,6 +560,6 @@ Public Class ZT_HZYHImport
 
         RST.Open(strSQL, CNN, 3, 1)
 
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

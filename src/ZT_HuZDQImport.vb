@@ -526,6 +526,6 @@ Public Class ZT_HuZDQImport
         STRSQL = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(STRSQL, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

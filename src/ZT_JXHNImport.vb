@@ -526,8 +526,8 @@ ERR1:       End While
         sql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(sql, cnn, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        ' If the field is null or the query fails, the error is skipped and the text box keeps its
+        ' If the project row is missing or the query fails, the error is skipped and the text box keeps its
         ' previous text.
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

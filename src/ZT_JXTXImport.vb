@@ -592,8 +592,8 @@ Public Class ZT_JXTXImport
         RST.Open(Sqlstr, CNN, 3, 1)
 
 
-        ' A missing project row or a Null memo is swallowed by On Error Resume Next.
-        frmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        ' A missing project row is swallowed by On Error Resume Next; a Null memo gives an empty box.
+        frmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 End Class

@@ -537,6 +537,6 @@ Public Class ZT_LSLQImport
         If RST.State = 1 Then RST.Close()
         RST.Open(sql, CNN, 3, 1)
         FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

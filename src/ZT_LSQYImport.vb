@@ -491,6 +491,6 @@ m1:             .Cell(.Rows - 1, 20).Text = RST1.Fields("buno_Memo").Value.ToStr
         RST.Open(SQL, CNN, 3, 1)
         ' If the read fails, the assignment is skipped and the text box stays empty.
         FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

@@ -577,6 +577,6 @@ Public Class ZT_LSSCImport
         ' The project memo fills the description box. If no project row exists, the error is
         ' ignored and the box is left empty.
         FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

@@ -692,7 +692,7 @@ Public Class ZT_TZImport
     End Sub
     ''' <summary>
     ''' Copies the first project's memo into the rich text box. Errors are ignored, so a missing
-    ''' memo leaves the box unchanged.
+    ''' project row leaves the box unchanged.
     ''' </summary>
     Function Getzbbzsm() As String
 
@@ -702,7 +702,7 @@ Public Class ZT_TZImport
         If RST.State = 1 Then RST.Close()
         RST.Open(ssql, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
         Exit Function
 
 

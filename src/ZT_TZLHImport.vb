@@ -522,14 +522,14 @@ Public Class ZT_TZLHImport
 
 
     Function Getzbbzsm() As String
-        ' If there is no project row or the memo is null, the text box keeps its current content
+        ' If there is no project row, the text box keeps its current content
         ' instead of raising.
         On Error Resume Next
         Dim strsql As String
         strsql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(strsql, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 
 

@@ -529,7 +529,7 @@ Public Class ZT_TZSMImport
         End With
     End Sub
     Function Getzbbzsm() As String
-        ' Errors are skipped, so a missing project row or a null memo leaves the text box as it
+        ' Errors are skipped, so a missing project row leaves the text box as it
         ' was.
         On Error Resume Next
 
@@ -537,6 +537,6 @@ Public Class ZT_TZSMImport
         mySql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(mySql, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

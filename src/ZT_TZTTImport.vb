@@ -566,6 +566,6 @@ Public Class ZT_TZTTImport
         If RST.State = 1 Then RST.Close()
         RST.Open(SQL, CNN, 3, 1)
         '获取"招标编制说明"
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class

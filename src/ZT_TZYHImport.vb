@@ -539,8 +539,8 @@ Public Class ZT_TZYHImport
         strsql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(strsql, CNN, 3, 1)
-        ' Resume Next leaves the text unchanged when there is no project row or the memo is null.
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        ' Resume Next leaves the text unchanged when there is no project row.
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 End Class

@@ -606,7 +606,7 @@ Public Class ZT_WZImport
     End Sub
 
     ''' <summary>
-    ''' Copies the project memo into the text box. A missing row or a null memo is ignored by On
+    ''' Copies the project memo into the text box. A missing row is ignored by On
     ''' Error Resume Next, and nothing is returned.
     ''' </summary>
     Public Function Getzbbzsm() As String
@@ -618,7 +618,7 @@ Public Class ZT_WZImport
         End If
 
         RST.Open(MySql, CNN, 3, 1)
-        frmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        frmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 

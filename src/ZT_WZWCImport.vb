@@ -561,7 +561,7 @@ Public Class ZT_WZWCImport
         RST.Open(ZT_strSql, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         ' Errors are suppressed, so a missing project or memo leaves the text box empty.
         FrmMAIN.RichTextBoxPrintCtrl1.Text = ""
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
 
     End Function

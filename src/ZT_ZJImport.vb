@@ -576,7 +576,7 @@ Public Class ZT_ZJImport
         End If
         RST.Open(strsql, CNN, 3, 1)
 
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 
 End Class
