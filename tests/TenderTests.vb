@@ -536,6 +536,29 @@ Public Class TenderTests
                    Assert.Equal("1:场地平整:6000", Shown()(2))
                    Assert.Equal("12", garvidor.FXMQD.GridM.Cell(3, 15).Text)
                End Sub)
+        ' A summary without category 3 leaves its title unnamed (not named after 合计); a copy that cannot be written
+        ' stops the update and the project keeps its path.
+        Dim x As New Xml.XmlDocument
+        x.Load(zb2)
+        Dim g = x.DocumentElement.SelectSingleNode("Gcxx/Gclqdhzb")
+        g.RemoveChild(g.SelectSingleNode("GclqdhzbMx[@Xmlb='3']"))
+        x.Save(zb2)
+        Dim was = ""
+        For Each tb In {Wj("投标(更新).qzp"), Dqlj & "/无此目录/投标.qzp"}
+            Dim p = tb
+            was = garvidor.Stpath
+            ms = Doing(Sub()
+                           Reply(Sub(f)
+                                     Type(f, "TextBox1", zb2)
+                                     Type(f, "TextBox2", p)
+                                     Click(f, "Button2")
+                                 End Sub, Ok, Ok, Ok, Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
+                       End Sub)
+        Next
+        UI.Run(Sub() Assert.Equal("*::", Shown()(5)))
+        Assert.DoesNotContain("更新成功！", ms)
+        Assert.Equal(was, garvidor.Stpath)
     End Sub
 
     ' J28: the other exchanges write the bill of the open bid project: 杭州 XML (DATA_OUT), PM 组价文件 (PMzbjk) and 水利审价数据
