@@ -49,6 +49,7 @@ Public Class ZT_BELBENIXTender
         ' at the end.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -117,8 +118,10 @@ Public Class ZT_BELBENIXTender
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
 
+        Finally
         ' The connection is closed before copying, so the copy reads the finished database.
         Closeconnectdatebase()
+        End Try
         FileCopy(ZT_TempPath, ZT_Path)
 
         Tenderfrm.ProgressBar1.Value = 100
