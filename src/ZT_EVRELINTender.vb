@@ -52,6 +52,7 @@ Public Class ZT_EVRELINTender
             Exit Sub
         End If
         Call connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -116,8 +117,10 @@ Public Class ZT_EVRELINTender
         OutCostSum()
         Call UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
+        Finally
         ' The connection is closed after the last write and before ZipZTFile packs ZT_TempPath.
         Call Closeconnectdatebase()
+        End Try
         If ZipZTFile(ZT_TempPath, path) = False Then
             MsgBox("压缩失败！")
             mysuccess = False
