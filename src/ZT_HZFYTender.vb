@@ -42,6 +42,7 @@ Public Class ZT_HZFYTender
         ' finished copy.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -108,8 +109,10 @@ Public Class ZT_HZFYTender
         OutCostSum()
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
+        Finally
         ' The connection is closed before the copy so the temp file is no longer held open.
         Closeconnectdatebase()
+        End Try
         ' The file is copied to the target even when mysuccess is False. The temp copy is removed
         ' only on success, and the form stays open on failure.
         FileCopy(ZT_TempPath, AValue)
