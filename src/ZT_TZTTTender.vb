@@ -36,6 +36,7 @@ Public Class ZT_TZTTTender
         ' All writes go to a copy of the template; the template itself is never changed.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 20
@@ -108,8 +109,10 @@ Public Class ZT_TZTTTender
         OutCostSum()
         UpdateTenderFile()
         Tenderfrm.ProgressBar1.Value = 90
+        Finally
         ' The connection is closed before the copy so that the temp file is not held open.
         Closeconnectdatebase()
+        End Try
         ' The file is copied out even when a step has failed. The temp copy is deleted only on
         ' success, and the form stays open after a failure.
         FileCopy(ZT_TempPath, FileName_Export)
