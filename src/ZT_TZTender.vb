@@ -45,6 +45,7 @@ Public Class ZT_TZTender
         '== 复制一个数据库
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
 
         '== 导出工程详细信息 ==
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
@@ -130,8 +131,10 @@ Public Class ZT_TZTender
 
         Tenderfrm.ProgressBar1.Value = 90
 
+        Finally
         ' The connection to the temp database is closed before that file is copied.
         Closeconnectdatebase()
+        End Try
 
         ' The result is copied to FileName even when mysuccess is False. Only deleting the temp
         ' file and closing the form depend on success.
