@@ -590,6 +590,7 @@ Public Class ZT_TZImport
             Return True
         Else
             MsgBox("招标指定分析费用项表不存在！")
+            rs.Close()
             Return False
         End If
 
