@@ -610,6 +610,7 @@ Public Class ZT_WZUpdateTender
             Return True
         End If
         MsgBox("招标指定分析费用项表不存在！")
+        tRST.Close()
         Return False
 
     End Function
