@@ -1331,8 +1331,9 @@ Public Class ZT_EVRELINBid
                         myIdxNum = 1
                         ' A "引用单价" bill reads its breakdown columns (26, 27 and 37) from the
                         ' referenced bill's row. Code, content and fixed amount still come from
-                        ' this bill's own row i.
-                        If Trim(.Cell(i, 23).Text) = "引用单价" Then
+                        ' this bill's own row i, and so do the breakdown columns when the
+                        ' referenced bill is not found.
+                        If Trim(.Cell(i, 23).Text) = "引用单价" AndAlso Not GetBillyyPostion(.Cell(i, 15).Tag) Is Nothing Then
 
                             ixul = GetBillyyPostion(.Cell(i, 15).Tag).AbsIndex - 1
                         Else
@@ -1354,13 +1355,15 @@ Public Class ZT_EVRELINBid
                                 If Not iidsy.Split(",").GetValue(j * 2) = "" Then
 
                                     myYHCLGuid = GetTenderBasicInfo(iidsy.Split(",").GetValue(j * 2), 1)
-                                    If myYHCLGuid.Split("|").GetValue(3) = "%" And Microsoft.VisualBasic.Left(myYHCLGuid.Split("|").GetValue(3), 1) = "C" Then
-                                        myYHCLGuid.Split("|").SetValue("C0030", 1)
-                                        myYHCLGuid.Split("|").SetValue("元", 3)
-                                    ElseIf myYHCLGuid.Split("|").GetValue(3) = "%" And Microsoft.VisualBasic.Left(myYHCLGuid.Split("|").GetValue(3), 1) = "J" Then
-                                        myYHCLGuid.Split("|").SetValue("J0005", 1)
-                                        myYHCLGuid.Split("|").SetValue("元", 3)
+                                    Dim myYHCLParts() As String = myYHCLGuid.Split("|")
+                                    If myYHCLParts(3) = "%" And Microsoft.VisualBasic.Left(myYHCLParts(1), 1) = "C" Then
+                                        myYHCLParts(1) = "C0030"
+                                        myYHCLParts(3) = "元"
+                                    ElseIf myYHCLParts(3) = "%" And Microsoft.VisualBasic.Left(myYHCLParts(1), 1) = "J" Then
+                                        myYHCLParts(1) = "J0005"
+                                        myYHCLParts(3) = "元"
                                     End If
+                                    myYHCLGuid = String.Join("|", myYHCLParts)
                                     myQDText = "INSERT INTO td_PriceAnalysis_Bid (pran_ProjectID,pran_ManageNodeID,pran_BudgetNodeID,pran_QuotaID,pran_BasicListFXID,pran_IdxCode,pran_Idx,pran_Code,pran_Content"
                                     myQDText = myQDText & ",pran_FixAmount,pran_MacName,pran_MacUnit,pran_MacAmount,pran_MacPrice,pran_MacTotal,pran_Type,pran_CostType,pran_Memo) values "
                                     myQDText = myQDText & "(?,?,?,'00000000-0000-0000-0000-000000000000'"
