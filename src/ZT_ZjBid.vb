@@ -61,6 +61,7 @@ Public Class ZT_ZjBid
         ' not written.
         FileCopy(ZT_MbPath, ZT_TempPath)
         connectdatebase()
+        Try
 
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
@@ -139,8 +140,10 @@ Public Class ZT_ZjBid
         UpdateBidFile()
 
         Tenderfrm.ProgressBar1.Value = 95
+        Finally
         ' The connection is closed before copying, so the copy holds every row written.
         Closeconnectdatebase()
+        End Try
         ' The temporary file is copied to the target even when the export failed. It is deleted
         ' only on success, and on failure the form stays open.
         FileCopy(ZT_TempPath, strPath)
