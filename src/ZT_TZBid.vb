@@ -82,6 +82,7 @@ Public Class ZT_TZBid
         ' receives the finished copy at the end.
         FileCopy(ZT_MbPath, ZT_TempPath)
         Call connectdatebase()
+        Try
         Tenderfrm.Label2.Text = "正在导出项目划分表 ..."
         Tenderfrm.ProgressBar1.Value = 15
         OutProject()
@@ -185,8 +186,10 @@ Public Class ZT_TZBid
 
         UpdateBidFile()
         Tenderfrm.ProgressBar1.Value = 95
+        Finally
         ' Closed before the copy, so the copy is taken after the last write.
         Closeconnectdatebase()
+        End Try
         FileCopy(ZT_TempPath, FileName)
         Tenderfrm.ProgressBar1.Value = 100
         ' On success the temporary file is deleted and the form is closed. On failure both stay.
