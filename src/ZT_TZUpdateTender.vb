@@ -691,6 +691,7 @@ Public Class ZT_TZUpdateTender
             ImportOtherCost = True
         Else
             MsgBox("招标指定分析费用项表不存在！")
+            RS2.Close()
             ImportOtherCost = False
             Exit Function
         End If
