@@ -82,9 +82,6 @@ Public Class ZT_LSLQUpdateTender
         Dim AType As Integer
         Dim ligji As Integer
 
-        Module2FHCX.YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         AGuid = GetTenderGuid()
         If ZT_PGuid <> AGuid Then
             MsgBox("标底文件并非出自同一标底，请重新导入组价！")
@@ -97,11 +94,12 @@ Public Class ZT_LSLQUpdateTender
         ' ImportTenderFile also re-reads ZT_PGuid and rejects a tender whose region differs from
         ' the template's ZT_AreaID.
         If Not ImportTenderFile() Then
-            cxjsing = False
-            YNsrdeh = True
             ModuleZTcontrol.Closeconnectdatebase()
             Exit Sub
         End If
+        Module2FHCX.YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1, which ImportManageNode fills. Every imported row is appended
         ' below them.
@@ -168,7 +166,7 @@ Public Class ZT_LSLQUpdateTender
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
 
-        ' The grid is only locked and redrawn, and the form closed, when every section was found.
+        ' The grid is only locked, and the form closed, when every section was found.
         If mysuccess Then
             myAL.Clear()
             myhf.Clear()
@@ -182,6 +180,7 @@ Public Class ZT_LSLQUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -253,7 +252,8 @@ Public Class ZT_LSLQUpdateTender
     End Function
 
     ''' <summary>
-    ''' Returns the first grid row whose column 1 tag equals the snapshot row's tag, or -1. Before
+    ''' Returns the first grid row whose column 1 tag equals the snapshot row's tag (the
+    ''' temporary-works root by its column 21 tag "4"), or -1. Before
     ''' returning, it carries over the row's column 38 and 40 text, and its reference type and
     ''' target when the reference still resolves.
     ''' </summary>
@@ -262,7 +262,7 @@ Public Class ZT_LSLQUpdateTender
 
         With FXMQD.GridM
             For k = 1 To .Rows - 1
-                If .Cell(k, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(k, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(k, 21).Tag = "4") Then
                     .Cell(k, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(k, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(k, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -609,7 +609,7 @@ Public Class ZT_LSLQUpdateTender
                 If RST.Fields("meno_IdxCode").Value.ToString = "001" Then
 
                     ' The tender gives the root temporary-works row no ID of its own, so it gets a
-                    ' new GUID on every import. That means it never matches a snapshot row.
+                    ' new GUID on every import. SearchRowbyGuid matches it by its column 21 tag "4".
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid().ToString.ToUpper  '章节GUID    
                     .Cell(.Rows - 1, 21).Tag = "4" '章节类型
                 Else
