@@ -79,10 +79,6 @@ Public Class ZT_LSQYUpdateTender
         '连接临时文件
         connectdatebase()
 
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
-
         currentguid = GetTenderGuid()
 
         ' The tender file must carry the same project ID as the loaded project. The check runs
@@ -97,11 +93,12 @@ Public Class ZT_LSQYUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' Also rejects a tender whose area ID differs from ZT_AreaID.
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1. ImportManageNode writes the root tags into row 1, and every
         ' section is appended below it.
@@ -164,8 +161,8 @@ Public Class ZT_LSQYUpdateTender
         FXMQD.GridM.Refresh()
 
         UpdateTenderfrm.ProgressBar1.Value = 100
-        ' Only a full success clears myAL and myhf, locks the grid, restores redraw and closes the
-        ' form. On failure the form stays open.
+        ' Only a full success clears myAL and myhf, locks the grid and closes the form. On failure
+        ' the form stays open.
         If mysuccess = True Then
             myAL.Clear()
             myhf.Clear()
@@ -178,6 +175,7 @@ Public Class ZT_LSQYUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
 
@@ -246,12 +244,12 @@ Public Class ZT_LSQYUpdateTender
     Public Function SearchRowbyGuid(ByVal AGrid As FlexCell.Grid, ByVal ARow As Integer) As Integer
         '该行多次定义，直接循环读取
         Dim i As Integer
-        ' Returns the first GridM row whose column 1 tag equals the snapshot row's, or -1 if there
-        ' is none. On a match it copies the column 38 and 40 text and puts the GUID in column 3
-        ' tag.
+        ' Returns the first GridM row whose column 1 tag equals the snapshot row's (the measures
+        ' root by its column 21 tag "4"), or -1 if there is none. On a match it copies the column
+        ' 38 and 40 text and puts the GUID in column 3 tag.
         With FXMQD.GridM
             For i = 1 To .Rows - 1
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -590,8 +588,8 @@ Public Class ZT_LSQYUpdateTender
                 .AddItem("", True)
 
                 If RST2.Fields("meno_IdxCode").Value.ToString = "001" Then
-                    ' The measures root gets a new GUID on every import, so it will not match a
-                    ' snapshot row in UpdateZjInfo.
+                    ' The measures root gets a new GUID on every import, so SearchRowbyGuid
+                    ' matches it to its snapshot row by its column 21 tag "4".
                     .Cell(.Rows - 1, 1).Tag = Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
                 Else
