@@ -56,9 +56,6 @@ Public Class ZT_LSSCUpdateTender
 
         FileCopy(YqFile, ZT_TempPath)
         connectdatebase()
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         Dim projGuid As String = GetTenderGuid()
         ' ZT_PGuid still holds the current project's GUID here, and ImportTenderFile later
         ' overwrites it with the tender's. The backup written by Savefile already exists when this
@@ -71,11 +68,12 @@ Public Class ZT_LSSCUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' Row 0 is the header, and row 1 is kept for the manage node that ImportManageNode fills.
         FXMQD.GridM.Rows = 2
@@ -131,7 +129,7 @@ Public Class ZT_LSSCUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 90
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
-        ' Redraw is turned back on and the grid is locked only on success.
+        ' The grid is locked only on success.
         If mysuccess Then
             myAL.Clear()
             myhf.Clear()
@@ -144,6 +142,7 @@ Public Class ZT_LSSCUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -213,8 +212,9 @@ Public Class ZT_LSSCUpdateTender
         Dim i As Integer
         With FXMQD.GridM
             For i = 1 To .Rows - 1
-                ' Rows are matched by the GUID in column 1's tag, and the first match wins.
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                ' Rows are matched by the GUID in column 1's tag (the measures root by its column
+                ' 21 tag "4"), and the first match wins.
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -492,8 +492,8 @@ Public Class ZT_LSSCUpdateTender
                 ALevel = Int(RST.Fields("meno_IdxCode").Value.ToString.Length / 3) + 1
                 .AddItem("", True)
                 If RST.Fields("meno_IdxCode").Value.ToString = "001" Then
-                    ' The root gets a fresh GUID on every import, so it never matches a row from
-                    ' the earlier grid, and rows added under it are not carried over.
+                    ' The root gets a fresh GUID on every import, so SearchRowbyGuid matches it to
+                    ' the earlier grid's root by its column 21 tag "4".
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
                 Else
