@@ -71,9 +71,6 @@ Public Class ZT_TZLHUpdateTender
         FileCopy(TenderFileName, ZT_TempPath)
 
         connectdatebase()
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         AGUID = GetTenderGuid()
         If AGUID <> ZT_PGuid Then
             MsgBox("标底文件并非出自同一标底，请重新导入组价！")
@@ -82,11 +79,12 @@ Public Class ZT_TZLHUpdateTender
         End If
 
         If Not ImportTenderFile() Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
 
         FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1, which ImportManageNode tags as the tender root. Every
@@ -162,8 +160,8 @@ Public Class ZT_TZLHUpdateTender
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
 
-        ' The grid is locked, redrawn and the form closed only on success. On failure the form
-        ' stays open.
+        ' The grid is locked and the form closed only on success. On failure the form stays
+        ' open.
         If mysuccess Then
             myAL.Clear()
             myhf.Clear()
@@ -177,6 +175,7 @@ Public Class ZT_TZLHUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -257,15 +256,16 @@ Public Class ZT_TZLHUpdateTender
     End Function
 
     ''' <summary>
-    ''' Returns the first GridM row whose column 1 id equals the snapshot row's id, or -1. On a
-    ''' match it carries over columns 38 and 40 and stores the id in column 3's tag. A price or base
-    ''' reference is kept only if every row it points to still exists.
+    ''' Returns the first GridM row whose column 1 id equals the snapshot row's id (the measures
+    ''' root by its column 21 tag "4"), or -1. On a match it carries over columns 38 and 40 and
+    ''' stores the id in column 3's tag. A price or base reference is kept only if every row it
+    ''' points to still exists.
     ''' </summary>
     Public Function SearchRowbyGuid(ByVal AGrid As FlexCell.Grid, ByVal ARow As Integer) As Integer
         Dim i As Integer
         With FXMQD.GridM
             For i = 1 To .Rows - 1
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -574,8 +574,8 @@ Public Class ZT_TZLHUpdateTender
 
                 .AddItem("", True)
                 If RSTT.Fields("meno_IdxCode").Value.ToString = "001" Then
-                    ' The root gets a fresh GUID on every import, so it never matches a snapshot
-                    ' row in UpdateZjInfo.
+                    ' The root gets a fresh GUID on every import, so SearchRowbyGuid matches it to
+                    ' its snapshot row by its column 21 tag "4".
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString().ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
                 Else
@@ -782,7 +782,7 @@ Public Class ZT_TZLHUpdateTender
         sqlstr = "select * from td_Project "
         If RST.State = ObjectStateEnum.adStateOpen Then RST.Close()
         RST.Open(sqlstr, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 
