@@ -68,10 +68,6 @@ Public Class ZT_TZSMUpdateTender
         End With
         FileCopy(ZBFilePath, ZT_TempPath)
         connectdatebase()
-        ' YNCX is set False here and set back to True only on the success path.
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         ' This must run before ImportTenderFile, which overwrites ZT_PGuid from this same
         ' td_Project row. If it ran afterwards, the comparison would always pass.
         PTnedGuid = GetTenderGuid()
@@ -85,11 +81,13 @@ Public Class ZT_TZSMUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If Not ImportTenderFile() Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        ' YNCX is set False here and set back to True only on the success path.
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' The grid keeps the header and row 1. ImportManageNode fills row 1 as the root, and every
         ' import then appends below it.
@@ -160,6 +158,7 @@ Public Class ZT_TZSMUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -235,16 +234,17 @@ Public Class ZT_TZSMUpdateTender
         SearchRowIDExist = True
     End Function
     ''' <summary>
-    ''' This finds the first GridM row with the same column-1 GUID as snapshot row ARow. It copies
-    ''' that GUID into the column-3 tag and brings back columns 38 and 40. The reference kind in
-    ''' column 23 and its link in the column-15 tag are restored only if every row the link points
-    ''' at still exists. It returns the GridM row index, or -1 when the GUID is gone.
+    ''' This finds the first GridM row with the same column-1 GUID as snapshot row ARow (the
+    ''' temporary-works root by its column-21 tag "4"). It copies that GUID into the column-3 tag
+    ''' and brings back columns 38 and 40. The reference kind in column 23 and its link in the
+    ''' column-15 tag are restored only if every row the link points at still exists. It returns
+    ''' the GridM row index, or -1 when the GUID is gone.
     ''' </summary>
     Function SearchRowbyGuid(ByVal AGrid As Grid, ByVal ARow As Integer) As Integer
         Dim i As Integer
         With FXMQD.GridM
             For i = 1 To .Rows - 1
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -520,9 +520,8 @@ L0:
                 BLevel = Int(rst("meno_IdxCode").Value.ToString.Length / 3) + 1
                 .AddItem("", True)
                 If rst("meno_IdxCode").Value.ToString = "001" Then
-                    ' The temporary-works root gets a new GUID on every import. A root left from
-                    ' an earlier import is therefore not matched in UpdateZjInfo, and the user
-                    ' rows under it are not restored.
+                    ' The temporary-works root gets a new GUID on every import, so SearchRowbyGuid
+                    ' matches it to the root of an earlier import by its column-21 tag "4".
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid().ToString.ToUpper     'guid
                     .Cell(.Rows - 1, 21).Tag = "4"    '类型
                 Else
@@ -752,7 +751,7 @@ L0:
         sql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(sql, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST("Proj_Memo").Value.ToString
     End Function
 
 End Class
