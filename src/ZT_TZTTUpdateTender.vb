@@ -91,10 +91,6 @@ Public Class ZT_TZTTUpdateTender
 
         connectdatebase()
 
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
-
         OldGuid = GetTenderGuid()
         ' ZT_PGuid still holds the current project's ID here. ImportTenderFile overwrites it with
         ' the tender's ID, so this check has to run before that call.
@@ -109,11 +105,12 @@ Public Class ZT_TZTTUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' A failed project or region check ends the update here, before the grid is cut back.
         If Not ImportTenderFile() Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' Row 1 is kept as the root. ImportManageNode writes the tender's management node ID into
         ' it, and every import below appends after it.
@@ -205,8 +202,8 @@ Public Class ZT_TZTTUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 100
 
 
-        ' Only a successful update clears myAL and myhf, locks the grid and turns redraw back on.
-        ' On failure the form stays open.
+        ' Only a successful update clears myAL and myhf and locks the grid. On failure the form
+        ' stays open.
         If mysuccess Then
             myAL.Clear()
             myhf.Clear()
@@ -220,6 +217,7 @@ Public Class ZT_TZTTUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -302,9 +300,10 @@ Public Class ZT_TZTTUpdateTender
 
         With FXMQD.GridM
             For I = 1 To .Rows - 1
-                ' Only the first row with the same node ID is updated. It receives the node ID in
-                ' its column 3 tag, plus the texts of columns 38 and 40.
-                If .Cell(I, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                ' Only the first row with the same node ID (the measures root: column 21 tag "4")
+                ' is updated. It receives the node ID in its column 3 tag, plus the texts of
+                ' columns 38 and 40.
+                If .Cell(I, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(I, 21).Tag = "4") Then
                     .Cell(I, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(I, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(I, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -632,7 +631,8 @@ line20:
                 .AddItem("", True)
                 If RST.Fields("meno_IdxCode").Value.ToString = "001" Then
                     ' The measures root has no management node ID, so a new upper-case GUID is
-                    ' generated for it. Column 21 marks it as type 4.
+                    ' generated for it. Column 21 marks it as type 4, by which SearchRowbyGuid
+                    ' matches it to its snapshot row.
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
                 Else
@@ -851,7 +851,7 @@ Line20:
         If RST.State = 1 Then RST.Close()
         RST.Open((strSQL), CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 End Class
