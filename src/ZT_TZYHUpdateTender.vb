@@ -77,9 +77,6 @@ Public Class ZT_TZYHUpdateTender
         End If
         Dim TongGID As String
         Call connectdatebase()
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
 
         '---------------标底是否出自同一标底的判断-------------
         TongGID = GetTenderGuid()
@@ -98,11 +95,12 @@ Public Class ZT_TZYHUpdateTender
         ' A region mismatch or a missing project record ends the update here, before GridM is
         ' cut to two rows.
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Call Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
 
         '锁定FXMQD
         '----------------------
@@ -177,8 +175,7 @@ Public Class ZT_TZYHUpdateTender
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
 
-        ' Redraw is switched back on only here. On failure the form stays open with the grid as
-        ' imported.
+        ' On failure the form stays open with the grid as imported.
         If mysuccess = True Then
             myAL.Clear()
             myhf.Clear()
@@ -192,6 +189,7 @@ Public Class ZT_TZYHUpdateTender
             UpdateTenderfrm.Dispose()
 
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
 
@@ -268,14 +266,15 @@ Public Class ZT_TZYHUpdateTender
     End Function
 
     ''' <summary>
-    ''' Finds the new-grid row whose column 1 tag (node ID) equals the old row's and copies over the
-    ''' pricing columns 38 and 40. Returns the first match, or -1 if the node is gone.
+    ''' Finds the new-grid row whose column 1 tag (node ID) equals the old row's (the measures root
+    ''' by its column 21 tag "4") and copies over the pricing columns 38 and 40. Returns the first
+    ''' match, or -1 if the node is gone.
     ''' </summary>
     Function SearchRowbyGuid(ByVal AGrid As Grid, ByVal ARow As Integer) As Integer
         Dim i As Integer
         With FXMQD.GridM
             For i = 1 To .Rows - 1
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -583,7 +582,8 @@ Public Class ZT_TZYHUpdateTender
                 .AddItem("", True)
                 If rsdz.Fields("meno_IdxCode").Value.ToString = "001" Then
                     ' The measures root has no management node ID in this table, so a new GUID is
-                    ' minted. Column 21 tag "4" marks this list.
+                    ' minted. Column 21 tag "4" marks this list, and SearchRowbyGuid matches the root
+                    ' by it.
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
                 Else
@@ -783,7 +783,7 @@ Err1:
         valueSQL = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(valueSQL, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 
 End Class
