@@ -59,10 +59,6 @@ Public Class ZT_WZUpdateTender
         End With
         FileCopy(fromfile, ZT_TempPath)
         connectdatebase()
-        '防止重复查询
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         tmpZTGuid = GetTenderGuid()
         ' ZT_PGuid still holds the current project's tender ID at this point. The comparison has
         ' to run before ImportTenderFile, which overwrites ZT_PGuid. A mismatch exits before GridM
@@ -78,12 +74,14 @@ Public Class ZT_WZUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
             ' GridM is not cut yet.
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
             '如果不存在招标文件信息，则停止组价
         End If
+        '防止重复查询
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         With FXMQD.GridM
             .AutoRedraw = False
             ' Keeps header row 0 and row 1. ImportManageNode then tags row 1 as the top management
@@ -168,6 +166,7 @@ Public Class ZT_WZUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -237,9 +236,10 @@ Public Class ZT_WZUpdateTender
         Dim I As Integer
         With FXMQD.GridM
             For I = 1 To .Rows - 1
-                ' Uses the first GridM row whose column-1 tag equals the snapshot row's tag. The
-                ' result is -1 when no row matches.
-                If .Cell(I, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                ' Uses the first GridM row whose column-1 tag equals the snapshot row's tag (the
+                ' temporary-works root by its column-21 tag "4"). The result is -1 when no row
+                ' matches.
+                If .Cell(I, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(I, 21).Tag = "4") Then
                     '将操作的行的方式记录下来，
                     .Cell(I, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(I, 38).Text = AGrid.Cell(ARow, 38).Text
@@ -513,9 +513,8 @@ Public Class ZT_WZUpdateTender
                 alevel = Int(tRST.Fields("meno_IdxCode").Value.ToString.Length / 3) + 1
                 .AddItem("", True)
                 If tRST.Fields("meno_IdxCode").Value.ToString = "001" Then
-                    ' The temporary-works root gets a fresh GUID on every import. It can therefore
-                    ' never match a row in the snapshot by column-1 tag, so no prior child rows
-                    ' are carried back under it.
+                    ' The temporary-works root gets a fresh GUID on every import, so SearchRowbyGuid
+                    ' matches it to the snapshot's root by its column-21 tag 4 instead.
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper 'Cell_DXH'记录预算节点对应的GUID，制作费用性项目的时间使用
                     .Cell(.Rows - 1, 21).Tag = 4
                 Else
@@ -718,7 +717,7 @@ Public Class ZT_WZUpdateTender
         If RST.State = 1 Then RST.Close()
         RST.Open(strSQL, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         ' Errors are ignored. The text comes from the first project record.
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 End Class
