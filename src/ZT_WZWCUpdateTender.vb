@@ -77,11 +77,6 @@ Public Class ZT_WZWCUpdateTender
         ' The tender file is copied to the temp path before the connection is opened.
         FileCopy(ZB1File, ZT_TempPath)
         ModuleZTcontrol.connectdatebase()
-        ' These flags stay in their import state until the recalculation below. YNCX is set back
-        ' only when the update succeeds, and the project-mismatch exit leaves the flags as set here.
-        Module2FHCX.YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         Dim newGuid As String
         ' ZT_PGuid still holds the loaded project's ID here. ImportTenderFile overwrites it with
         ' the tender's ID, so this comparison must stay before that call.
@@ -104,11 +99,14 @@ Public Class ZT_WZWCUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If Not ImportTenderFile() Then
-            cxjsing = False
-            YNsrdeh = True
             ModuleZTcontrol.Closeconnectdatebase()
             Exit Sub
         End If
+        ' These flags stay in their import state until the recalculation below. YNCX is set back
+        ' only when the update succeeds.
+        Module2FHCX.YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' This keeps the header and row 1, which ImportManageNode fills as the top node.
         ' Everything below is rebuilt from the tender.
@@ -182,8 +180,8 @@ Public Class ZT_WZWCUpdateTender
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
 
-        ' Only on success are myAL and myhf cleared, the grid locked and redraw turned back on. On
-        ' failure the form stays open.
+        ' Only on success are myAL and myhf cleared and the grid locked. On failure the form stays
+        ' open.
         If mysuccess Then
             myAL.Clear()
             myhf.Clear()
@@ -196,6 +194,7 @@ Public Class ZT_WZWCUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -273,9 +272,10 @@ Public Class ZT_WZWCUpdateTender
         Dim INO As Integer
         With FXMQD.GridM
             For INO = 1 To .Rows - 1
-                ' The first row with the same GUID wins. The GUID is also kept in the column-3
-                ' tag, and columns 38 and 40 are copied as they are.
-                If .Cell(INO, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                ' The first row with the same GUID (the measures root: section type "4") wins. The
+                ' GUID is also kept in the column-3 tag, and columns 38 and 40 are copied as they
+                ' are.
+                If .Cell(INO, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(INO, 21).Tag = "4") Then
                     .Cell(INO, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(INO, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(INO, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -562,7 +562,7 @@ Public Class ZT_WZWCUpdateTender
                 .AddItem("", 1)
                 If RecordSet1.Fields("meno_IdxCode").Value.ToString = "001" Then
                     ' The measures root takes no node ID from the table, so it gets a new GUID and
-                    ' section type "4".
+                    ' section type "4", by which SearchRowbyGuid matches it.
                     .Cell(.Rows - 1, 1).Tag = Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
                 Else
