@@ -88,11 +88,6 @@ Public Class ZT_ZjUpdateTender
         FileCopy(StrTenderPath, ZT_TempPath)
         '后续操作有S_ZTconnectdate，所以需要重新连接一次
         connectdatebase()
-        '防止project窗口关闭时弹出自动创建文件的窗口
-        YNCX = False
-        ' These stay set for the whole import and are reset only after the carry-over.
-        cxjsing = True
-        YNsrdeh = False
 
         '检查更新的标底文件是否同一工程
         ZjTenderGuid = GetTenderGuid()
@@ -109,11 +104,14 @@ Public Class ZT_ZjUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' Returning here leaves GridM as it was.
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        '防止project窗口关闭时弹出自动创建文件的窗口
+        YNCX = False
+        ' These stay set for the whole import and are reset only after the carry-over.
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' Row 1 is kept for the management node that ImportManageNode writes. Everything below it
         ' is rebuilt from the tender file.
@@ -196,6 +194,7 @@ Public Class ZT_ZjUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -280,10 +279,11 @@ Public Class ZT_ZjUpdateTender
         Dim rowindex As Integer
         GridM = FXMQD.GridM
         For rowindex = 1 To GridM.Rows - 1
-            ' The first row with the same col 1 GUID wins. References ("引用单价" single row, "引用基数"
-            ' list of rows) are copied only if SearchRowIDExist finds every referenced row in the
-            ' new grid. Otherwise the new row keeps its imported mode.
-            If GridM.Cell(rowindex, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+            ' The first row with the same col 1 GUID (the measures root by col 21 tag "4") wins.
+            ' References ("引用单价" single row, "引用基数" list of rows) are copied only if
+            ' SearchRowIDExist finds every referenced row in the new grid. Otherwise the new row
+            ' keeps its imported mode.
+            If GridM.Cell(rowindex, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And GridM.Cell(rowindex, 21).Tag = "4") Then
                 GridM.Cell(rowindex, 3).Tag = AGrid.Cell(ARow, 1).Tag
                 GridM.Cell(rowindex, 38).Text = AGrid.Cell(ARow, 38).Text
                 GridM.Cell(rowindex, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -589,8 +589,8 @@ Public Class ZT_ZjUpdateTender
             level = (Int(rsJ.Fields("meno_IdxCode").Value.ToString.Length / 3)) + 1
             GridM.AddItem("", True)
             If rsJ.Fields("meno_IdxCode").Value.ToString = "001" Then
-                ' The measures root gets a new random GUID on every run. Its children keep their
-                ' tender IDs.
+                ' The measures root gets a new random GUID on every run, so SearchRowbyGuid matches
+                ' it by its col 21 tag "4". Its children keep their tender IDs.
                 GridM.Cell(GridM.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
                 GridM.Cell(GridM.Rows - 1, 21).Tag = "4"    '21列的值代表和自动获取节点Guid时的值对应
             Else
@@ -677,15 +677,15 @@ Public Class ZT_ZjUpdateTender
         End If
         GridM2 = FCLK.GRID1
         rsJ.Open(StrSql, CNN, -1, -1)
+        ' The provisional-material markers are cleared on all rows and the grid unlocked once,
+        ' before the records are matched.
+        For i = 1 To GridM2.Rows - 1
+            GridM2.Cell(i, GRID_COL("暂定材料")).Text = ""
+            GridM2.Cell(i, GRID_COL("招标材料GUID")).Text = ""
+            GridM2.Locked = False
+        Next
         Do While Not rsJ.EOF
             Aisfoud = False
-            ' Every record clears the provisional-material markers on all rows and unlocks the
-            ' grid before matching.
-            For i = 1 To GridM2.Rows - 1
-                GridM2.Cell(i, GRID_COL("暂定材料")).Text = ""
-                GridM2.Cell(i, GRID_COL("招标材料GUID")).Text = ""
-                GridM2.Locked = False
-            Next
 
             GridM2.AutoRedraw = True
             GridM2.Refresh()
@@ -783,7 +783,7 @@ Public Class ZT_ZjUpdateTender
             RST.Close()
         End If
         RST.Open(StrSql, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
         Return Getzbbzsm
     End Function
 End Class
