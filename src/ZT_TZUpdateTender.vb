@@ -805,6 +805,6 @@ Public Class ZT_TZUpdateTender
         mstrsql = "select * from td_Project "
         If RST.State = ObjectStateEnum.adStateOpen Then RST.Close()
         RST.Open(mstrsql, Cnn, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class
