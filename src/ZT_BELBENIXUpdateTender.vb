@@ -62,9 +62,6 @@ Public Class ZT_BELBENIXUpdateTender
         End With
         FileCopy(AFilePath, ZT_TempPath)
         connectdatebase()
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         Dim FTenderGuid As String
         FTenderGuid = GetTenderGuid()
         ' This check runs before the grid is cleared, so a mismatch leaves the displayed project
@@ -77,11 +74,12 @@ Public Class ZT_BELBENIXUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         FXMQD.GridM.Rows = 2
         ' GetGuidByAtype reads under DWGCGUID, so this call must come before it.
@@ -153,6 +151,7 @@ Public Class ZT_BELBENIXUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -695,14 +694,14 @@ Public Class ZT_BELBENIXUpdateTender
         End With
     End Sub
     Public Function Getzbbzsm() As String
-        ' Errors are skipped, so a missing memo leaves the text box as it was.
+        ' Errors are skipped, so a missing project row leaves the text box as it was.
         On Error Resume Next
         Dim StrSQL As String
         Dim zbbzsm As String
         StrSQL = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(StrSQL, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
         Return zbbzsm
     End Function
 End Class
