@@ -60,9 +60,6 @@ Public Class ZT_EVRELINUpdateTender
             Exit Sub
         End If
         connectdatebase()
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         Dim ZT_Guid As String
         ZT_Guid = GetTenderGuid()
         ' ZT_PGuid still holds the project ID from the earlier import. ImportTenderFile overwrites
@@ -75,11 +72,12 @@ Public Class ZT_EVRELINUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' Keeping two rows leaves the header and row 1, which ImportManageNode refills as the root
         ' node.
@@ -144,7 +142,7 @@ Public Class ZT_EVRELINUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 90
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
-        ' The grid is locked and redrawn and YNCX is set back only on success. On failure the form
+        ' The grid is locked and YNCX is set back only on success. On failure the form
         ' stays open.
         If mysuccess Then
             myAL.Clear()
@@ -158,6 +156,7 @@ Public Class ZT_EVRELINUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -231,9 +230,10 @@ Public Class ZT_EVRELINUpdateTender
         Dim i As Integer
         With FXMQD.GridM
             For i = 1 To .Rows - 1
-                ' Old and new rows match only by the GUID in column 1's tag. The first match wins,
-                ' and -1 means the node is no longer in the tender.
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                ' Old and new rows match by the GUID in column 1's tag (the temporary-works root by
+                ' its col 21 tag "4"). The first match wins, and -1 means the node is no longer in
+                ' the tender.
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -480,8 +480,8 @@ Public Class ZT_EVRELINUpdateTender
             With FXMQD.GridM
                 ANewLevel = Int(RST.Fields("meno_IdxCode").Value.ToString.Length / 3) + 1
                 .AddItem("", True)
-                ' A new GUID is generated on every import, so this head row never matches an old
-                ' row and its pricing is not restored.
+                ' A new GUID is generated on every import, so SearchRowbyGuid matches this head row
+                ' by its col 21 tag "4" instead.
                 If RST.Fields("meno_IdxCode").Value.ToString = "001" Then
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
@@ -667,6 +667,6 @@ Public Class ZT_EVRELINUpdateTender
         SQL = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(SQL, CNN, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class
