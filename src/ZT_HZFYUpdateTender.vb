@@ -73,10 +73,6 @@ Public Class ZT_HZFYUpdateTender
         FileCopy(mysourcepath, ZT_TempPath)
 
         connectdatebase()
-        ' YNCX goes back to True only on the success branch.
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
 
         GUID = GetTenderGuid()
 
@@ -91,11 +87,13 @@ Public Class ZT_HZFYUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' On failure the connection is closed and the sub returns before the grid is cut.
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        ' YNCX goes back to True only on the success branch.
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' Only the header and row 1 are kept; ImportManageNode writes the manage node ID into row
         ' 1.
@@ -171,6 +169,7 @@ Public Class ZT_HZFYUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -253,14 +252,15 @@ Public Class ZT_HZFYUpdateTender
 
     ''' <summary>
     ''' Finds the reloaded row with the same GUID (column 1 tag) as snapshot row ARow and returns
-    ''' its index, or -1. It copies back columns 38 and 40. A reference type ("引用单价" or "引用基数") is
+    ''' its index, or -1; the temporary-works root matches by its column 21 tag "4" instead.
+    ''' It copies back columns 38 and 40. A reference type ("引用单价" or "引用基数") is
     ''' copied back only when every row it points to still exists.
     ''' </summary>
     Public Function SearchRowbyGuid(ByVal AGrid As FlexCell.Grid, ByVal ARow As Integer) As Integer
         Dim ii As Integer
         With FXMQD.GridM
             For ii = 1 To .Rows - 1
-                If .Cell(ii, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(ii, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(ii, 21).Tag = "4") Then
                     .Cell(ii, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(ii, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(ii, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -602,8 +602,8 @@ Public Class ZT_HZFYUpdateTender
                 mlevel = Int(RMeasuresNode.Fields("meno_IdxCode").Value.ToString.Length / 3) + 1
                 .AddItem("", True)
                 If RMeasuresNode.Fields("meno_IdxCode").Value.ToString = "001" Then
-                    ' A new GUID is made on every run, so this root never matches a snapshot row
-                    ' and bidder rows directly under it are not restored.
+                    ' A new GUID is made on every run, so SearchRowbyGuid matches this root by its
+                    ' column 21 tag "4" instead.
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
                 Else
@@ -817,7 +817,7 @@ Public Class ZT_HZFYUpdateTender
         End If
         RST.Open(AStr, CNN, adOpenStatic, adLockReadOnly)
 
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 
 End Class
