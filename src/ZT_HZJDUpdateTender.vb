@@ -70,9 +70,6 @@ Public Class ZT_HZJDUpdateTender
         ' the reads below use.
         FileCopy(AZTfilename, ZT_TempPath)
         connectdatebase()
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         Dim Aguid As String
         Aguid = GetTenderGuid()
         ' This check runs before the grid is cleared, so a mismatched file leaves the grid
@@ -83,11 +80,12 @@ Public Class ZT_HZJDUpdateTender
             Exit Sub
         End If
         If Not ImportTenderFile() Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.Gridm.AUTOREDRAW = False
         ' Keeps the header and row 1, which ImportManageNode tags as the root node.
         FXMQD.Gridm.Rows = 2
@@ -154,7 +152,7 @@ Public Class ZT_HZJDUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 90
         FXMQD.Gridm.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
-        ' Only on success are myAL and myhf cleared, the grid locked and redraw turned back on. On
+        ' Only on success are myAL and myhf cleared and the grid locked. On
         ' failure the form stays open.
         If mysuccess Then
             myAL.Clear()
@@ -168,6 +166,7 @@ Public Class ZT_HZJDUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.Gridm.AUTOREDRAW = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -236,7 +235,7 @@ Public Class ZT_HZJDUpdateTender
         
         With FXMQD.Gridm
             For i = 1 To .Rows - 1
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     SearchRowbyGuid = i
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
@@ -502,7 +501,7 @@ Public Class ZT_HZJDUpdateTender
             tmpGrid.AddItem("", True)
             If Rs.Fields("meno_IdxCode").Value.ToString = "001" Then
                 ' The root row has no ID in the invitation file, so it gets a fresh upper-case
-                ' GUID.
+                ' GUID; SearchRowbyGuid matches it by its column 21 tag "4" instead.
                 tmpGrid.Cell(tmpGrid.Rows - 1, 1).Tag = System.Guid.NewGuid().ToString.ToUpper
                 tmpGrid.Cell(tmpGrid.Rows - 1, 21).Tag = "4"  '临时工程字段：临时工程
             Else
@@ -718,6 +717,6 @@ Public Class ZT_HZJDUpdateTender
         sql = "select * from td_Project "
         If RST.State = ADODB.ObjectStateEnum.adStateOpen Then RST.Close()
         RST.Open(sql, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class
