@@ -90,11 +90,6 @@ Public Class ZT_HZLAUpdateTender
 
         Call connectdatebase()
         Dim TenderGuid As String
-        ' cxjsing stays True and YNsrdeh stays False through all imports and UpdateZjInfo. They
-        ' are flipped back just before XMQDJLS and Jllevel, or when the tender file is refused.
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
 
         TenderGuid = GetTenderGuid()
         ' ZT_PGuid still holds the open project's GUID here. ImportTenderFile overwrites it with
@@ -111,11 +106,14 @@ Public Class ZT_HZLAUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' A False result ends the update here, before GridM is cut to two rows.
         If Not ImportTenderFile() Then
-            cxjsing = False
-            YNsrdeh = True
             Call Closeconnectdatebase()
             Exit Sub
         End If
+        ' cxjsing stays True and YNsrdeh stays False through all imports and UpdateZjInfo. They
+        ' are flipped back just before XMQDJLS and Jllevel.
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
 
         FXMQD.GridM.AutoRedraw = False
         ' Keeps row 0 and row 1. Row 1 receives the manage node from ImportManageNode, and every
@@ -195,6 +193,7 @@ Public Class ZT_HZLAUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -293,13 +292,14 @@ Public Class ZT_HZLAUpdateTender
     '
     '**************************************************************************
     Public Function SearchRowbyGuid(ByVal AGrid As Grid, ByVal ARow As Integer) As Integer
-        ' Finds the first GridM row whose column 1 tag equals the GUID of AGrid row ARow. It
+        ' Finds the first GridM row whose column 1 tag equals the GUID of AGrid row ARow (the
+        ' temporary-works root by its column 21 tag "4"). It
         ' copies that GUID into the row's column 3 tag, copies the text of columns 38 and 40, and
         ' returns the row index, or -1 when no row matches.
         Dim ARowtemp As Integer
         With FXMQD.GridM
             For ARowtemp = 1 To .Rows - 1
-                If .Cell(ARowtemp, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(ARowtemp, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(ARowtemp, 21).Tag = "4") Then
                     .Cell(ARowtemp, 3).Tag = AGrid.Cell(ARow, 1).Tag    '招标图
                     .Cell(ARowtemp, 38).Text = AGrid.Cell(ARow, 38).Text    '校审
                     .Cell(ARowtemp, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -620,8 +620,8 @@ Public Class ZT_HZLAUpdateTender
                 .AddItem("", True)
                 If RSTTEMP.Fields("meno_IdxCode").Value.ToString() = "001" Then
                     ' No manage node exists for the measures root, so each import makes a new
-                    ' upper-case GUID and sets the column 21 tag to 4. Child rows take
-                    ' meno_BudgetType instead.
+                    ' upper-case GUID and sets the column 21 tag to 4, by which SearchRowbyGuid
+                    ' matches it. Child rows take meno_BudgetType instead.
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString().ToUpper()  '这个Guid没有四个专业节点，所以是自己造的
                     .Cell(.Rows - 1, 21).Tag = 4
                 Else
@@ -824,7 +824,7 @@ Public Class ZT_HZLAUpdateTender
         ASQL = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(ASQL, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 
 
