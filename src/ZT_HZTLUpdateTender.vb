@@ -61,11 +61,6 @@ Public Class ZT_HZTLUpdateTender
         End With
         FileCopy(APath, ZT_TempPath)
         connectdatebase()
-        YNCX = False
-        ' cxjsing stays True and YNsrdeh stays False for the whole import and pricing restore.
-        ' Both are reset before XMQDJLS and Jllevel run.
-        cxjsing = True
-        YNsrdeh = False
 
         ' ZT_PGuid still holds the current project's ID here. ImportTenderFile overwrites it with
         ' the tender's ID, so this check must stay before that call. Savefile has already pointed
@@ -80,11 +75,14 @@ Public Class ZT_HZTLUpdateTender
         UpdateTenderfrm.Label2.Text = "正在导入项目划分表 ..."
         UpdateTenderfrm.ProgressBar1.Value = 20
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        ' cxjsing stays True and YNsrdeh stays False for the whole import and pricing restore.
+        ' Both are reset before XMQDJLS and Jllevel run.
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1. ImportManageNode writes the unit-project GUID into row 1,
         ' and every import appends after it.
@@ -773,7 +771,7 @@ Public Class ZT_HZTLUpdateTender
         sql = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(sql, CNN, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 
 End Class
