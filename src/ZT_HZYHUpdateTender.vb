@@ -69,9 +69,6 @@ Public Class ZT_HZYHUpdateTender
             Exit Sub
         End If
         connectdatebase()
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         BGUID = GetTenderGuid()
         ' The current project's GUID is compared before ImportTenderFile runs, because that import
         ' overwrites ZT_PGuid with the tender's own project ID.
@@ -81,11 +78,12 @@ Public Class ZT_HZYHUpdateTender
             Exit Sub
         End If
         If Not ImportTenderFile() Then
-            cxjsing = False
-            YNsrdeh = True
             Call Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         '输入数据
         FXMQD.GridM.AutoRedraw = False
         ' Only the header and row 1 remain. ImportManageNode fills row 1, and the imports append
@@ -143,7 +141,7 @@ Public Class ZT_HZYHUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 90
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
-        ' Grid locking, redraw and YNCX are restored only on success.
+        ' Grid locking and YNCX are restored only on success.
         If mysuccess Then
             myAL.Clear()
             myhf.Clear()
@@ -157,6 +155,7 @@ Public Class ZT_HZYHUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -229,7 +228,8 @@ Public Class ZT_HZYHUpdateTender
         SearchRowIDExist = True
     End Function
     ''' <summary>
-    ''' Returns the first GridM row whose column 1 tag equals the snapshot row's GUID, or -1. On a
+    ''' Returns the first GridM row whose column 1 tag equals the snapshot row's GUID (the
+    ''' temporary-works root by its column 21 tag "4"), or -1. On a
     ''' match it copies columns 38 and 40. For 引用单价 and 引用基数 rows it restores the reference only
     ''' when the referenced row IDs still exist; otherwise the imported column 23 text and column 15
     ''' tag stay.
@@ -239,7 +239,7 @@ Public Class ZT_HZYHUpdateTender
         '条目号
         With FXMQD.GridM
             For i = 1 To .Rows - 1
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -490,8 +490,8 @@ Public Class ZT_HZYHUpdateTender
                 BLevel = Int(RSTB.Fields("meno_IdxCode").Value.ToString.Length / 3) + 1
                 .AddItem("", True)
                 If RSTB.Fields("meno_IdxCode").Value.ToString = "001" Then
-                    ' The root gets a new GUID on every import, so it cannot match any snapshot
-                    ' row by GUID.
+                    ' The root gets a new GUID on every import, so SearchRowbyGuid matches it by
+                    ' its column 21 tag "4" instead.
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4" '其他
                 Else
@@ -670,7 +670,7 @@ Public Class ZT_HZYHUpdateTender
         If RST.State = 1 Then RST.Close()
         RST.Open(SQL, CNN, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         ' Errors are ignored, so without a project row the memo box keeps its previous text.
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
         Return aaa
     End Function
 End Class
