@@ -70,9 +70,6 @@ Public Class ZT_HuZDQUpdateTender
         End With
         FileSystem.FileCopy(ATemplatePath, ZT_TempPath)
         connectdatebase()
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         TenderGuid = GetTenderGuid()
         ' ZT_PGuid still holds the current bid project's ID here. ImportTenderFile overwrites it
         ' with the tender's ID, so this check must stay ahead of that call.
@@ -82,11 +79,12 @@ Public Class ZT_HuZDQUpdateTender
             Exit Sub
         End If
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
         FXMQD.GridM.AutoRedraw = False
         ' Header row 0 and root row 1 stay. ImportManageNode tags row 1, and every section is
         ' appended after it.
@@ -149,7 +147,7 @@ Public Class ZT_HuZDQUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 90
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
-        ' mysuccess is cleared only by a missing manage node. Redraw and locking are
+        ' mysuccess is cleared only by a missing manage node. Locking is
         ' restored only on success.
         If mysuccess = True Then
             myAL.Clear()
@@ -164,6 +162,7 @@ Public Class ZT_HuZDQUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -231,7 +230,8 @@ Public Class ZT_HuZDQUpdateTender
 
     End Function
     ''' <summary>
-    ''' Returns the first GridM row whose column-1 tag equals the GUID of AGrid row ARow, or -1. On
+    ''' Returns the first GridM row whose column-1 tag equals the GUID of AGrid row ARow (the
+    ''' temporary-works root by its column-21 tag "4"), or -1. On
     ''' a match, columns 38 and 40 and the GUID as column-3 tag are carried over. A reference
     ''' ("引用单价" or "引用基数") is carried only if the rows it points to still exist.
     ''' </summary>
@@ -239,7 +239,7 @@ Public Class ZT_HuZDQUpdateTender
         Dim i As Integer
         Dim TempGrid As FlexCell.Grid = FXMQD.GridM
         For i = 1 To TempGrid.Rows - 1
-            If TempGrid.Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+            If TempGrid.Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And TempGrid.Cell(i, 21).Tag = "4") Then
                 TempGrid.Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                 TempGrid.Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                 TempGrid.Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -543,8 +543,8 @@ Public Class ZT_HuZDQUpdateTender
             TempGrid.AddItem("", True)
 
             If rst.Fields("meno_IdxCode").Value.ToString = "001" Then
-                ' The measures root gets a fresh GUID on every run, so it never matches a row of
-                ' the old grid in UpdateZjInfo.
+                ' The measures root gets a fresh GUID on every run, so SearchRowbyGuid matches it
+                ' by its column-21 tag "4" instead.
                 TempGrid.Cell(TempGrid.Rows - 1, 1).Tag = Guid.NewGuid.ToString.ToUpper
                 TempGrid.Cell(TempGrid.Rows - 1, 21).Tag = "4"
             Else
@@ -730,6 +730,6 @@ Public Class ZT_HuZDQUpdateTender
         Dim strSql As String = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(strSql, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
     End Function
 End Class
