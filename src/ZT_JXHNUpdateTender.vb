@@ -85,9 +85,6 @@ Public Class ZT_JXHNUpdateTender
 
         Dim ZBGuid As String
 
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
         ZBGuid = GetTenderGuid()
 
         ' This check must come before ImportTenderFile, which overwrites ZT_PGuid with the
@@ -103,13 +100,14 @@ Public Class ZT_JXHNUpdateTender
         ' The area check is in ImportTenderFile, so a template from a different area stops the
         ' update before any list is loaded.
         If ImportTenderFile() = False Then
-            cxjsing = False
-            YNsrdeh = True
             Closeconnectdatebase()
             Exit Sub
         End If
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
 
-        ' Redraw stays off during the import and is turned back on only in the success branch.
+        ' Redraw stays off during the import and is turned back on at the end.
         FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1, which ImportManageNode fills as the project root. Every
         ' other earlier row is dropped here and survives only in myGrid.
@@ -197,6 +195,7 @@ Public Class ZT_JXHNUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -285,7 +284,8 @@ Public Class ZT_JXHNUpdateTender
     End Function
     ''' <summary>
     ''' Returns the row in the new grid whose column 1 GUID equals the snapshot row's, or -1 if none
-    ''' has it. Before returning, it copies the earlier values from columns 38 and 40 onto that row.
+    ''' has it; the temporary-works root matches by its column 21 tag "4" instead. Before returning,
+    ''' it copies the earlier values from columns 38 and 40 onto that row.
     ''' </summary>
     Public Function SearchRowbyGuid(ByVal AGrid As FlexCell.Grid, ByVal ARow As Integer) As Integer
         Dim i As Integer
@@ -293,7 +293,7 @@ Public Class ZT_JXHNUpdateTender
 
         With FXMQD.GridM
             For i = 1 To .Rows - 1
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -615,8 +615,8 @@ Public Class ZT_JXHNUpdateTender
 
                 .AddItem("", True)
                 If rs.Fields("meno_IdxCode").Value.ToString = "001" Then
-                    ' The root gets a new GUID on every run, so it never matches an earlier
-                    ' snapshot row, and rows that sat under it are not carried over.
+                    ' The root gets a new GUID on every run, so SearchRowbyGuid matches it by its
+                    ' column 21 tag 4 instead.
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid().ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = 4
                 Else
@@ -850,7 +850,7 @@ Public Class ZT_JXHNUpdateTender
         mystr = "select * from td_Project "
         If RST.State = 1 Then RST.Close()
         RST.Open(mystr, CNN, 3, 1)
-        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value
+        FrmMAIN.RichTextBoxPrintCtrl1.Text = RST.Fields("Proj_Memo").Value.ToString
 
     End Function
 
