@@ -58,9 +58,6 @@ Public Class ZT_JXTXUpdateTender
         End With
         FileCopy(ZT_ZBFileName, ZT_TempPath)
         connectdatebase()
-        YNCX = False
-        cxjsing = True
-        YNsrdeh = False
 
 
         Dim ZTGuid As String = GetTenderGuid()
@@ -68,10 +65,13 @@ Public Class ZT_JXTXUpdateTender
         ' overwrites it later. A tender with no project row returns "" and fails this check. The
         ' grid has not been touched yet at this point.
         If ZT_PGuid <> ZTGuid Then MsgBox("标底文件并非出自同一标底，请重新导入组价！") : Closeconnectdatebase() : Exit Sub
-        If ImportTenderFile() = False Then cxjsing = False : YNsrdeh = True : Closeconnectdatebase() : Exit Sub
+        If ImportTenderFile() = False Then Closeconnectdatebase() : Exit Sub
+        YNCX = False
+        cxjsing = True
+        YNsrdeh = False
 
 
-        ' Redraw is switched back on only in the success branch below.
+        ' Redraw is switched back on in both branches below.
         FXMQD.GridM.AutoRedraw = False
         ' Keeps the header and row 1, which ImportManageNode fills as the root node.
         FXMQD.GridM.Rows = 2
@@ -130,7 +130,7 @@ Public Class ZT_JXTXUpdateTender
         UpdateTenderfrm.ProgressBar1.Value = 90
         FXMQD.GridM.Refresh()
         UpdateTenderfrm.ProgressBar1.Value = 100
-        ' myAL and myhf are cleared and the grid is locked and redrawn only when every section was
+        ' myAL and myhf are cleared and the grid is locked only when every section was
         ' found.
         If mysuccess Then
             myAL.Clear()
@@ -144,6 +144,7 @@ Public Class ZT_JXTXUpdateTender
             UpdateTenderfrm.Close()
             UpdateTenderfrm.Dispose()
         Else
+            FXMQD.GridM.AutoRedraw = True
             UpdateTenderfrm.Label2.Text = "更新失败！"
             MsgBox("更新失败！")
         End If
@@ -220,7 +221,8 @@ Public Class ZT_JXTXUpdateTender
     End Function
     ''' <summary>
     ''' AGrid is the pre-import snapshot. The first row of the new grid with the same GUID in the
-    ''' column 1 tag receives columns 38 and 40. A reference (column 23 text, column 15 tag) is
+    ''' column 1 tag receives columns 38 and 40; the temporary-works root matches by its column
+    ''' 21 tag "4" instead. A reference (column 23 text, column 15 tag) is
     ''' carried over only while every referenced row still exists in the new grid.
     ''' </summary>
     Function SearchRowbyGuid(ByVal AGrid As FlexCell.Grid, ByVal ARow As Integer) As Integer
@@ -229,7 +231,7 @@ Public Class ZT_JXTXUpdateTender
 
         With FXMQD.GridM
             For i = 1 To .Rows - 1
-                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Then
+                If .Cell(i, 1).Tag = AGrid.Cell(ARow, 1).Tag Or (AGrid.Cell(ARow, 21).Tag = "4" And .Cell(i, 21).Tag = "4") Then
                     .Cell(i, 3).Tag = AGrid.Cell(ARow, 1).Tag
                     .Cell(i, 38).Text = AGrid.Cell(ARow, 38).Text
                     .Cell(i, 40).Text = AGrid.Cell(ARow, 40).Text
@@ -498,8 +500,8 @@ Public Class ZT_JXTXUpdateTender
                 ALevel = Int(rs.Fields("meno_IdxCode").Value.ToString.Length / 3) + 1
                 .AddItem("")
                 If rs.Fields("meno_IdxCode").Value.ToString = "001" Then
-                    ' This GUID is new on every import, so SearchRowbyGuid never matches this root
-                    ' row to the snapshot, and no earlier rows are carried over under it.
+                    ' This GUID is new on every import, so SearchRowbyGuid matches this root row to
+                    ' the snapshot by its column 21 tag "4" instead.
                     .Cell(.Rows - 1, 1).Tag = System.Guid.NewGuid.ToString.ToUpper
                     .Cell(.Rows - 1, 21).Tag = "4"
                 Else
