@@ -866,14 +866,16 @@ Public Class TenderTests
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:5000"}, Shown().Take(3)))
     End Sub
 
-    ' J25 台州 (69), 仙居 (74), 诸暨 (33) and 丽水庆元 (96): a tender file of another tender is refused and leaves the
-    ' bid bill computing (a price typed then gives the item's total); 更新 from the tender file keeps every
-    ' provisional-price material it marks.
+    ' J25 台州 (69), 仙居 (74), 诸暨 (33), 丽水庆元 (96), 丽水青田 (29) and 杭州余杭 (66): a tender file of another tender
+    ' is refused and leaves the bid bill computing (a price typed then gives the item's total); 更新 from the tender
+    ' file keeps every provisional-price material it marks.
     <Theory>
     <InlineData("69")>
     <InlineData("74")>
     <InlineData("33")>
     <InlineData("96")>
+    <InlineData("29")>
+    <InlineData("66")>
     Public Sub TZUpdate_RefusalLeavesTheBillComputingAndEveryProvisionalMaterialStays(ByVal area As String)
         Dim other = TenderFile(area, "另一标.招标清单")
         OpenAs(2, area)
