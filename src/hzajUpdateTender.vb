@@ -76,8 +76,6 @@ SaveFailed:
                 Next j
             Next i
         End With
-        YNCX = False
-        YNsrdeh = False
         xmldoc.Load(UpdateTenderfrm.TextBox1.Text)
         nd = xmldoc.DocumentElement
         myIndex = GetPRowbyCode("HTBH")
@@ -90,6 +88,8 @@ SaveFailed:
             MsgBox("标底文件并非出自同一标底，请重新导入招标文件！")
             Exit Sub
         End If
+        YNCX = False
+        YNsrdeh = False
         ' Order matters: xmqd resets the grid and adds categories 1 to 3, CSqd appends category 4,
         ' and QTqd appends category 5.
         duxmxx()
