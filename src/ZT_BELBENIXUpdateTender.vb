@@ -7,11 +7,11 @@ Public Class ZT_BELBENIXUpdateTender
     Private mysuccess As Boolean
     ''' <summary>
     ''' Copies the current project XML to the new save path. Stpath is switched to that path before
-    ''' CLBCGC.baocun runs, while the old file stays as the backup. Errors are skipped and the
-    ''' update carries on.
+    ''' CLBCGC.baocun runs, while the old file stays as the backup. A failed load or save restores
+    ''' Stpath, clears mysuccess and stops the update.
     ''' </summary>
     Public Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim xml1 As XmlDocument
         xml1 = New XmlDocument
         Stpath1 = Stpath
@@ -21,6 +21,11 @@ Public Class ZT_BELBENIXUpdateTender
         xml1.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     Public Sub Button_Click()
         Dim i As Integer, j As Integer
@@ -42,12 +47,13 @@ Public Class ZT_BELBENIXUpdateTender
         ASaveFilePath = UpdateTenderfrm.TextBox2.Text
         UpdateTenderfrm.ProgressBar1.Value = 0
         UpdateTenderfrm.Label2.Text = ""
-        ' mysuccess is cleared only when a section's management node is missing. The rest of the
-        ' import still runs.
+        ' mysuccess is cleared by a failed backup, which stops the update, or when a section's
+        ' management node is missing, where the rest of the import still runs.
         mysuccess = True
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(ASaveFilePath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         GridT.Rows = 1
         GridT.Cols = 50
