@@ -4,11 +4,11 @@ Imports FlexCell
 Public Class ZT_EVRELINUpdateTender
     Dim mysuccess As Boolean
     Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim myxmlDOC As New XmlDocument
         ' Stpath is switched to the output path before saving. The project XML is therefore copied
-        ' from the old path to AOutPath, and CLBCGC.baocun() runs with the new path. Under On
-        ' Error Resume Next, a failed load or save does not stop the update.
+        ' from the old path to AOutPath, and CLBCGC.baocun() runs with the new path. A failed load
+        ' or save restores Stpath, clears mysuccess and stops the update.
         Stpath1 = Stpath
         UpdateTenderfrm.Label2.Text = "新建投标项目..."
         Stpath = AOutPath
@@ -16,6 +16,11 @@ Public Class ZT_EVRELINUpdateTender
         myxmlDOC.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     Sub Button_Click()
         Dim i As Integer, j As Integer
@@ -40,6 +45,7 @@ Public Class ZT_EVRELINUpdateTender
         AOutPath = UpdateTenderfrm.TextBox2.Text
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(AOutPath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' The grid is copied here, before GridM is cut back to two rows, because UpdateZjInfo
         ' later restores pricing from this copy. Only 50 columns are allocated, so GridM must not
