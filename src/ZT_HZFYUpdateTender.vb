@@ -10,10 +10,10 @@ Public Class ZT_HZFYUpdateTender
 
     ''' <summary>
     ''' Writes the project XML at the current path to AOutPath, then points Stpath at the new file
-    ''' before baocun saves. Any failure is skipped and progress still moves to 10.
+    ''' before baocun saves. A failed copy restores Stpath, clears mysuccess and stops the update.
     ''' </summary>
     Public Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim AXMLDocument As XmlDocument
         AXMLDocument = New Xml.XmlDocument
         Stpath1 = Stpath
@@ -23,6 +23,11 @@ Public Class ZT_HZFYUpdateTender
         AXMLDocument.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     ''' <summary>
     ''' Refreshes the open project from the chosen tender file. Order: backup, snapshot of the main
@@ -52,6 +57,7 @@ Public Class ZT_HZFYUpdateTender
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(mydestpath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
 
         '保存当前的预算科目
