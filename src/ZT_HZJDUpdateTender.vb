@@ -13,11 +13,11 @@ Public Class ZT_HZJDUpdateTender
     
     ''' <summary>
     ''' Copies the current project XML to AOutPath and points Stpath there before CLBCGC.baocun
-    ''' runs, while Stpath1 keeps the old path. Errors are ignored, so the update goes on even if
-    ''' the copy fails.
+    ''' runs, while Stpath1 keeps the old path. If the copy fails, Stpath is restored and mysuccess
+    ''' is cleared, so the update stops.
     ''' </summary>
     Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim doc As New XmlDocument()
         Stpath1 = Stpath
         UpdateTenderfrm.Label2.Text = "新建投标项目..."
@@ -26,6 +26,11 @@ Public Class ZT_HZJDUpdateTender
         doc.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
 
     Public Sub Button_Click()
@@ -51,6 +56,7 @@ Public Class ZT_HZJDUpdateTender
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(AOutPath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' Snapshot of the grid's text and tags, taken before the grid is cut back to two rows, so
         ' that UpdateZjInfo can restore earlier pricing. myGrid starts with only its header row,
