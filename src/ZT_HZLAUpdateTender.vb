@@ -17,10 +17,10 @@ Public Class ZT_HZLAUpdateTender
     '遗留问题        : 无
     '***************************************************************
     Public Sub Savefile(ByVal AOutPath As String)
-        ' Errors are skipped, so a failed copy does not stop the update. The file at the old
-        ' Stpath is written to AOutPath, and Stpath is switched to the new path before baocun is
-        ' called.
-        On Error Resume Next
+        ' A failed copy restores Stpath, clears mysuccess and stops the update. The file at the
+        ' old Stpath is written to AOutPath, and Stpath is switched to the new path before
+        ' baocun is called.
+        On Error GoTo SaveFailed
         Dim xmldoc As New System.Xml.XmlDocument
         Stpath1 = Stpath
         UpdateTenderfrm.Label2.Text = "新建投标项目..."
@@ -29,6 +29,11 @@ Public Class ZT_HZLAUpdateTender
         xmldoc.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
 
     '*****************************************************************
@@ -66,6 +71,7 @@ Public Class ZT_HZLAUpdateTender
         '2007-09-25　备份以前数据
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Call Savefile(OutPath)
+        If mysuccess = False Then Exit Sub
 
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' Snapshot of the current GridM, text and tag of columns 1 to Cols-1, row for row, into a
