@@ -8,11 +8,11 @@ Public Class ZT_HZTLUpdateTender
     Dim mysuccess As Boolean
     ''' <summary>
     ''' Stpath1 must take the old path before Stpath is reassigned. The current project file is
-    ''' copied to AOutPath, and Stpath is switched to the copy before baocun runs. On Error Resume
-    ''' Next lets a failed load or save pass silently, and the progress bar still advances.
+    ''' copied to AOutPath, and Stpath is switched to the copy before baocun runs. A failed load or
+    ''' save restores Stpath and clears mysuccess before the progress bar advances.
     ''' </summary>
     Public Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim xmlDoc As New XmlDocument
         Stpath1 = Stpath
         UpdateTenderfrm.Label2.Text = "新建投标项目..."
@@ -21,6 +21,11 @@ Public Class ZT_HZTLUpdateTender
         xmlDoc.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     Public Sub Button_Click()
         Dim i As Integer
@@ -44,6 +49,7 @@ Public Class ZT_HZTLUpdateTender
         Dim stsql As String
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(AOutPath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' Snapshot of the current list with its pricing (cell text and tags), taken before GridM
         ' is cut to two rows. UpdateZjInfo reads it back after the import to restore pricing onto
