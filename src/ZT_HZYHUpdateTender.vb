@@ -9,11 +9,11 @@ Public Class ZT_HZYHUpdateTender
     Private mysuccess As Boolean
     ''' <summary>
     ''' Copies the current project file to AOutPath and switches Stpath to it, so baocun writes the
-    ''' current data there. Stpath1 keeps the old path. Errors are ignored, so a failed copy does
-    ''' not stop the update.
+    ''' current data there. Stpath1 keeps the old path. A failed copy restores Stpath and clears
+    ''' mysuccess, so the update stops.
     ''' </summary>
     Public Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim nhjl As New System.Xml.XmlDocument
         Stpath1 = Stpath
         UpdateTenderfrm.Label2.Text = "新建投标项目..."
@@ -22,6 +22,11 @@ Public Class ZT_HZYHUpdateTender
         nhjl.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     Public Sub Button_Click()
         Dim i, j As Integer
@@ -49,6 +54,7 @@ Public Class ZT_HZYHUpdateTender
         ' The backup is written before the tender is unpacked or the grid is cleared, so it holds
         ' the data as it was.
         Savefile(BPath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         AGrid.Rows = 1
         AGrid.Cols = 50
