@@ -7,9 +7,8 @@ Imports FlexCell
 Public Class ZT_HuZDQUpdateTender
     Dim mysuccess As Boolean
     Public Sub Savefile(ByVal AOutPath As String)
-        ' Errors are suppressed, so a failed load or save still moves on, with Stpath already
-        ' pointing at AOutPath.
-        On Error Resume Next
+        ' A failed load or save restores Stpath and clears mysuccess, so the update stops.
+        On Error GoTo SaveFailed
         Dim Mydocument1 As New XmlDocument
         ' The old path must be read into Stpath1 before Stpath is switched to the new file; Load
         ' reads from Stpath1.
@@ -20,6 +19,11 @@ Public Class ZT_HuZDQUpdateTender
         Mydocument1.Save(Stpath)
         Module1.CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Module1.Stpath = Module1.Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     Public Sub Button_Click()
         Dim i As Integer
@@ -54,6 +58,7 @@ Public Class ZT_HuZDQUpdateTender
 
         ' The backup runs before the grid is cut down below, so it saves the project as it was.
         Savefile(ANewPath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' Texts and tags of the old bill are kept so UpdateZjInfo can restore pricing after GridM
         ' is rebuilt. Row 0 is the header, so gridtemp row i matches GridM row i.
