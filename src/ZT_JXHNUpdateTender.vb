@@ -11,11 +11,11 @@ Public Class ZT_JXHNUpdateTender
 
 
     ''' <summary>
-    ''' Any error here is ignored, so a failed load or save goes unreported. Even then, Stpath has
-    ''' already moved to the output path for every later save.
+    ''' A failed load or save is reported, Stpath is set back to the old path and mysuccess is
+    ''' cleared, so the update stops.
     ''' </summary>
     Public Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
 
         Dim doc As XmlDocument = New XmlDocument
         Stpath1 = Stpath
@@ -27,6 +27,11 @@ Public Class ZT_JXHNUpdateTender
         CLBCGC.baocun()
 
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
 
     Public Sub Button_Click()
@@ -58,6 +63,7 @@ Public Class ZT_JXHNUpdateTender
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(GCFile)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
 
 
