@@ -4,9 +4,9 @@ Public Class ZT_JXTXUpdateTender
 
 
     Sub Savefile(ByVal AOutPath As String)
-        ' Errors in loading, saving or baocun are ignored, and the update continues with Stpath
-        ' already pointing at AOutPath.
-        On Error Resume Next
+        ' A failed load or save sets Stpath back to the old path and clears mysuccess, so the
+        ' update stops.
+        On Error GoTo SaveFailed
         Dim doc As New Xml.XmlDocument
         ' The old path must be saved before Stpath is replaced, because it is the source of the
         ' copy.
@@ -17,6 +17,11 @@ Public Class ZT_JXTXUpdateTender
         doc.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     Sub Button_Click()
         Dim i As Integer, j As Integer
@@ -42,6 +47,7 @@ Public Class ZT_JXTXUpdateTender
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(AOutPath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' The old grid must be copied before it is cut back to two rows below. UpdateZjInfo uses
         ' this copy to carry earlier pricing onto matching rows.
