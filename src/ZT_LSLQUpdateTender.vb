@@ -11,11 +11,11 @@ Public Class ZT_LSLQUpdateTender
 
     '保存工程文件
     Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim ADOC As New XmlDocument
         ' Stpath1 has to take the old path before Stpath is repointed. The current project XML is
-        ' copied to AOutPath, and baocun then saves into the new file. Errors are suppressed, so a
-        ' failed copy does not stop the update.
+        ' copied to AOutPath, and baocun then saves into the new file. A failed copy restores
+        ' Stpath, clears mysuccess and stops the update.
         Stpath1 = Stpath
         UpdateTenderfrm.Label2.Text = "新建投标项目..."
         Stpath = AOutPath
@@ -25,6 +25,11 @@ Public Class ZT_LSLQUpdateTender
         CLBCGC.baocun()
 
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
 
     End Sub
 
@@ -53,6 +58,7 @@ Public Class ZT_LSLQUpdateTender
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
 
         Savefile(AOutPath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
 
         ' TmpGrid starts with only its header row and gains one row per loop pass. That way
