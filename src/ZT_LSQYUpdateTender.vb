@@ -6,8 +6,8 @@ Public Class ZT_LSQYUpdateTender
 
 
     Public Sub Savefile(ByVal AOutPath As String)
-        ' Any failure in loading, saving or baocun is skipped and the update carries on.
-        On Error Resume Next
+        ' A failed load or save restores Stpath, clears mysuccess and stops the update.
+        On Error GoTo SaveFailed
 
         Dim CreatexmlFile As New Xml.XmlDocument
         ' No external entities or DTDs are resolved while loading.
@@ -24,6 +24,11 @@ Public Class ZT_LSQYUpdateTender
         CLBCGC.baocun()
 
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
 
     Public Sub Button_Click()
@@ -54,6 +59,7 @@ Public Class ZT_LSQYUpdateTender
 
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(mysaveTnd)
+        If mysuccess = False Then Exit Sub
 
         UpdateTenderfrm.ProgressBar1.Value = 20
 
