@@ -3,8 +3,8 @@ Imports System.Xml
 Public Class ZT_LSSCUpdateTender
     Private mysuccess As Boolean
    Public Sub Savefile(ByVal AOutPath As String)
-        ' Errors are ignored, so a failed load or save does not stop the update.
-        On Error Resume Next
+        ' A failed load or save restores Stpath, clears mysuccess and stops the update.
+        On Error GoTo SaveFailed
         Dim mydocument As New XmlDocument
         ' Stpath is switched to the output path, so the backup is written there and Stpath1 keeps
         ' the earlier path.
@@ -15,6 +15,11 @@ Public Class ZT_LSSCUpdateTender
         mydocument.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
 
     Public Sub Button_Click()
@@ -39,6 +44,7 @@ Public Class ZT_LSSCUpdateTender
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(ToSavePath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         '过滤表处理路径-----------------------------------
 
