@@ -5,11 +5,11 @@ Public Class ZT_TZLHUpdateTender
 
     ''' <summary>
     ''' Copies the current project file to AOutPath, makes AOutPath the working path, then saves the
-    ''' grids there through CLBCGC.baocun. Errors are ignored, so a failed copy does not stop the
-    ''' update.
+    ''' grids there through CLBCGC.baocun. A failed copy restores Stpath, clears mysuccess and stops
+    ''' the update.
     ''' </summary>
     Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
 
         Dim xmldoc As Xml.XmlDocument = New Xml.XmlDocument
         Stpath1 = Stpath
@@ -19,6 +19,11 @@ Public Class ZT_TZLHUpdateTender
         xmldoc.Save(Stpath)      '保存
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
 
 
@@ -53,6 +58,7 @@ Public Class ZT_TZLHUpdateTender
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(PricePath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         ' tGrid has 50 columns, so the copy below assumes GridM has no more than 50 columns.
         ' AddItem keeps row i of tGrid aligned with row i of GridM.
