@@ -5,11 +5,11 @@ Public Class ZT_TZSMUpdateTender
     Dim mysuccess As Boolean
     ''' <summary>
     ''' This copies the current project file to AOutPath. The old path is kept before Stpath is
-    ''' switched, so the load reads the old file and the save writes the new one. Errors are ignored
-    ''' here, so a failed copy does not stop the update.
+    ''' switched, so the load reads the old file and the save writes the new one. A failed copy
+    ''' restores Stpath, clears mysuccess and stops the update.
     ''' </summary>
     Public Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim xmlDoc As New XmlDocument
         Dim atestpath As String
         atestpath = Stpath
@@ -19,6 +19,11 @@ Public Class ZT_TZSMUpdateTender
         xmlDoc.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = atestpath
+        mysuccess = False
+        MsgBox(Err.Description)
 
     End Sub
     Public Sub Button_Click()
@@ -51,6 +56,7 @@ Public Class ZT_TZSMUpdateTender
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(BDFilePath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         tmpTenderGrid.Rows = 1
         tmpTenderGrid.Cols = 50
