@@ -7,8 +7,8 @@ Public Class ZT_TZYHUpdateTender
     Private mysuccess As Boolean
 
     Sub Savefile(ByVal AOutPath As String)
-        ' A failed load or save does not stop the update; execution goes on to the next line.
-        On Error Resume Next
+        ' A failed load or save restores Stpath, clears mysuccess and stops the update.
+        On Error GoTo SaveFailed
         '保存文件
         Dim myXMLDoc As XmlDocument
         myXMLDoc = New XmlDocument
@@ -24,6 +24,11 @@ Public Class ZT_TZYHUpdateTender
         CLBCGC.baocun()
 
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
 
     Sub Button_Click()
@@ -53,6 +58,7 @@ Public Class ZT_TZYHUpdateTender
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         ' The project file is written to the new path before any grid change.
         Savefile(ST_NEWPath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
 
         ' A snapshot of the current grid, texts and tags, taken before GridM is cut to two rows
