@@ -3,10 +3,10 @@ Public Class ZT_WZUpdateTender
     Private mysuccess As Boolean
 
     Public Sub Savefile(ByVal AOutPath As String)
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim xmlDoc As New Xml.XmlDocument
         ' Stpath is switched to the output path before saving, so later saves use the new file.
-        ' Errors are ignored, so Stpath changes even if the XML load or save fails.
+        ' A failed XML load or save puts Stpath back, clears mysuccess and stops the update.
         Stpath1 = Stpath
         UpdateTenderfrm.Label2.Text = "新建投标项目..."
         Stpath = AOutPath
@@ -14,6 +14,11 @@ Public Class ZT_WZUpdateTender
         xmlDoc.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     Public Sub Button_Click()
         '初始化信息
@@ -44,6 +49,7 @@ Public Class ZT_WZUpdateTender
         ' The backup and the path switch happen before the tender GUID is checked. A mismatch
         ' found later still leaves Stpath pointing at tofile.
         Savefile(tofile)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
         '备份工程造价信息
         tmpGridM.Rows = 1
