@@ -8,7 +8,7 @@ Imports FlexCell
 ''' </summary>
 Public Class ZT_WZWCUpdateTender
     ''' <summary>
-    ''' Set to False once any section fails to import. It decides whether the update is committed in
+    ''' Set to False once the backup or any section fails. It decides whether the update is committed in
     ''' the form.
     ''' </summary>
     Dim mysuccess As Boolean
@@ -18,9 +18,9 @@ Public Class ZT_WZWCUpdateTender
     ''' the project.
     ''' </summary>
     Sub Savefile(ByVal AOutPath As String)
-        ' Errors are skipped, so a failed load or save does not stop the update, and progress
-        ' still reaches 10.
-        On Error Resume Next
+        ' A failed load or save restores Stpath, clears mysuccess and stops the update before
+        ' progress reaches 10.
+        On Error GoTo SaveFailed
         Dim doc As XmlDocument = New XmlDocument()
         ' The old path is kept in Stpath1 and is the file that gets copied. The project save that
         ' follows runs with Stpath already pointing at the output path.
@@ -31,6 +31,11 @@ Public Class ZT_WZWCUpdateTender
         doc.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
 
     Public Sub Button_Click()
@@ -58,6 +63,7 @@ Public Class ZT_WZWCUpdateTender
         ModuleZTcontrol.initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(WBFile)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
 
         ' Snapshot of the current grid, taken before GridM is cut down to two rows. UpdateZjInfo
