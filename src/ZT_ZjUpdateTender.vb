@@ -10,8 +10,8 @@ Public Class ZT_ZjUpdateTender
     Private mysuccess As Boolean
 
     Public Sub Savefile(ByVal AOutPath As String)
-        ' Errors are ignored, so a failed load or save does not stop the update.
-        On Error Resume Next
+        ' A failed load or save restores Stpath, clears mysuccess and stops the update.
+        On Error GoTo SaveFailed
         Dim oldDoc As New Xml.XmlDocument
 
         Stpath1 = Stpath
@@ -25,6 +25,11 @@ Public Class ZT_ZjUpdateTender
         oldDoc.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
 
     End Sub
 
@@ -65,6 +70,7 @@ Public Class ZT_ZjUpdateTender
 
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Call Savefile(StrSavePath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
 
         ' Grid is a detached snapshot of the current GridM, taken before GridM is cut back to two
