@@ -8,9 +8,9 @@ Imports ADODB
 Public Class ZT_TZUpdateTender
     Dim mysuccess As Boolean
     Public Sub Savefile(ByVal AOutPath As String)
-        ' Errors are ignored, so a failed load or save still continues on to baocun and the
+        ' A failed load or save restores Stpath, clears mysuccess and skips baocun and the
         ' progress update.
-        On Error Resume Next
+        On Error GoTo SaveFailed
         Dim Doc As New System.Xml.XmlDocument
         ' With no resolver, external DTDs and entities are not fetched while loading.
         Doc.XmlResolver = Nothing
@@ -24,6 +24,11 @@ Public Class ZT_TZUpdateTender
         Doc.Save(Stpath)
         CLBCGC.baocun()
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
     End Sub
     Public Sub Button_Click()
         Dim mii As Integer
@@ -52,6 +57,7 @@ Public Class ZT_TZUpdateTender
 
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Savefile(AOutputPath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
 
 
