@@ -3,12 +3,12 @@ Public Class ZT_TZXJUpdateTender
     Dim mysuccess As Boolean
     ''' <summary>
     ''' Copies the current project XML to the new path and then saves through CLBCGC.baocun. Stpath
-    ''' keeps the new path from here on. Errors in any step are passed over, so the update goes on
-    ''' either way.
+    ''' keeps the new path from here on; if a step fails it goes back to the old path and the update
+    ''' stops.
     ''' </summary>
     Public Sub Savefile(ByVal AOutPath As String)
-        '出现错误时跳至下一语句
-        On Error Resume Next
+        '出现错误时恢复原路径并停止更新
+        On Error GoTo SaveFailed
         Dim mydom As New System.Xml.XmlDocument
         Stpath1 = Stpath
         UpdateTenderfrm.Label2.Text = "新建投标项目..."
@@ -21,6 +21,11 @@ Public Class ZT_TZXJUpdateTender
         CLBCGC.baocun()
 
         UpdateTenderfrm.ProgressBar1.Value = 10
+        Exit Sub
+SaveFailed:
+        Stpath = Stpath1
+        mysuccess = False
+        MsgBox(Err.Description)
 
     End Sub
     Public Sub Button_Click()
@@ -54,6 +59,7 @@ Public Class ZT_TZXJUpdateTender
 
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
         Call Savefile(NewFilePath)
+        If mysuccess = False Then Exit Sub
         UpdateTenderfrm.ProgressBar1.Value = 20
 
         ' The grid is copied before it is cut to two rows below, so that UpdateZjInfo can restore
