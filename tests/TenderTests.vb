@@ -916,6 +916,18 @@ Public Class TenderTests
                        Assert.Equal(2, Enumerable.Range(1, .Rows - 1).Count(Function(r) .Cell(r, garvidor.GRID_COL("暂定材料")).Text = "暂定价材料"))
                    End With
                End Sub)
+        ' A copy that cannot be written (its folder is missing) stops the update and the project keeps its path.
+        Dim was = garvidor.Stpath
+        ms = Doing(Sub()
+                       Reply(Sub(f)
+                                 Type(f, "TextBox1", zb)
+                                 Type(f, "TextBox2", Dqlj & "/无此目录/更新.qzp")
+                                 Click(f, "Button2")
+                             End Sub, Ok, Ok, Ok)
+                       garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
+                   End Sub)
+        Assert.DoesNotContain("更新成功！", ms)
+        Assert.Equal(was, garvidor.Stpath)
     End Sub
 
     ' The 招投标 menus follow the project type and whether a tender file has been imported (UpdateZTMenuItem).
