@@ -50,8 +50,8 @@ SaveFailed:
         BDFilePath = UpdateTenderfrm.TextBox2.Text
         UpdateTenderfrm.ProgressBar1.Value = 0
         UpdateTenderfrm.Label2.Text = ""
-        ' A missing section below clears mysuccess but the import carries on. Only the final
-        ' message, the cleanup and closing the form depend on this flag.
+        ' A missing section below clears mysuccess but the import carries on. After the backup, only
+        ' the final message, the cleanup and closing the form depend on this flag.
         mysuccess = True
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."

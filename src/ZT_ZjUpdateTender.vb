@@ -60,8 +60,8 @@ SaveFailed:
         UpdateTenderfrm.ProgressBar1.Value = 0
         UpdateTenderfrm.Label2.Text = ""
 
-        ' A missing spec node clears mysuccess but the import still runs to the end. Only the
-        ' final message, lock and YNCX reset depend on it.
+        ' A missing spec node clears mysuccess but the import still runs to the end. After the
+        ' backup, only the final message, lock and YNCX reset depend on it.
         mysuccess = True
         '重新导入所有节点
         Dim ZjTenderGuid As String
