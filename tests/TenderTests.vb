@@ -892,11 +892,11 @@ Public Class TenderTests
                   ExportTender(zb)
               End Sub)
         OpenAs(3, area)
-        Dim Update = Sub(lj As String)
+        Dim Update = Sub(lj As String, output As String)
                          UI.Messages.Clear()
                          Reply(Sub(f)
                                    Type(f, "TextBox1", lj)
-                                   Type(f, "TextBox2", Wj("更新.qzp"))
+                                   Type(f, "TextBox2", output)
                                    Click(f, "Button2")
                                End Sub, Ok, Ok, Ok)
                          garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
@@ -904,12 +904,12 @@ Public Class TenderTests
                      End Sub
         Dim ms = Doing(Sub()
                            ImportTender(zb)
-                           Update(other)
+                           Update(other, Wj("更新.qzp"))
                            garvidor.FXMQD.GridM.Cell(3, 15).Text = "12"
                        End Sub)
         Assert.Equal({"标底文件并非出自同一标底，请重新导入组价！"}, ms)
         UI.Run(Sub() Assert.Equal(60000, garvidor.FXMQD.GridM.Cell(3, 17).DoubleValue))
-        ms = Doing(Sub() Update(zb))
+        ms = Doing(Sub() Update(zb, Wj("更新.qzp")))
         Assert.Contains("更新成功！", ms)
         UI.Run(Sub()
                    With garvidor.FCLK.GRID1
@@ -918,14 +918,7 @@ Public Class TenderTests
                End Sub)
         ' A copy that cannot be written (its folder is missing) stops the update and the project keeps its path.
         Dim was = garvidor.Stpath
-        ms = Doing(Sub()
-                       Reply(Sub(f)
-                                 Type(f, "TextBox1", zb)
-                                 Type(f, "TextBox2", Dqlj & "/无此目录/更新.qzp")
-                                 Click(f, "Button2")
-                             End Sub, Ok, Ok, Ok)
-                       garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
-                   End Sub)
+        ms = Doing(Sub() Update(zb, Dqlj & "/无此目录/更新.qzp"))
         Assert.DoesNotContain("更新成功！", ms)
         Assert.Equal(was, garvidor.Stpath)
     End Sub
