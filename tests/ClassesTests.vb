@@ -1,4 +1,4 @@
-' The program's own missing classes (issue 7): SimpleRPN on the formulas its callers build (J8, J9, J12, J18),
+' The program's own missing classes: SimpleRPN on the formulas its callers build (J8, J9, J12, J18),
 ' Safer/Lglp round trip with the program's key placeholders (J4, J29), and the Dialogmm password path (J3, J5).
 Imports System.Reflection
 
