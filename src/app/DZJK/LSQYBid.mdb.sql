@@ -1,5 +1,5 @@
--- DZJK\LSQYBid.mdb: 投标文件模板 (SQLite for the Jet stand-in), worked on as the copy TEMP\Bid.mdb by zt_lsqybid.
--- Tables and columns are those the SQL and Fields("…") in zt_lsqybid.vb use.
+-- DZJK\LSQYBid.mdb: 投标文件模板 (SQLite for the Jet stand-in), worked on as the copy TEMP\Bid.mdb by ZT_LSQYBid.
+-- Tables and columns are those the SQL and Fields("…") in ZT_LSQYBid.vb use.
 -- Rebuild: sqlite3 LSQYBid.mdb < LSQYBid.mdb.sql
 -- Number columns default to 0 as Jet/Access number fields do, so a column an INSERT leaves out reads 0, not Null (Val(Null) throws in the importers).
 CREATE TABLE BidFile (FileSource TEXT);

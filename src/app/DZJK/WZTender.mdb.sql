@@ -1,5 +1,5 @@
--- DZJK\WZTender.mdb: 招标文件模板 (SQLite for the Jet stand-in), worked on as the copy TEMP\Tender.mdb by zt_wztender, ZT_WZImport, ZT_WZUpdateTender.
--- Tables and columns are those the SQL and Fields("…") in zt_wztender.vb, ZT_WZImport.vb, ZT_WZUpdateTender.vb use.
+-- DZJK\WZTender.mdb: 招标文件模板 (SQLite for the Jet stand-in), worked on as the copy TEMP\Tender.mdb by ZT_WZTender, ZT_WZImport, ZT_WZUpdateTender.
+-- Tables and columns are those the SQL and Fields("…") in ZT_WZTender.vb, ZT_WZImport.vb, ZT_WZUpdateTender.vb use.
 -- Rebuild: sqlite3 WZTender.mdb < WZTender.mdb.sql
 -- Number columns default to 0 as Jet/Access number fields do, so a column an INSERT leaves out reads 0, not Null (Val(Null) throws in the importers).
 CREATE TABLE TenderFile (Area INT DEFAULT 0, FileSourceDJ TEXT, FileVersion TEXT);
