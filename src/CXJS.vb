@@ -19,7 +19,7 @@ Partial Public Class CXJS
     Dim i, j, k, l, m, n As Short
     Sub Jsdjhejzj()
         On Error Resume Next
-        Dim CCCC As Double = 22
+        Dim StepCount As Double = 22
         djyhxs = FrmMAIN.TextBox3.Text
         ' gy is 1 when ZCMS is 0, otherwise 0.97.
         If ZCMS = 0 Then
@@ -41,31 +41,31 @@ Partial Public Class CXJS
 
         Sckh()
         qk25()
-        ' CCCC is the number of progress steps, so step k shows Int(k / 22 * 100). For example,
+        ' StepCount is the number of progress steps, so step k shows Int(k / 22 * 100). For example,
         ' step 11 shows 50.
-        FrmMAIN.ToolStripProgressBar1.Value = Int(1 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(1 / StepCount * 100)
         YNCX = False
         Jsgclhgx() '手动查询定额 
         gxxbjggcl()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(2 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(2 / StepCount * 100)
         Jscl() '计算材料短缺
-        FrmMAIN.ToolStripProgressBar1.Value = Int(3 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(3 / StepCount * 100)
         Jsjx() '计算单项
-        FrmMAIN.ToolStripProgressBar1.Value = Int(4 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(4 / StepCount * 100)
         FrmMAIN.dfsjxjg()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(5 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(5 / StepCount * 100)
         Jsjx()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(6 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(6 / StepCount * 100)
         For zz = 1 To FJCDJ.GridM.Rows - 1
             If DEMC(FJCDJ.GridM.Cell(zz, 23).Text) Then Jsdedj(2, zz)
         Next zz
-        FrmMAIN.ToolStripProgressBar1.Value = Int(7 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(7 / StepCount * 100)
         Jsjcdj()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(8 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(8 / StepCount * 100)
         Gxjcdj()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(9 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(9 / StepCount * 100)
         Jshnt()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(10 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(10 / StepCount * 100)
         CLSJCL.p() '计算主材超高
         With FCLK.GRID1
             .AutoRedraw = False
@@ -105,34 +105,34 @@ Partial Public Class CXJS
             If DEMC(FXMQD.GridM.Cell(zz, 23).Text) Then Jsdedj(1, zz)
 
         Next zz
-        FrmMAIN.ToolStripProgressBar1.Value = Int(11 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(11 / StepCount * 100)
         Jsdj()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(12 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(12 / StepCount * 100)
 
         JSYYDJ()
         Yy()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(13 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(13 / StepCount * 100)
         Jsdj()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(14 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(14 / StepCount * 100)
         SZJHZ()
         Jszj432()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(15 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(15 / StepCount * 100)
         ' This gclexcel, JSJSDJ, gxclkjs, Jsdj, Jszj432 sequence runs three times in all. Change
         ' the passes together.
         gclexcel("XMQD")
         JSJSDJ()
         gxclkjs()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(16 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(16 / StepCount * 100)
         Jsdj()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(17 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(17 / StepCount * 100)
         Jszj432()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(18 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(18 / StepCount * 100)
         gclexcel("XMQD")
         JSJSDJ()
         gxclkjs()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(19 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(19 / StepCount * 100)
         Jsdj()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(20 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(20 / StepCount * 100)
         Jszj432()
         gclexcel("XMQD")
         JSJSDJ()
@@ -140,12 +140,12 @@ Partial Public Class CXJS
         Jsdj()
         Jszj432()
         Jszj()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(21 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(21 / StepCount * 100)
         xjjc()
         xjhbj()
 
         bxxmhj()
-        FrmMAIN.ToolStripProgressBar1.Value = Int(22 / CCCC * 100)
+        FrmMAIN.ToolStripProgressBar1.Value = Int(22 / StepCount * 100)
         FXMQD.GridM.AutoRedraw = True
         FXMQD.GridM.Refresh()
         FrmMAIN.ToolStripProgressBar1.Visible = False
