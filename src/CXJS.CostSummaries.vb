@@ -206,7 +206,7 @@ Partial Public Class CXJS
                     For i = 1 To m_ObjNode.ChildrenCount
                         Child = m_ObjNode.Nodes.Item(i)
                         ' Empty child slots are skipped without ending the loop.
-                        If Child Is Nothing Then GoTo Continue_Renamed
+                        If Child Is Nothing Then GoTo NextChild
                         If DEMC(.Cell((Child.AbsIndex - 1), 23).Text) Then
                             If m_strFormula = "" Then
                                 ' Each ratio is the child's quantity divided by the parent's,
@@ -221,7 +221,7 @@ Partial Public Class CXJS
                             Select Case .Cell(j, 21).Tag
                                 Case "51", "52", "521", "522", "53", "415"
                                     m_strFormula = ""
-                                    GoTo Continue_Renamed
+                                    GoTo NextChild
                                 Case Else
                             End Select
                             ' A non-priced child appears in the formula only when it has a nonzero
@@ -235,7 +235,7 @@ Partial Public Class CXJS
                             End If
 
                         End If
-Continue_Renamed:
+NextChild:
                     Next i
                     .Cell(j, 33).Tag = m_strFormula '填写组合单价计算公式tag
 

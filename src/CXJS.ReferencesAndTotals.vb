@@ -179,17 +179,17 @@ Partial Public Class CXJS
         On Error Resume Next
 
         Dim i As Short
-        Dim empty_Renamed As Boolean
+        Dim sourceFound As Boolean
         With FXMQD.GridM
             .AutoRedraw = False
             For i = 1 To .Rows - 1
                 If .Cell(i, 23).Text = "引用单价" Then
-                    empty_Renamed = False
+                    sourceFound = False
                     For l = 1 To .Rows - 1
                         ' The source row is the one whose column 2 Tag equals this row's column 15
                         ' Tag.
                         If .Cell(l, 2).Tag = .Cell(i, 15).Tag Then
-                            empty_Renamed = True
+                            sourceFound = True
                             ' A source that is itself a reference row is still copied, but the
                             ' user is told to relink.
                             If .Cell(l, 23).Text = "引用单价" Then
@@ -202,7 +202,7 @@ Partial Public Class CXJS
                     Next
                     ' With no matching source row, the unit price and amount keep their old
                     ' values.
-                    If Not empty_Renamed Then
+                    If Not sourceFound Then
                         MsgBox("第" & i & "行清单引用的源单价已经删除，请重新引用单价或套取定额。")
                     End If
                 End If
