@@ -76,7 +76,7 @@ Partial Public Class F_TQDE
 
     End Sub
 
-    Private Sub FrmLogin_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
+    Private Sub F_TQDE_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         On Error Resume Next
 
         If e.KeyChar = Chr(13) Then
