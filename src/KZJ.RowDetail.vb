@@ -420,7 +420,7 @@ Partial Public Class KZJ
         RadioButton6.Enabled = True
         RadioButton7.Enabled = True
 
-        '20171226 防止小计行可以改变其他类型 P0489
+        '20171226 防止小计行可以改变其他类型
         If oNode.ChildrenCount = 0 Then
             RadioButton5.Enabled = True
         Else
