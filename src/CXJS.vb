@@ -422,16 +422,19 @@ Partial Public Class CXJS
         End With
         With FJCDJ.GridM
             Dim SUM As Double
-            For i = 1 To .Rows - 1
+            ' Rows are rolled up from the last upward, so every child, at any depth, is done
+            ' before its parent reads it.
+            For i = .Rows - 1 To 1 Step -1
                 SUMA = 0
                 SUMB = 0
                 SUM = m_Tree2.FindNode(i + 1).Nodes.Count
                 If SUM > 0 And Not .Cell(i, 12).DoubleValue = 0 Then
-                    ' A single child with the same quantity passes its unit price straight up.
-                    ' Otherwise the children's totals are summed and divided by this row's
+                    ' A single child with the same quantity passes its unit price and total straight
+                    ' up. Otherwise the children's totals are summed and divided by this row's
                     ' quantity. For example, 100 plus 50 over a quantity of 3 gives 50.00.
                     If SUM = 1 And .Cell(i, 12).DoubleValue = .Cell(i + 1, 12).DoubleValue Then
                         .Cell(i, 15).Text = .Cell(i + 1, 15).Text
+                        .Cell(i, 17).Text = .Cell(i + 1, 17).Text
                     Else
                         For j = 1 To SUM
                             ' Tree nodes sit one index past their grid row, so AbsIndex - 1 maps a

@@ -853,4 +853,37 @@ Public Class PriceTests
                    Assert.Equal("离心水泵22kW|离心水泵55kW|", names(garvidor.FSJK.BG_SJJS))
                End Sub)
     End Sub
+
+    ''' <summary>
+    ''' 基础单价 roll up from the deepest rows, so a middle row's new total reaches the top row: on 重新计算 (two passes)
+    ''' with four levels, and in the one pass a tender import's calculation makes, through a row with a single child.
+    ''' </summary>
+    <Fact>
+    Public Sub BasePrices_RollUpFromTheDeepestRows()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(4)
+                   With garvidor.FJCDJ.GridM
+                       .Rows = 1
+                       ' level|名称|数量|单价: C = 4 × 5 + 1 × 10 = 30, B = C + 20 = 50, H = its one child I = 3 × 5 = 15.
+                       For Each r In {"1|A|1|", "2|B|2|", "3|C|2|", "4|D|4|5", "4|E|1|10", "3|F|1|20", "2|G|1|30", "2|H|3|", "3|I|3|5"}
+                           Dim a = r.Split("|"c)
+                           .AddItem("", True) : .Cell(.Rows - 1, 5).Tag = a(0) : .Cell(.Rows - 1, 6).Text = a(1)
+                           .Cell(.Rows - 1, 12).Text = a(2) : .Cell(.Rows - 1, 15).Text = a(3)
+                       Next
+                       garvidor.JCDJTREE()
+                       m.ToolStripButton12.PerformClick()
+                       For Each f In Application.OpenForms.OfType(Of garvidor.材料反查定额)().ToArray()
+                           f.Close()
+                       Next
+                       Assert.Equal("95.00|25.00|15.00", .Cell(1, 15).Text & "|" & .Cell(2, 15).Text & "|" & .Cell(3, 15).Text)
+                       For Each r In {1, 2, 3, 8}
+                           .Cell(r, 15).Text = ""
+                       Next
+                       garvidor.CLCXJS.Jsjcdj()
+                       Assert.Equal("95.00|5", .Cell(1, 15).Text & "|" & .Cell(8, 15).Text)
+                   End With
+               End Sub)
+    End Sub
 End Class
