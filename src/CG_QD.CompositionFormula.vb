@@ -50,9 +50,8 @@ Partial Public Class CG_QD
                         Else
                             Select Case .Cell(iCurRow, 21).Tag
                                 Case "51", "52", "521", "522", "53", "415"
-                                    ' These codes clear everything built so far, but later DEMC
-                                    ' children can still append to the result.
-                                    sTmp = ""
+                                    ' Under these codes an ordinary child adds nothing, so the DEMC
+                                    ' children's parts stay in whatever order the children come.
                                 Case Else
                                     ' Children with a zero unit price are left out of the formula.
                                     If .Cell(pNode1.AbsIndex - 1, 15).DoubleValue <> 0 Then

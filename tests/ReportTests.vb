@@ -726,4 +726,32 @@ Public Class ReportTests
                    End With
                End Sub)
     End Sub
+
+    ' 工程量清单计价表 with 汇总公式 ({QDZH}) on an item of a listed 费用类型 (415) whose quota comes before an ordinary
+    ' child (计算式): the ordinary child adds nothing and the quota's part is kept, whatever the children's order.
+    <Fact>
+    Public Sub BillReport_CompositionFormulaKeepsQuotasBeforeAnOrdinaryChild()
+        Dim m = SampleWithQuota()
+        UI.Run(Sub()
+                   With garvidor.FXMQD.GridM
+                       .Cell(4, 21).Tag = "415"
+                       .Cell(4, 6).SetFocus()
+                       m.ToolStripButton9.PerformClick()                  ' a child row after the quota
+                       .Cell(6, 6).Text = "计算式" : .Cell(6, 12).Text = "1" : .Cell(6, 15).Text = "100"
+                   End With
+                   PriceLabour(m)
+                   TakeLists()
+                   m.TabControl3.SelectTab(8)
+                   Dim c = garvidor.FCGXT
+                   c.TabControl3.SelectTab(0)
+                   PickReport(c.m_BZTree, c.Grid5, "10-工程量清单计价表", "投标人")
+                   For r = 1 To c.Grid1.Rows - 1
+                       For k = 1 To c.Grid1.Cols - 1
+                           If c.Grid1.Cell(r, k).Text = "{QDBZ}" Then c.Grid1.Cell(r, k).Text = "{QDZH}"   ' 备注 shows 汇总公式
+                       Next
+                   Next
+                   c.Button2.PerformClick()
+                   Assert.Contains("2|500101002001|一般土方开挖|m3|1000|14.38|14380.00|(1)*1", Sheet(c.Grid1))
+               End Sub)
+    End Sub
 End Class
