@@ -355,7 +355,9 @@ Public Class F_HNTZJ
         cmd.CommandText = strSQL
         RST.Open(cmd)
         ' Only the first matching record is read.
-        If RST.EOF = False Or RST.BOF = False Then
+        If RST.State <> 1 Then
+            MsgBox("混凝土库读取失败！", vbInformation)
+        ElseIf RST.EOF = False Or RST.BOF = False Then
             GL = Split(RST.Fields("工料机").Value, ",")
             With Grid1
                 .Rows = 2

@@ -289,6 +289,35 @@ Public Class PriceTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Concrete_AFailedLoadIsToldAndABlankRowKeepsTheMaterialsBelowIt()
+        UI.Messages.Clear()
+        Dim m = UI.Main()
+        UI.Run(Sub()
+                   garvidor.XTGZMS = 1
+                   garvidor.FXMQD.ComboBox1.Text = "浙江水利建筑"
+                   Clk("C0120|水||m3|1.2|||水", "C0130|水泥|42.5|t|300|||水泥", "C0131|砂|中砂|m3|100|||砂", "C0405|碎石|二级配|m3|60|||碎石")
+                   Pane(m, m.TabStripButton3)
+                   garvidor.FHNTK.BG_HNT.Rows = 1
+                   Reply(Sub(f)
+                             Dim z = CType(f, garvidor.F_HNTZJ)
+                             z.Combo1.Text = "纯混凝土"
+                             z.Combo2.Text = "42.5"
+                             z.Combo3.Text = "C20"
+                             z.Combo4.Text = "二级配"
+                             z.Button1.PerformClick()
+                             ' No such project file: the user is told and the loaded mix stays.
+                             garvidor.FXMQD.ComboBox1.Text = "没有的工程"
+                             z.Button1.PerformClick()
+                             garvidor.FXMQD.ComboBox1.Text = "浙江水利建筑"
+                             z.Button3.PerformClick()
+                         End Sub, Ok)
+                   NodeClick(garvidor.FHNTK.TreeView3, "增加混凝土")
+                   Assert.Equal("C0130,0.289,1.06,C0131,0.49,1.06,C0405,0.81,0.98,C0120,0.15,1.06|191.53", garvidor.FHNTK.BG_HNT.Cell(1, 12).Text & "|" & garvidor.FHNTK.BG_HNT.Cell(1, 11).Text)
+               End Sub)
+        Assert.Contains("混凝土库读取失败！", UI.Messages)
+    End Sub
+
     ' ---------------------------------------------------------------- J15
 
     <Fact>
