@@ -813,9 +813,9 @@ Public Class F_HNTZJ
             .Cell(B, 11).Text = Val(Label7.Text) + Val(Label8.Text)
             Sv1 = ""
             For x = 1 To Grid1.Rows - 1
-                If Len(Grid1.Cell(x, 1).Text) = 0 Then Exit For
-                ' Saved as code,quantity,coefficient triples, as read from 混凝土库. The loop stops at
-                ' the first row without a code.
+                If Len(Grid1.Cell(x, 1).Text) = 0 Then Continue For
+                ' Saved as code,quantity,coefficient triples, as read from 混凝土库. Rows without a
+                ' code are skipped, as jsdj skips them in the totals.
                 Sv1 = Sv1 & "," & Grid1.Cell(x, 1).Text & "," & Grid1.Cell(x, 3).Text & "," & Grid1.Cell(x, 6).Text
             Next x
             ' Drops the leading comma, so ",A,0.3,1.06" becomes "A,0.3,1.06". With no material

@@ -310,6 +310,9 @@ Public Class PriceTests
                              garvidor.FXMQD.ComboBox1.Text = "没有的工程"
                              z.Button1.PerformClick()
                              garvidor.FXMQD.ComboBox1.Text = "浙江水利建筑"
+                             ' 插入行 above the water row, then save.
+                             z.Grid1.Cell(4, 1).SetFocus()
+                             z.插入行ToolStripMenuItem.PerformClick()
                              z.Button3.PerformClick()
                          End Sub, Ok)
                    NodeClick(garvidor.FHNTK.TreeView3, "增加混凝土")
