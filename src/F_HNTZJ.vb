@@ -174,10 +174,10 @@ Public Class F_HNTZJ
                 Combo6.Visible = True
             Case "泵用纯混凝土"
                 Combo2.Visible = True
-                ' Under XTGZMS 3 or 4 no cement grade is offered for 泵用纯混凝土.
+                ' XTGZMS 3 and 4 offer the same grade as 2.
                 If XTGZMS = 1 Then
                     Combo2.Items.Add("42.5")
-                ElseIf XTGZMS = 2 Then
+                Else
                     Combo2.Items.Add("32.5")
                 End If
                 Combo4.Visible = True

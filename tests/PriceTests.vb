@@ -321,6 +321,29 @@ Public Class PriceTests
         Assert.Contains("混凝土库读取失败！", UI.Messages)
     End Sub
 
+    <Fact>
+    Public Sub Concrete_PumpConcreteOffersACementGradeInModesThreeAndFour()
+        Dim m = UI.Main()
+        Dim got As New List(Of String)
+        UI.Run(Sub()
+                   Pane(m, m.TabStripButton3)
+                   For Each mode In {3, 4}
+                       garvidor.XTGZMS = mode
+                       Reply(Sub(f)
+                                 Dim z = CType(f, garvidor.F_HNTZJ)
+                                 Raise(z.Combo1, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                 z.Combo1.SelectedItem = "泵用纯混凝土"
+                                 If z.Combo2.Items.Count > 0 Then z.Combo2.SelectedIndex = 0
+                                 got.Add(garvidor.XTGZMS & ":" & z.Combo2.Text & ":" & String.Join(",", z.Combo3.Items.Cast(Of Object)()))
+                                 z.Close()
+                             End Sub)
+                       NodeClick(garvidor.FHNTK.TreeView3, "增加混凝土")
+                   Next
+                   garvidor.XTGZMS = 1
+               End Sub)
+        Assert.Equal("3:32.5:C15,C20,C25,C30|4:32.5:C13,C18", String.Join("|", got))
+    End Sub
+
     ' ---------------------------------------------------------------- J15
 
     <Fact>
