@@ -255,12 +255,12 @@ SaveFailed:
                     ' A referenced unit price or base is copied back only when the row IDs it
                     ' refers to all exist in the new grid.
                     If AGrid.Cell(ARow, 23).Text = "引用单价" Then
-                        If Not (AGrid.Cell(I, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(I, 15).Tag, 0) Then
+                        If Not (AGrid.Cell(ARow, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 0) Then
                             .Cell(I, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(I, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If
                     ElseIf AGrid.Cell(ARow, 23).Text = "引用基数" Then
-                        If Not (AGrid.Cell(I, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(I, 15).Tag, 1) Then
+                        If Not (AGrid.Cell(ARow, 15).Tag = "") And SearchRowIDExist(AGrid.Cell(ARow, 15).Tag, 1) Then
                             .Cell(I, 23).Text = AGrid.Cell(ARow, 23).Text
                             .Cell(I, 15).Tag = AGrid.Cell(ARow, 15).Tag
                         End If

@@ -318,10 +318,13 @@ Public Class TenderTests
                End Sub)
     End Sub
 
-    ' J25: 招标文件更新 saves the bid under a new name, takes the new tender file's quantities and keeps the rows the bidder added.
-    <Fact>
-    Public Sub UpdateTender_TakesTheNewQuantitiesAndKeepsTheBiddersRows()
-        OpenAs(2, "33")
+    ' J25: 招标文件更新 saves the bid under a new name, takes the new tender file's quantities and keeps the rows the bidder added
+    ' (诸暨 33 and 温州 116).
+    <Theory>
+    <InlineData("33")>
+    <InlineData("116")>
+    Public Sub UpdateTender_TakesTheNewQuantitiesAndKeepsTheBiddersRows(ByVal area As String)
+        OpenAs(2, area)
         Dim zb = Wj("诸暨.招标清单")
         Dim zb2 = Wj("诸暨(更新).招标清单")
         Doing(Sub()
@@ -342,7 +345,7 @@ Public Class TenderTests
                   End With
                   ExportTender(zb2)
               End Sub)
-        Dim bid = OpenAs(3, "33")
+        Dim bid = OpenAs(3, area)
         Dim xin = Wj("投标(更新).qzp")
         Dim ms = Doing(Sub()
                            ImportTender(zb)
