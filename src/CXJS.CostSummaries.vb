@@ -220,7 +220,7 @@ Partial Public Class CXJS
                         Else
                             Select Case .Cell(j, 21).Tag
                                 Case "51", "52", "521", "522", "53", "415"
-                                    m_strFormula = ""
+                                    ' Under these codes an ordinary child adds nothing; the quota parts stay.
                                     GoTo NextChild
                                 Case Else
                             End Select

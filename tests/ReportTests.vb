@@ -740,6 +740,7 @@ Public Class ReportTests
                        .Cell(6, 6).Text = "计算式" : .Cell(6, 12).Text = "1" : .Cell(6, 15).Text = "100"
                    End With
                    PriceLabour(m)
+                   Assert.Equal("(1)*1", garvidor.FXMQD.GridM.Cell(4, 33).Tag)   ' the calculation's formula, as the bids export it
                    TakeLists()
                    m.TabControl3.SelectTab(8)
                    Dim c = garvidor.FCGXT
