@@ -134,7 +134,7 @@ Public Class PMzbjk
             FrmMAIN.Grid8.Cell(i, 2).Text = nd.ChildNodes(16).Attributes("Content").Value
             FrmMAIN.Grid8.Cell(i, 2).Locked = True
         End If
-        i = GetPRowbyCode("ZBRMC")
+        i = GetPRowbyCode("DLRMC")
         If i > -1 Then
             FrmMAIN.Grid8.Cell(i, 2).Text = nd.ChildNodes(26).Attributes("Content").Value
             FrmMAIN.Grid8.Cell(i, 2).Locked = True

@@ -755,7 +755,7 @@ Public Class TenderTests
                        "<" & tag & " OrdCode=""1"" Code=""50010100100" & q.Length & """ Name=""" & name & """ Remark="""" Variable=""V" & name.Length & q & """ Type=""" & type & """ Unit=""" & unit & """ Quantity=""" & q & """ Formulas=""" & q & """/>"
         Dim Head = Function(tag As String, idx As String, name As String) "<" & tag & " OrdCode=""" & idx & """ Code="""" Name=""" & name & """ Remark="""" Variable=""T" & idx & """>"
         IO.File.WriteAllText(lj, "<?xml version=""1.0"" encoding=""utf-8""?><Project><BasicInforTable>" &
-            String.Concat(Enumerable.Range(0, 27).Select(Function(i) "<BasicInforItem Content=""" & If(i = 1, "PM工程", "") & """/>")) & "</BasicInforTable>" &
+            String.Concat(Enumerable.Range(0, 27).Select(Function(i) "<BasicInforItem Content=""" & If(i = 1, "PM工程", If(i = 18, "招标人甲", If(i = 26, "代理人乙", ""))) & """/>")) & "</BasicInforTable>" &
             "<ConstructionTable><ConstrucTable>" & Head("ConstrucTitle", "一", "建筑工程") & Item("ConstructList", "土方开挖", "m3", "1000", "8") & Item("ConstructList", "石方开挖", "m3", "500", "8") & "</ConstrucTitle></ConstrucTable>" &
             "<ElectromechanicaTable>" & Head("ElectromechanicalTitle", "二", "机电设备及安装工程") & "</ElectromechanicalTitle></ElectromechanicaTable>" &
             "<MetalTable>" & Head("MetalTitle", "三", "金属结构设备及安装工程") & Item("ConstructList", "闸门安装", "t", "20", "8") & "</MetalTitle></MetalTable></ConstructionTable>" &
@@ -781,6 +781,15 @@ Public Class TenderTests
                        End Sub)
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:土方开挖:1000", "1:石方开挖:500", "二:机电设备及安装工程:", "三:金属结构设备及安装工程:",
                                    "1:闸门安装:20", "四:施工临时工程:", "1:施工导流:1", "五:其他项目:", "1:暂列金额:1"}, Shown()))
+    End Sub
+
+    ' J28: 导入PM招标文件 fills 工程属性 from the file's basic items by position: 招标人名称 from item 18, 代理人名称 from 26.
+    <Fact>
+    Public Sub PmTender_ImportFillsTheTenderersAndAgentsNames()
+        Dim pm = PmTender()
+        OpenAs(1, "")
+        Doing(Sub() ImportPm(pm))
+        UI.Run(Sub() Assert.Equal("PM工程|招标人甲|代理人乙", String.Join("|", {"GCMC", "ZBRMC", "DLRMC"}.Select(Function(c) garvidor.GetPValuebyCode(c)))))
     End Sub
 
     ' J28: 导出PM组价文件 writes every section's items with quantity and total: the PM-imported bill, and the quantities
