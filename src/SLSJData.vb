@@ -94,7 +94,7 @@ Public Class SLSJData
             FrmMAIN.Grid8.Cell(rowname, 2).Locked = True
         End If
 
-        rowname = GetPRowbyCode("ZBRMC")
+        rowname = GetPRowbyCode("DLRMC")
         If rowname > -1 Then
             FrmMAIN.Grid8.Cell(rowname, 2).Text = nd.ChildNodes(26).Attributes("Content").Value
             FrmMAIN.Grid8.Cell(rowname, 2).Locked = True

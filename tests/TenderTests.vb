@@ -844,6 +844,20 @@ Public Class TenderTests
         Assert.Equal("金属结构设备及安装工程", x.SelectSingleNode("//MetalTitle").Attributes("Name").Value)
     End Sub
 
+    ' J28: SLSJData's duxmxx reads the same basic items as 导入PM招标文件: 招标人名称 from item 18, 代理人名称 from 26.
+    <Fact>
+    Public Sub SLSJData_ReadsTheTenderersAndAgentsNames()
+        Dim pm = PmTender()
+        OpenAs(1, "")
+        UI.Run(Sub()
+                   Using f As New garvidor.SLSJData
+                       f.xmldoc.Load(pm)
+                       f.duxmxx()
+                   End Using
+                   Assert.Equal("PM工程|招标人甲|代理人乙", String.Join("|", {"GCMC", "ZBRMC", "DLRMC"}.Select(Function(c) garvidor.GetPValuebyCode(c))))
+               End Sub)
+    End Sub
+
     ' 导入 checks the tender file's area against the project's: a file of another area is refused, 导入招标文件 stays offered.
     <Fact>
     Public Sub ImportTender_RefusesAFileOfAnotherArea()
