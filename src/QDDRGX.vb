@@ -300,14 +300,13 @@ Public Class QDDRGX
                                 .Cell(j, 6).Text = Grid1.Cell(k, 4).Text
                                 .Cell(j, 10).Text = Grid1.Cell(k, 5).Text
                                 .Cell(j, 12).Text = Grid1.Cell(k, 6).Text
-                                ' The old column 38 text must contain at least one "┊". Otherwise
-                                ' level(1) throws, and the Catch ends the whole import after the
+                                ' The old column 38 text must contain at least two "┊". Otherwise
+                                ' level(2) throws, and the Catch ends the whole import after the
                                 ' rows already changed.
                                 level = .Cell(j, 38).Text.Split("┊"c)
-                                ' Example: an old value of "A┆2┊x┊y" becomes "<new format>┆2┊x┊x",
-                                ' so the second field is kept and written into both trailing
-                                ' fields.
-                                .Cell(j, 38).Text = Grid1.Cell(k, 7).Text & "┆2┊" & level(1) & "┊" & level(1)
+                                ' Example: an old value of "A┆2┊x┊y" becomes "<new format>┆2┊x┊y",
+                                ' so both trailing fields are kept.
+                                .Cell(j, 38).Text = Grid1.Cell(k, 7).Text & "┆2┊" & level(1) & "┊" & level(2)
                                 bxx = True
                             End If
                         Next

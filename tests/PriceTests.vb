@@ -561,7 +561,7 @@ Public Class PriceTests
                        garvidor.FXMQD.ToolStripMenuItem27.PerformClick()
                        Assert.True(m.Enabled)
                        Assert.Equal("1:分类分项工程:: / 2:建筑工程:: / 3:场地平整:m2:5000 / 3:一般土方开挖:m3:1500 / 3:普通混凝土:m3:200 / 3:土方回填:m3:800" & Zy, Items())
-                       Assert.Equal("=1500┆2┊甲┊甲|G-NEW|浙江水利建筑,10001|=800┆2┊┊", .Cell(4, 38).Text & "|" & .Cell(6, 1).Tag & "|" & .Cell(6, 34).Text & "|" & .Cell(6, 38).Text)
+                       Assert.Equal("=1500┆2┊甲┊乙|G-NEW|浙江水利建筑,10001|=800┆2┊┊", .Cell(4, 38).Text & "|" & .Cell(6, 1).Tag & "|" & .Cell(6, 34).Text & "|" & .Cell(6, 38).Text)
                    End With
                End Sub)
         Assert.Contains("操作完毕，共导入1条清单，更新1条清单", UI.Messages)
