@@ -369,6 +369,13 @@ Public Class QDDRGX
             Me.Dispose()
         Catch ex As Exception
             MsgBox(ex.ToString)
+        Finally
+            ' An early return or an error must not leave the bill in its bulk-edit state.
+            YNCX = True
+            cxjsing = False
+            YNsrdeh = True
+            FXMQD.GridM.AutoRedraw = True
+            FXMQD.GridM.Refresh()
         End Try
     End Sub
 

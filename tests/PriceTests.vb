@@ -567,6 +567,39 @@ Public Class PriceTests
         Assert.Contains("操作完毕，共导入1条清单，更新1条清单", UI.Messages)
     End Sub
 
+    ''' <summary>J10: 从计算手稿导入清单 that fails on a known row (column 38 without two "┊") leaves the bill recalculating its rows.</summary>
+    <Fact>
+    Public Sub CalcSheet_FailedUpdateLeavesRowsRecalculating()
+        UI.Messages.Clear()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        Dim sg = Temp(".计算手稿")
+        IO.File.WriteAllText(sg, "<计算手稿><计算式 ROWS=""2""><R LEV=""3"" 序号=""2"" 定额号=""10002"" 定额库=""浙江水利建筑"" 名称=""一般土方开挖"" 单位=""m3"" 工程量=""" & garvidor.Safer("1500", "YOUR_LGL") & """ 打印格式=""" & garvidor.Safer("=1500", "YOUR_LGL") & """ GUID=""G-OLD""/></计算式></计算手稿>")
+        UI.Run(Sub()
+                   m.TabControl3.SelectTab(3)
+                   With garvidor.FXMQD.GridM
+                       .Cell(4, 1).Tag = "G-OLD"
+                       .Cell(4, 38).Text = "old"
+                       .Cell(2, 6).SetFocus()
+                       Reply(Sub(f)
+                                 Dim q = CType(f, garvidor.QDDRGX)
+                                 Reply(Pick(sg))
+                                 q.ToolStripButton1.PerformClick()
+                                 Reply(Ok)
+                                 q.ToolStripButton3.PerformClick()
+                                 q.Close()
+                             End Sub)
+                       garvidor.FXMQD.ToolStripMenuItem27.PerformClick()
+                       Assert.True(m.Enabled)
+                       Assert.True(.AutoRedraw)
+                       .Cell(5, 15).Text = "10"
+                       .Cell(5, 12).Text = "300"
+                       Assert.Equal(3000.0, .Cell(5, 17).DoubleValue)
+                   End With
+               End Sub)
+        Assert.Contains(UI.Messages, Function(s) s.Contains("IndexOutOfRangeException"))
+    End Sub
+
     ''' <summary>
     ''' J10: 导入已存在工程定额 (DRDE) puts the other project's quotas under the items with the same 序号 and merges
     ''' its material prices; 导入已有项目 (DRYYXM) copies the ticked rows of the same 专业 section.
