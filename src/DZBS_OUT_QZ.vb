@@ -120,7 +120,7 @@ Public Class DZBS_OUT_QZ
             DataSave("td_ManageNode") 'Save the data.
             MsgBox("项目汇总表已经生成", MsgBoxStyle.Exclamation)
         Catch er As Exception
-
+            MsgBox(er.ToString)
         End Try
     End Sub
 

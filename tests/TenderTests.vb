@@ -688,6 +688,22 @@ Public Class TenderTests
                      Rows(lj, "select mano_Name,buno_Name,buno_Unit,buno_Amount,buno_Price from td_BudgetNode join td_ManageNode on buno_ManageNodeID=mano_ManageNodeID and buno_ProjectID=mano_ProjectID order by buno_IdxCode"))
     End Sub
 
+    ' J28: 导出电子招标 of a project whose file lacks its 项目ID tells of the summary table's failure too, not only the list's.
+    <Fact>
+    Public Sub DzbsOutQz_TellsWhenTheSummaryFails()
+        OpenAs(1, "")
+        Dim was = garvidor.Stpath
+        Dim bare = Wj("工程.qzp")
+        IO.File.WriteAllText(bare, "<工程/>")
+        Dim ms = Doing(Sub()
+                           garvidor.Stpath = bare
+                           Reply(Pick(Wj("工程.电子招标")), Ok, Ok, Sub(f) f.Close())
+                           garvidor.My.MyProject.Forms.FrmMAIN.导出电子招标ToolStripMenuItem.PerformClick()
+                           garvidor.Stpath = was
+                       End Sub)
+        Assert.Contains(ms, Function(s) s.Contains("xmhzb"))
+    End Sub
+
     ' J28: 打开电子招标 → 导入清单, with either button, rebuilds the bill from the file: its tree, units and quantities.
     <Fact>
     Public Sub DzbsOpen_ImportRebuildsTheBillsTreeWithUnits()
