@@ -329,7 +329,7 @@ Public Class DZBS_OUT_QZ
     End Sub
 
     Private Sub drqd()
-        Dim myresult As String
+        Dim myresult As String = ""
         Try
 
             strSQL = "SELECT * FROM td_ManageNode WHERE mano_Type=2 order by mano_IdxCode asc"
@@ -339,8 +339,7 @@ Public Class DZBS_OUT_QZ
             RST.Open(strSQL, CNN)
             Do While Not (RST.EOF)
                 ' Each id gets a leading comma, so element 0 of the split is empty and the loop
-                ' starts at 1. With no type-2 rows myresult stays Nothing, and the Split call
-                ' throws into the catch.
+                ' starts at 1. With no type-2 rows myresult stays empty and no section is read.
                 myresult = myresult & "," & RST.Fields("mano_ManageNodeID").Value
                 RST.MoveNext()
             Loop

@@ -730,6 +730,28 @@ Public Class TenderTests
         Next
     End Sub
 
+    ' J28: 打开电子招标 → 导入清单 of a file without sections (the empty template) leaves an empty bill that computes again.
+    <Fact>
+    Public Sub DzbsOpen_FileWithoutSectionsLeavesTheBillComputing()
+        OpenAs(1, "")
+        Dim lj = Wj("空.电子招标")
+        IO.File.Copy(IO.Path.Combine(Application.StartupPath, "电子招标", "招标文件", "a.mdb"), lj)
+        Dim ms = Doing(Sub()
+                           Reply(Pick(lj), Sub(f)
+                                               CType(f, garvidor.DZBS_OUT_QZ).TabControl1.SelectTab(1)
+                                               Click(f, "Button1")
+                                               f.Close()
+                                           End Sub)
+                           garvidor.My.MyProject.Forms.FrmMAIN.打开电子招标ToolStripMenuItem.PerformClick()
+                       End Sub)
+        Assert.Empty(ms)
+        UI.Run(Sub()
+                   Assert.True(garvidor.YNCX)
+                   Assert.True(garvidor.FXMQD.GridM.AutoRedraw)
+                   Assert.Equal(2, garvidor.FXMQD.GridM.Rows)
+               End Sub)
+    End Sub
+
     ' J9: 细部结构工程量 lists the bill's items with unit and quantity; 确定 writes the sum of the ticked ones as the active
     ' row's quantity, and 重新计算 sums them again.
     <Fact>
