@@ -98,7 +98,7 @@ Module DZBS_OUT_PM
                                         xmlw.WriteAttributeString("消耗量", DEXHL)
                                         ' The total is quantity times unit price, rounded to two
                                         ' places: 3.3 at 12.5 gives 41.25.
-                                        xmlw.WriteAttributeString("合计", Format(CSng(FormatNumber(DEXHL * Val(AA(3)), 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
+                                        xmlw.WriteAttributeString("合计", Format(CDbl(FormatNumber(DEXHL * Val(AA(3)), 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
                                         xmlw.WriteEndElement()
                                     End If
                                 End If
@@ -127,7 +127,7 @@ Module DZBS_OUT_PM
                                             xmlw.WriteAttributeString("单位", AA(2))
                                             xmlw.WriteAttributeString("单价", AA(3))
                                             xmlw.WriteAttributeString("消耗量", DEXHL)
-                                            xmlw.WriteAttributeString("合计", Format(CSng(FormatNumber(DEXHL * Val(AA(3)), 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
+                                            xmlw.WriteAttributeString("合计", Format(CDbl(FormatNumber(DEXHL * Val(AA(3)), 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
                                             xmlw.WriteEndElement()
                                         End If
                                 End Select
@@ -150,7 +150,7 @@ Module DZBS_OUT_PM
                                             ' 0.10.
                                             xmlw.WriteAttributeString("单价", Val(xtflsj(DSHFL + 1)))
                                             xmlw.WriteAttributeString("消耗量", DEXHL)
-                                            xmlw.WriteAttributeString("合计", Format(CSng(FormatNumber(DEXHL * Val(xtflsj(DSHFL + 1)) / 100, 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
+                                            xmlw.WriteAttributeString("合计", Format(CDbl(FormatNumber(DEXHL * Val(xtflsj(DSHFL + 1)) / 100, 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
                                             xmlw.WriteEndElement()
                                         End If
                                 End Select
@@ -171,7 +171,7 @@ Module DZBS_OUT_PM
                                             xmlw.WriteAttributeString("单位", AA(2))
                                             xmlw.WriteAttributeString("单价", AA(3))
                                             xmlw.WriteAttributeString("消耗量", DEXHL)
-                                            xmlw.WriteAttributeString("合计", Format(CSng(FormatNumber(DEXHL * Val(AA(3)), 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
+                                            xmlw.WriteAttributeString("合计", Format(CDbl(FormatNumber(DEXHL * Val(AA(3)), 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
                                             xmlw.WriteEndElement()
                                         End If
                                 End Select
@@ -194,7 +194,7 @@ Module DZBS_OUT_PM
                                             ' quantity.
                                             xmlw.WriteAttributeString("单价", Val(xtflsj(DSHFL - 6)))
                                             xmlw.WriteAttributeString("消耗量", DEXHL)
-                                            xmlw.WriteAttributeString("合计", Format(CSng(FormatNumber(DEXHL * Val(xtflsj(DSHFL - 6)) / 100, 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
+                                            xmlw.WriteAttributeString("合计", Format(CDbl(FormatNumber(DEXHL * Val(xtflsj(DSHFL - 6)) / 100, 2, TriState.True, TriState.False, TriState.False)), "0.00##"))
                                             xmlw.WriteEndElement()
                                         End If
                                 End Select

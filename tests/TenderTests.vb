@@ -659,6 +659,26 @@ Public Class TenderTests
         Assert.Equal({"C0001:85"}, x.SelectNodes("//清单/定额/工料机").Cast(Of Xml.XmlElement)().Select(Function(e) e.GetAttribute("电算号") & ":" & e.GetAttribute("单价")))
     End Sub
 
+    ' J28: 导出电子投标文件 writes a resource's 合计 to the cent, also when it runs to hundreds of thousands.
+    <Fact>
+    Public Sub DzbsOutPm_WritesLargeResourceTotalsToTheCent()
+        Dim m = ReportTests.SampleWithQuota()
+        Dim lj = Wj("电子投标.xml")
+        Doing(Sub()
+                  With garvidor.FCLK.GRID1
+                      For r = 1 To .Rows - 1
+                          If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "12345.67"
+                      Next
+                  End With
+                  m.ToolStripButton12.PerformClick()
+                  Reply(Pick(lj))
+                  m.导出电子投标文件ToolStripMenuItem.PerformClick()
+              End Sub)
+        Dim x As New Xml.XmlDocument
+        x.Load(lj)
+        Assert.Equal({"C0001:16.8:207407.26"}, x.SelectNodes("//清单/定额/工料机").Cast(Of Xml.XmlElement)().Select(Function(e) e.GetAttribute("电算号") & ":" & e.GetAttribute("消耗量") & ":" & e.GetAttribute("合计")))
+    End Sub
+
     ''' <summary>导出电子招标 of a bid project imported from the 诸暨 tender file, 场地平整 priced 12; returns the file.</summary>
     Private Shared Function QzFile() As String
         Dim zb = TenderFile("33", "诸暨.招标清单")
