@@ -241,7 +241,7 @@ Partial Public Class FrmMAIN
                             End If
                         Next j
                         For j = 1 To .Rows - 1
-                            .Cell(j, 2).Text = FJCDJ.GridM.Cell(.Cell(j, 1).Text, 6).Text
+                            If .Cell(j, 3).Text = "4" Then .Cell(j, 2).Text = FJCDJ.GridM.Cell(.Cell(j, 1).Text, 6).Text
                         Next
                     End If
                 End With
