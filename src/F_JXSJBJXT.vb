@@ -200,13 +200,18 @@ Public Class F_JXSJBJXT
                 ",二类费用数据='" & Replace(F2, "'", "''") & "'" & _
         " where 电算号='" & Replace(Me.TextBox1.Text, "'", "''") & "'"
 
+        Err.Clear()
         If CNN.State <> 1 Then
             CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & Me.ComboBox2.Text & ".xdh" & ";Jet OLEDB:Database Password=" & mGetString_mSst())
         End If
         CNN.Execute(strSQL)
         CNN.Close()
 
-        MsgBox("修改保存完毕", MsgBoxStyle.Information)
+        If Err.Number <> 0 Then
+            MsgBox("修改保存失败！", MsgBoxStyle.Exclamation)
+        Else
+            MsgBox("修改保存完毕", MsgBoxStyle.Information)
+        End If
 
 
     End Sub
@@ -301,7 +306,11 @@ Public Class F_JXSJBJXT
         CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & Me.ComboBox2.Text & ".xdh" & ";Jet OLEDB:Database Password=" & mGetString_mSst())
         CNN.Execute(strSQL)
         CNN.Close()
-        MsgBox("删除完毕", MsgBoxStyle.Information)
+        If Err.Number <> 0 Then
+            MsgBox("删除失败！", MsgBoxStyle.Exclamation)
+        Else
+            MsgBox("删除完毕", MsgBoxStyle.Information)
+        End If
     End Sub
 
 

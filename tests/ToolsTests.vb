@@ -78,6 +78,28 @@ Public Class ToolsTests
         Assert.DoesNotContain("33.5", other)
     End Sub
 
+    ''' <summary>J29: 机械库维护's 修改保存 and 删除 on a library that cannot be opened say so, not that they were done.</summary>
+    <Fact>
+    Public Sub JXSJBJXT_SaysSoWhenTheLibraryCannotBeWritten()
+        UI.OpenSample()
+        Dim m = UI.Main()
+        Using k As New LibCopy()
+            Dlg(Of F_JXSJBJXT)(Sub() m.机械库维护ToolStripMenuItem.PerformClick(),
+                               Sub(d)
+                                   d.ComboBox2.Text = "浙江水利建筑"
+                                   d.ComboBox1.SelectedIndex = 0
+                                   garvidor.DEStpath = k.Dir & "\gone\"           ' the library file is no longer there
+                                   UI.Messages.Clear()
+                                   UI.Answers.Enqueue(AddressOf Ok)
+                                   d.Button2.PerformClick()
+                                   UI.Answers.Enqueue(AddressOf Ok)
+                                   d.Button5.PerformClick()
+                                   d.Button4.PerformClick()
+                               End Sub)
+        End Using
+        Assert.Equal({"修改保存失败！", "删除失败！"}, UI.Messages.Distinct())
+    End Sub
+
     ''' <summary>J29: 编辑换算库 on a copy of 浙江水利建筑.xml: a conversion added to 10002 is saved and shown again.</summary>
     <Fact>
     Public Sub ZDEHSK_SavesAConversionOfAQuota()
