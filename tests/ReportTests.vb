@@ -503,17 +503,24 @@ Public Class ReportTests
                End Sub)
     End Sub
 
-    ' J18: 重新计算 lists the rows whose quotas hold a zero-priced resource; once priced, it prices the bill, lists the
-    ' row over its 限价, and 统计分析 shows the labour total.
+    ' J18: 重新计算 lists the rows whose quotas hold a zero-priced resource, the bill's (tab 3) and 基础单价's (tab 4) each
+    ' under its own name; once priced, it prices the bill, lists the row over its 限价, and 统计分析 shows the labour total.
     <Fact>
     Public Sub Recalculate_ZeroPriceAndOverLimitListsAndStatistics()
         Dim m = SampleWithQuota()
         UI.Run(Sub()
+                   ' 基础单价 row 1: the bill's quota row 5 (人工 C0001, unpriced) under its own name.
+                   With garvidor.FJCDJ.GridM
+                       .Rows = 1 : .AddItem("", True) : .Cell(1, 5).Tag = "1"
+                       For c = 23 To 32 : .Cell(1, c).Text = garvidor.FXMQD.GridM.Cell(5, c).Text : Next
+                       .Cell(1, 6).Text = "土方基价" : .Cell(1, 12).Text = "1"
+                       garvidor.JCDJTREE()
+                   End With
                    UI.Messages.Clear()
                    m.ToolStripButton12.PerformClick()
                    Dim lists = TakeLists()
                    Assert.Equal({"下列行内含有单价为0的材料"}, lists.Keys)
-                   Assert.Equal("5|人工挖一般土方 Ⅰ~Ⅱ类土|3", lists("下列行内含有单价为0的材料"))
+                   Assert.Equal("5|人工挖一般土方 Ⅰ~Ⅱ类土|3;1|土方基价|4", lists("下列行内含有单价为0的材料"))
                    With garvidor.FCLK.GRID1
                        For r = 1 To .Rows - 1
                            If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
