@@ -251,22 +251,33 @@ Public Class PriceTests
 
     ' ---------------------------------------------------------------- J14
 
+    ''' <summary>The 混凝土 pane of a 浙江水利建筑 project (XTGZMS 1) with water, cement, sand and gravel priced and no mix yet.</summary>
+    Private Shared Sub MixPane(ByVal m As garvidor.FrmMAIN)
+        garvidor.XTGZMS = 1
+        garvidor.FXMQD.ComboBox1.Text = "浙江水利建筑"
+        Clk("C0120|水||m3|1.2|||水", "C0130|水泥|42.5|t|300|||水泥", "C0131|砂|中砂|m3|100|||砂", "C0405|碎石|二级配|m3|60|||碎石")
+        Pane(m, m.TabStripButton3)
+        garvidor.FHNTK.BG_HNT.Rows = 1
+    End Sub
+
+    ''' <summary>In the 增加混凝土 dialog, loads 纯混凝土 C20 (42.5, 二级配) from the library; returns the dialog.</summary>
+    Private Shared Function LoadC20(ByVal f As Form) As garvidor.F_HNTZJ
+        Dim z = CType(f, garvidor.F_HNTZJ)
+        z.Combo1.Text = "纯混凝土"
+        z.Combo2.Text = "42.5"
+        z.Combo3.Text = "C20"
+        z.Combo4.Text = "二级配"
+        z.Button1.PerformClick()
+        Return z
+    End Function
+
     <Fact>
     Public Sub Concrete_NewMixFromTheLibraryIsPricedAndSaved()
         Dim m = UI.Main()
         UI.Run(Sub()
-                   garvidor.XTGZMS = 1
-                   garvidor.FXMQD.ComboBox1.Text = "浙江水利建筑"
-                   Clk("C0120|水||m3|1.2|||水", "C0130|水泥|42.5|t|300|||水泥", "C0131|砂|中砂|m3|100|||砂", "C0405|碎石|二级配|m3|60|||碎石")
-                   Pane(m, m.TabStripButton3)
-                   garvidor.FHNTK.BG_HNT.Rows = 1
+                   MixPane(m)
                    Reply(Sub(f)
-                             Dim z = CType(f, garvidor.F_HNTZJ)
-                             z.Combo1.Text = "纯混凝土"
-                             z.Combo2.Text = "42.5"
-                             z.Combo3.Text = "C20"
-                             z.Combo4.Text = "二级配"
-                             z.Button1.PerformClick()
+                             Dim z = LoadC20(f)
                              z.Button3.PerformClick()
                          End Sub)
                    NodeClick(garvidor.FHNTK.TreeView3, "增加混凝土")
@@ -294,18 +305,9 @@ Public Class PriceTests
         UI.Messages.Clear()
         Dim m = UI.Main()
         UI.Run(Sub()
-                   garvidor.XTGZMS = 1
-                   garvidor.FXMQD.ComboBox1.Text = "浙江水利建筑"
-                   Clk("C0120|水||m3|1.2|||水", "C0130|水泥|42.5|t|300|||水泥", "C0131|砂|中砂|m3|100|||砂", "C0405|碎石|二级配|m3|60|||碎石")
-                   Pane(m, m.TabStripButton3)
-                   garvidor.FHNTK.BG_HNT.Rows = 1
+                   MixPane(m)
                    Reply(Sub(f)
-                             Dim z = CType(f, garvidor.F_HNTZJ)
-                             z.Combo1.Text = "纯混凝土"
-                             z.Combo2.Text = "42.5"
-                             z.Combo3.Text = "C20"
-                             z.Combo4.Text = "二级配"
-                             z.Button1.PerformClick()
+                             Dim z = LoadC20(f)
                              ' No such project file: the user is told and the loaded mix stays.
                              garvidor.FXMQD.ComboBox1.Text = "没有的工程"
                              z.Button1.PerformClick()

@@ -448,11 +448,11 @@ Public Class ReportTests
         Next
     End Sub
 
-    ''' <summary>Prices 人工 (C0001) at 85 in the 材料 pane and presses 重新计算; call on the UI thread.</summary>
-    Friend Shared Sub PriceLabour(ByVal m As garvidor.FrmMAIN)
+    ''' <summary>Prices 人工 (C0001), at 85 unless given, in the 材料 pane and presses 重新计算; call on the UI thread.</summary>
+    Friend Shared Sub PriceLabour(ByVal m As garvidor.FrmMAIN, Optional ByVal price As String = "85")
         With garvidor.FCLK.GRID1
             For r = 1 To .Rows - 1
-                If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = price
             Next
         End With
         m.ToolStripButton12.PerformClick()

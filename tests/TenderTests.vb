@@ -665,12 +665,7 @@ Public Class TenderTests
         Dim m = ReportTests.SampleWithQuota()
         Dim lj = Wj("电子投标.xml")
         Doing(Sub()
-                  With garvidor.FCLK.GRID1
-                      For r = 1 To .Rows - 1
-                          If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "12345.67"
-                      Next
-                  End With
-                  m.ToolStripButton12.PerformClick()
+                  ReportTests.PriceLabour(m, "12345.67")
                   Reply(Pick(lj))
                   m.导出电子投标文件ToolStripMenuItem.PerformClick()
               End Sub)
@@ -724,6 +719,16 @@ Public Class TenderTests
         Assert.Contains(ms, Function(s) s.Contains("xmhzb"))
     End Sub
 
+    ''' <summary>打开电子招标 of the file lj, then 导入清单 with the given button of its second tab.</summary>
+    Private Shared Sub OpenQzList(ByVal lj As String, ByVal b As String)
+        Reply(Pick(lj), Sub(f)
+                            CType(f, garvidor.DZBS_OUT_QZ).TabControl1.SelectTab(1)
+                            Click(f, b)
+                            f.Close()
+                        End Sub)
+        garvidor.My.MyProject.Forms.FrmMAIN.打开电子招标ToolStripMenuItem.PerformClick()
+    End Sub
+
     ' J28: 打开电子招标 → 导入清单, with either button, rebuilds the bill from the file: its tree, units and quantities.
     <Fact>
     Public Sub DzbsOpen_ImportRebuildsTheBillsTreeWithUnits()
@@ -732,12 +737,7 @@ Public Class TenderTests
         For Each b In {"Button3", "Button1"}
             Dim ms = Doing(Sub()
                                garvidor.FXMQD.GridM.Rows = 2
-                               Reply(Pick(lj), Sub(f)
-                                                   CType(f, garvidor.DZBS_OUT_QZ).TabControl1.SelectTab(1)
-                                                   Click(f, b)
-                                                   f.Close()
-                                               End Sub)
-                               garvidor.My.MyProject.Forms.FrmMAIN.打开电子招标ToolStripMenuItem.PerformClick()
+                               OpenQzList(lj, b)
                            End Sub)
             Assert.Empty(ms)
             UI.Run(Sub()
@@ -756,14 +756,7 @@ Public Class TenderTests
         OpenAs(1, "")
         Dim lj = Wj("空.电子招标")
         IO.File.Copy(IO.Path.Combine(Application.StartupPath, "电子招标", "招标文件", "a.mdb"), lj)
-        Dim ms = Doing(Sub()
-                           Reply(Pick(lj), Sub(f)
-                                               CType(f, garvidor.DZBS_OUT_QZ).TabControl1.SelectTab(1)
-                                               Click(f, "Button1")
-                                               f.Close()
-                                           End Sub)
-                           garvidor.My.MyProject.Forms.FrmMAIN.打开电子招标ToolStripMenuItem.PerformClick()
-                       End Sub)
+        Dim ms = Doing(Sub() OpenQzList(lj, "Button1"))
         Assert.Empty(ms)
         UI.Run(Sub()
                    Assert.True(garvidor.YNCX)
