@@ -16,8 +16,9 @@ Partial Public Class KZJ
                     x1 = e.Bounds.Left + 2
                     e.Graphics.DrawImage(mStarImage, x1, y1)
                     x1 = x1 + 16
-                    ' Suppresses the grid's own drawing of this cell, but the page-break and tree
-                    ' drawing below still run for it.
+                    e.Graphics.DrawString(GridM.Cell(e.Row, 3).Text, GridM.Cell(e.Row, 3).Font, Brushes.Black, x1, e.Bounds.Top + (e.Bounds.Height - e.Graphics.MeasureString(GridM.Cell(e.Row, 3).Text, GridM.Cell(e.Row, 3).Font).Height) / 2)
+                    ' The text is drawn after the star in place of the grid's own drawing of this
+                    ' cell, but the page-break and tree drawing below still run for it.
                     e.Handled = True
                 End If
         End Select

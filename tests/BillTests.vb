@@ -272,6 +272,29 @@ Public Class BillTests
                End Sub)
     End Sub
 
+    ''' <summary>标记 on a serial puts the star before it and still shows the serial.</summary>
+    <Fact>
+    Public Sub Mark_ShowsTheStarAndTheSerial()
+        Dim m = OpenBill()
+        UI.Run(Sub()
+                   Dim g = garvidor.FXMQD.GridM
+                   g.Cell(3, 3).Text = "1.3"
+                   g.Cell(3, 3).SetFocus() : garvidor.FXMQD.ToolStripMenuItem6.PerformClick()
+                   Focus(4)
+                   Dim rc = CType(g.GetType().GetMethod("CellRect", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {3, 3}), Rectangle)
+                   Using bmp As New Bitmap(g.Width, g.Height), gr = Graphics.FromImage(bmp)
+                       Raise(g, "OnPaint", New PaintEventArgs(gr, New Rectangle(0, 0, g.Width, g.Height)))
+                       Dim ink = 0
+                       For x = rc.Left + 18 To rc.Right - 2
+                           For y = rc.Top + 1 To rc.Bottom - 2
+                               If bmp.GetPixel(x, y).GetBrightness() < 0.5 Then ink += 1
+                           Next
+                       Next
+                       Assert.True(ink > 0)
+                   End Using
+               End Sub)
+    End Sub
+
     ''' <summary>块导出 writes a node with its subtree; 块导入 puts it back at a blank row with its levels.</summary>
     <Fact>
     Public Sub BlockFile_ExportThenImport()
