@@ -60,7 +60,7 @@ Public Class F_JXSJBJXT
         CNN.Open("Provider=Microsoft.jet.OLEDB.4.0;Data source=" & DEStpath & Me.ComboBox2.Text & ".xdh" & ";Jet OLEDB:Database Password=" & mGetString_mSst())
         If RST.State = 1 Then RST.Close()
         RST.Open(strSQL, CNN)
-        While RST.EOF = False
+        While RST.State = 1 AndAlso RST.EOF = False
             Me.ComboBox1.Items.Add(RST.Fields("电算号").Value & "-" & RST.Fields("名称").Value & "-" & RST.Fields("规格").Value)
             RST.MoveNext()
         End While

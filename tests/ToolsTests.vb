@@ -78,11 +78,12 @@ Public Class ToolsTests
         Assert.DoesNotContain("33.5", other)
     End Sub
 
-    ''' <summary>J29: 机械库维护's 修改保存 and 删除 on a library that cannot be opened say so, not that they were done.</summary>
+    ''' <summary>J29: 机械库维护's 修改保存 and 删除 on a library that cannot be opened say so, not that they were done; such a rate book lists no machines.</summary>
     <Fact>
     Public Sub JXSJBJXT_SaysSoWhenTheLibraryCannotBeWritten()
         UI.OpenSample()
         Dim m = UI.Main()
+        Dim listed = -1
         Using k As New LibCopy()
             Dlg(Of F_JXSJBJXT)(Sub() m.机械库维护ToolStripMenuItem.PerformClick(),
                                Sub(d)
@@ -94,10 +95,13 @@ Public Class ToolsTests
                                    d.Button2.PerformClick()
                                    UI.Answers.Enqueue(AddressOf Ok)
                                    d.Button5.PerformClick()
+                                   d.ComboBox2.Text = "补充定额"                        ' a rate book that can't be opened lists nothing
+                                   listed = d.ComboBox1.Items.Count
                                    d.Button4.PerformClick()
                                End Sub)
         End Using
         Assert.Equal({"修改保存失败！", "删除失败！"}, UI.Messages.Distinct())
+        Assert.Equal(0, listed)
     End Sub
 
     ''' <summary>J29: 编辑换算库 on a copy of 浙江水利建筑.xml: a conversion added to 10002 is saved and shown again.</summary>
