@@ -184,7 +184,7 @@ Partial Public Class CXJS
         Jsjx()
         With FJCDJ.GridM
             For zz = 1 To .Rows - 1
-                If DEMC(.Cell(zz, 15).Text) Then Jsdedj(1, zz) : rowcell(zz)
+                If DEMC(.Cell(zz, 23).Text) Then Jsdedj(2, zz)
             Next zz
         End With
         Jsjcdj()

@@ -976,4 +976,28 @@ Public Class PriceTests
                    End With
                End Sub)
     End Sub
+
+    ''' <summary>
+    ''' The unit-price-only recalculation (djjs) prices the quota rows of 基础单价 from their own grid: 人工 at 85 makes
+    ''' 16.8 工日/100m3 14.28.
+    ''' </summary>
+    <Fact>
+    Public Sub UnitPriceRecalc_PricesTheQuotaRowsOfEachGrid()
+        ReportTests.SampleWithQuota()
+        UI.Run(Sub()
+                   With garvidor.FJCDJ.GridM
+                       .Rows = 1 : .AddItem("", True) : .Cell(1, 5).Tag = "1"
+                       For c = 23 To 32 : .Cell(1, c).Text = garvidor.FXMQD.GridM.Cell(5, c).Text : Next
+                       .Cell(1, 6).Text = "土方基价" : .Cell(1, 12).Text = "1"
+                       garvidor.JCDJTREE()
+                   End With
+                   With garvidor.FCLK.GRID1
+                       For r = 1 To .Rows - 1
+                           If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"
+                       Next
+                   End With
+                   garvidor.CLCXJS.djjs()
+                   Assert.Equal("14.28", garvidor.FJCDJ.GridM.Cell(1, 15).Text)
+               End Sub)
+    End Sub
 End Class
