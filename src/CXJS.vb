@@ -192,7 +192,7 @@ Partial Public Class CXJS
         Jshnt()
         With FXMQD.GridM
             For zz = 1 To .Rows - 1
-                If DEMC(.Cell(zz, 15).Text) Then Jsdedj(1, zz) : rowcell(zz)
+                If DEMC(.Cell(zz, 23).Text) Then Jsdedj(1, zz) : rowcell(zz)
             Next zz
         End With
         jjj()

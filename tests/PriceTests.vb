@@ -978,8 +978,8 @@ Public Class PriceTests
     End Sub
 
     ''' <summary>
-    ''' The unit-price-only recalculation (djjs) prices the quota rows of 基础单价 from their own grid: 人工 at 85 makes
-    ''' 16.8 工日/100m3 14.28.
+    ''' The unit-price-only recalculation (djjs) prices the quota rows of 基础单价 and of the bill each from its own grid:
+    ''' 人工 at 85 makes 16.8 工日/100m3 14.28 in both.
     ''' </summary>
     <Fact>
     Public Sub UnitPriceRecalc_PricesTheQuotaRowsOfEachGrid()
@@ -997,7 +997,7 @@ Public Class PriceTests
                        Next
                    End With
                    garvidor.CLCXJS.djjs()
-                   Assert.Equal("14.28", garvidor.FJCDJ.GridM.Cell(1, 15).Text)
+                   Assert.Equal("14.28|14.28", garvidor.FJCDJ.GridM.Cell(1, 15).Text & "|" & garvidor.FXMQD.GridM.Cell(5, 15).Text)
                End Sub)
     End Sub
 End Class
