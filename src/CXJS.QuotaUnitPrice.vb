@@ -135,6 +135,9 @@ Partial Public Class CXJS
 
             For x = 0 To CCM.Length / 5 - 1
                 ZZM = CCM(x * 5)
+                ' A material still missing after ZJCL leaves these unread, so it is priced at 0 and its
+                ' row listed, not at the price of the item read before it.
+                AA = Nothing : CLJ = 0 : CLY = 0
                 Select Case DM.gljfl(ZZM)
                     Case 10
                         AAA = CGCLCX(ZZM)

@@ -1000,4 +1000,27 @@ Public Class PriceTests
                    Assert.Equal("14.28|14.28", garvidor.FJCDJ.GridM.Cell(1, 15).Text & "|" & garvidor.FXMQD.GridM.Cell(5, 15).Text)
                End Sub)
     End Sub
+
+    ''' <summary>
+    ''' A resource found in no library prices at 0, and its row is listed as holding a zero price, not priced at the
+    ''' resource before it: on 重新计算 in a quota, after 没有该材料 is told.
+    ''' </summary>
+    <Fact>
+    Public Sub MissingResource_PricesAtZeroNotAtThePreviousOnes()
+        Dim m = ReportTests.SampleWithQuota()
+        UI.Run(Sub()
+                   UI.Messages.Clear()
+                   With garvidor.FXMQD.GridM
+                       .Cell(5, 31).Text &= ",C8888,0,10,1,1"
+                       ReportTests.PriceLabour(m)
+                       Dim listed = Application.OpenForms.OfType(Of garvidor.材料反查定额)().Select(Function(f) f.Text & ":" & f.Grid1.Cell(1, 1).Text).ToArray()
+                       For Each f In Application.OpenForms.OfType(Of garvidor.材料反查定额)().ToArray()
+                           f.Close()
+                       Next
+                       Assert.Contains(UI.Messages, Function(x) x.Contains("没有该材料，请新增C8888"))
+                       Assert.Equal({"下列行内含有单价为0的材料:5"}, listed.Distinct())
+                       Assert.Equal("14.28", .Cell(4, 15).Text)
+                   End With
+               End Sub)
+    End Sub
 End Class
