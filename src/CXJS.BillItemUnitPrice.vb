@@ -75,6 +75,9 @@ Partial Public Class CXJS
             shuzu1 = Split(zjf, ",")
             For x = 0 To (shuzu1.Length) / 2 - 1
                 SJ = shuzu1(x * 2)
+                ' A resource missing from its list leaves these unread, so it is priced at 0 and its
+                ' row listed, not at the price of the resource read before it.
+                AA = Nothing : sl = 0 : ycldj = 0
                 Select Case DM.gljfl(SJ)
                     Case 10 '计价材料单价
                         ' Resource records are split on "┆". Field 3 is the price summed into the

@@ -1003,7 +1003,8 @@ Public Class PriceTests
 
     ''' <summary>
     ''' A resource found in no library prices at 0, and its row is listed as holding a zero price, not priced at the
-    ''' resource before it: on 重新计算 in a quota, after 没有该材料 is told.
+    ''' resource before it: on 重新计算 in a quota, after 没有该材料 is told, and in a bill item priced from its own
+    ''' resources (Jsqddj).
     ''' </summary>
     <Fact>
     Public Sub MissingResource_PricesAtZeroNotAtThePreviousOnes()
@@ -1020,6 +1021,12 @@ Public Class PriceTests
                        Assert.Contains(UI.Messages, Function(x) x.Contains("没有该材料，请新增C8888"))
                        Assert.Equal({"下列行内含有单价为0的材料:5"}, listed.Distinct())
                        Assert.Equal("14.28", .Cell(4, 15).Text)
+                       ' 第3行 场地平整 as a bill item of 人工 1 and the missing C8888 1, 不计费, per 1.
+                       .Cell(3, 23).Text = "" : .Cell(3, 24).Text = "不计费" : .Cell(3, 25).Text = "" : .Cell(3, 28).Text = "1"
+                       .Cell(3, 31).Text = "C0001,1,C8888,1"
+                       garvidor.XT_CLLJ1 = ""
+                       garvidor.CLCXJS.Jsqddj(1, 3)
+                       Assert.Equal("85.00|,3", .Cell(3, 15).Text & "|" & garvidor.XT_CLLJ1)
                    End With
                End Sub)
     End Sub
