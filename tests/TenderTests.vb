@@ -617,6 +617,18 @@ Public Class TenderTests
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", ":场地平整:5000", ":一般土方开挖:1000", "二:机电设备及安装工程:"}, Shown().Take(5)))
     End Sub
 
+    ''' <summary>Puts quota 10001 from the library's tree under the bill item of the row, with the quota's own 取费类别 (套定额后自动计算).</summary>
+    Private Shared Sub Quota10001(ByVal m As garvidor.FrmMAIN, ByVal row As Integer)
+        m.TabControl3.SelectTab(3)
+        With garvidor.FXMQD
+            .GridM.Cell(row, 6).SetFocus()
+            .CheckBox1.Checked = True
+            m.CheckBox1.Checked = True
+            GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0).Nodes(0).Nodes(0), MouseButtons.Left, 2, 0, 0)})
+            m.CheckBox1.Checked = False
+        End With
+    End Sub
+
     ' J28: 导出PM组价文件 (PMzbjk) lists under each quota its resources, with their codes and quantities.
     <Fact>
     Public Sub PmExport_ListsEachQuotasResources()
@@ -624,14 +636,7 @@ Public Class TenderTests
         Dim m = UI.Main()
         Dim pm = Wj("PM.组价文件")
         Doing(Sub()
-                  m.TabControl3.SelectTab(3)
-                  With garvidor.FXMQD                                ' 10001 from the library's tree, under 一般土方开挖
-                      .GridM.Cell(4, 6).SetFocus()
-                      .CheckBox1.Checked = True
-                      m.CheckBox1.Checked = True                      ' 套定额后自动计算: the quota's own 取费类别
-                      GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(.TreeView2, {New TreeNodeMouseClickEventArgs(.TreeView2.Nodes(0).Nodes(0).Nodes(0), MouseButtons.Left, 2, 0, 0)})
-                      m.CheckBox1.Checked = False
-                  End With
+                  Quota10001(m, 4)                                    ' under 一般土方开挖
                   ReportTests.PriceLabour(m)
                   Reply(Sub(f) Click(f, "Button1"), Pick(pm), Sub(f) Click(f, "Button2"), Ok)
                   m.导出PM组价文件ToolStripMenuItem.PerformClick()
@@ -798,16 +803,18 @@ Public Class TenderTests
 
     ''' <summary>
     ''' A small PM 招标文件 as 导入PM招标文件 reads it: 工程属性 by position, 建筑 (two items, one under a title), an empty
-    ''' 机电, 金结 with 闸门安装, 施工临时工程 with 施工导流 and 其他项目 with 暂列金额.
+    ''' 机电, 金结 with 闸门安装, 施工临时工程 with 施工导流 and 其他项目 with 暂列金额; with titles, 建筑's items sit under
+    ''' that many nested titles more.
     ''' </summary>
-    Private Shared Function PmTender() As String
+    Private Shared Function PmTender(Optional ByVal titles As Integer = 0) As String
         Dim lj = Wj("PM招标.xml")
         Dim Item = Function(tag As String, name As String, unit As String, q As String, type As String) _
                        "<" & tag & " OrdCode=""1"" Code=""50010100100" & q.Length & """ Name=""" & name & """ Remark="""" Variable=""V" & name.Length & q & """ Type=""" & type & """ Unit=""" & unit & """ Quantity=""" & q & """ Formulas=""" & q & """/>"
         Dim Head = Function(tag As String, idx As String, name As String) "<" & tag & " OrdCode=""" & idx & """ Code="""" Name=""" & name & """ Remark="""" Variable=""T" & idx & """>"
         IO.File.WriteAllText(lj, "<?xml version=""1.0"" encoding=""utf-8""?><Project><BasicInforTable>" &
             String.Concat(Enumerable.Range(0, 27).Select(Function(i) "<BasicInforItem Content=""" & If(i = 1, "PM工程", If(i = 18, "招标人甲", If(i = 26, "代理人乙", ""))) & """/>")) & "</BasicInforTable>" &
-            "<ConstructionTable><ConstrucTable>" & Head("ConstrucTitle", "一", "建筑工程") & Item("ConstructList", "土方开挖", "m3", "1000", "8") & Item("ConstructList", "石方开挖", "m3", "500", "8") & "</ConstrucTitle></ConstrucTable>" &
+            "<ConstructionTable><ConstrucTable>" & Head("ConstrucTitle", "一", "建筑工程") & String.Concat(Enumerable.Repeat(Head("ConstrucTitle", "1", "土石方"), titles)) &
+            Item("ConstructList", "土方开挖", "m3", "1000", "8") & Item("ConstructList", "石方开挖", "m3", "500", "8") & String.Concat(Enumerable.Repeat("</ConstrucTitle>", titles)) & "</ConstrucTitle></ConstrucTable>" &
             "<ElectromechanicaTable>" & Head("ElectromechanicalTitle", "二", "机电设备及安装工程") & "</ElectromechanicalTitle></ElectromechanicaTable>" &
             "<MetalTable>" & Head("MetalTitle", "三", "金属结构设备及安装工程") & Item("ConstructList", "闸门安装", "t", "20", "8") & "</MetalTitle></MetalTable></ConstructionTable>" &
             "<MeasureProjectTable>" & Head("MeasureProjectTitle", "四", "施工临时工程") & Item("MeasureProjectList", "施工导流", "项", "1", "9") & "</MeasureProjectTitle></MeasureProjectTable>" &
@@ -877,6 +884,26 @@ Public Class TenderTests
               End Sub)
         Assert.Equal({"场地平整:m2:5000:", "一般土方开挖:m3:1000:"}, Items("//ConstrucTitle/ConstructList"))
         Assert.Equal({"施工导流:::"}, Items("//MeasureProjectTitle/MeasureProjectList"))
+    End Sub
+
+    ' J28: 导出PM组价文件 writes an item under two titles with its fee in Fees and Overhead empty, as at the levels above.
+    <Fact>
+    Public Sub PmBidFile_WritesTheFeesOfAnItemUnderTwoTitles()
+        Dim pm = PmTender(2)
+        OpenAs(1, "")
+        Dim m = UI.Main()
+        Dim zj = Wj("PM.组价文件")
+        Doing(Sub()
+                  ImportPm(pm)
+                  Quota10001(m, 5)                                    ' under 土方开挖
+                  ReportTests.PriceLabour(m)
+                  Reply(Sub(f) Click(f, "Button1"), Pick(zj), Sub(f) Click(f, "Button2"), Ok)
+                  m.导出PM组价文件ToolStripMenuItem.PerformClick()
+              End Sub)
+        Dim x As New Xml.XmlDocument
+        x.Load(zj)
+        Dim e = CType(x.SelectSingleNode("//ConstrucTitle/ConstrucTitle/ConstrucTitle/ConstructList[@Name='土方开挖']"), Xml.XmlElement)
+        Assert.Equal("0.29::0.8:1.08", String.Join(":", {"Measures", "Overhead", "Fees", "Profit"}.Select(Function(a) e.GetAttribute(a))))
     End Sub
 
     ' J28: 生成水利审价数据 writes a bill whose 金结 section carries 安吉's tag 3 under MetalTitle.
