@@ -47,8 +47,9 @@ SaveFailed:
         ASaveFilePath = UpdateTenderfrm.TextBox2.Text
         UpdateTenderfrm.ProgressBar1.Value = 0
         UpdateTenderfrm.Label2.Text = ""
-        ' mysuccess is cleared by a failed backup, which stops the update, or when a section's
-        ' management node is missing, where the rest of the import still runs.
+        ' mysuccess is cleared by a failed backup, which stops the update, or when no unit project
+        ' is chosen or a section's management node is missing, where the rest of the import still
+        ' runs.
         mysuccess = True
         initPath()
         UpdateTenderfrm.Label2.Text = "正在备份以前数据..."
@@ -89,7 +90,7 @@ SaveFailed:
         FXMQD.GridM.AutoRedraw = False
         FXMQD.GridM.Rows = 2
         ' GetGuidByAtype reads under DWGCGUID, so this call must come before it.
-        ImportManageNode()
+        If ImportManageNode() = False Then mysuccess = False
 
         Dim Manguid As String
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
@@ -341,6 +342,7 @@ SaveFailed:
                 FDWGCXZ.Grid1.AddItem(RST.Fields("mano_Name").Value.ToString + Chr(9) + RST.Fields("mano_ManageNodeID").Value.ToString, True)
                 RST.MoveNext()
             Loop
+            DWGCGUID = ""
             FDWGCXZ.ShowDialog()
 
         End If

@@ -93,7 +93,7 @@ SaveFailed:
         ' Keeps the header and row 1. ImportManageNode writes the unit-project GUID into row 1,
         ' and every import appends after it.
         FXMQD.GridM.Rows = 2
-        ImportManageNode()
+        If ImportManageNode() = False Then mysuccess = False
         '导入建设工程工程量清单
         UpdateTenderfrm.Label2.Text = "正在导入永久工程量清单表-建设工程..."
         ' Spec types 1, 2 and 11 select the three permanent-works sections. A missing one marks
@@ -398,6 +398,7 @@ SaveFailed:
                 frm01.Grid1.AddItem(RST.Fields("mano_Name").Value.ToString & vbTab & RST.Fields("mano_ManageNodeID").Value.ToString, True)
                 RST.MoveNext()
             Loop
+            DWGCGUID = ""
             frm01.ShowDialog()
         End If
         RST.Close()

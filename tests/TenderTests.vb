@@ -970,6 +970,26 @@ Public Class TenderTests
         UI.Run(Sub() Assert.Equal({":分类分项工程:", "一:建筑工程:", "1:场地平整:5000"}, Shown().Take(3)))
     End Sub
 
+    ' 杭州桐庐 (91) and BELBENIX (92) 更新: closing 单位工程选择 without choosing a unit fails the update.
+    <Theory>
+    <InlineData("91")>
+    <InlineData("92")>
+    Public Sub UpdateTender_UnitNotChosenFails(ByVal area As String)
+        Dim zb = TenderFile(area, "招标清单")
+        OpenAs(3, area)
+        Dim ms = Doing(Sub()
+                           ImportTender(zb)
+                           UI.Messages.Clear()
+                           Reply(Sub(f)
+                                     Type(f, "TextBox1", zb)
+                                     Type(f, "TextBox2", Wj("更新.qzp"))
+                                     Click(f, "Button2")
+                                 End Sub, Sub(f) f.Close(), Ok, Ok)
+                           garvidor.My.MyProject.Forms.FrmMAIN.UpdateZBMenuItem.PerformClick()
+                       End Sub)
+        Assert.Equal({"更新失败！"}, ms)
+    End Sub
+
     ' J25 台州 (69), 仙居 (74), 诸暨 (33), 丽水庆元 (96), 丽水青田 (29) and 杭州余杭 (66): a tender file of another tender
     ' is refused and leaves the bid bill computing (a price typed then gives the item's total); 更新 from the tender
     ' file keeps every provisional-price material it marks.
