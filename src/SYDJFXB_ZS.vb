@@ -366,6 +366,8 @@ Public Class SYDJFXB_ZS
                                 deg7 = .Cell(ik, 30).Text
                                 deg8 = .Cell(ik, 5).Text
                                 deg11 = DEG & deg5
+                                Dim nod2 As Node = m_Tree2.FindNode(ik + 1).Parent
+                                deg12 = .Cell(nod2.AbsIndex - 1, 6).Text & .Cell(nod2.AbsIndex - 1, 7).Text
                             End If
                         End With
                         szgs = 3
@@ -517,6 +519,7 @@ Public Class SYDJFXB_ZS
                                 deg5 = .Cell(ik, 32).Text
                                 deg7 = .Cell(ik, 30).Text
                                 deg6 = Math.Round(Val(h(19)) / deg4)
+                                deg12 = .Cell(ik, 6).Text & .Cell(ik, 7).Text
                             End If
                         End With
                         szgs = 2

@@ -621,6 +621,33 @@ Public Class ReportTests
                End Sub)
     End Sub
 
+    ' 17-工程单价分析表 基础单价-按定额/按清单生成 after the bill's sheets: 项目名称 names the 基础单价 item 土方基价, not the
+    ' bill item of the sheet built before.
+    <Fact>
+    Public Sub UnitPriceAnalysis_BasePriceSheetsNameTheirOwnItem()
+        Dim m = SampleWithQuota()
+        UI.Run(Sub()
+                   With garvidor.FJCDJ.GridM
+                       .Rows = 1
+                       .AddItem("", True) : .Cell(1, 5).Tag = "1" : .Cell(1, 6).Text = "土方基价" : .Cell(1, 12).Text = "1"
+                       .AddItem("", True) : .Cell(2, 5).Tag = "2"
+                       For c = 23 To 32 : .Cell(2, c).Text = garvidor.FXMQD.GridM.Cell(5, c).Text : Next
+                       garvidor.JCDJTREE()
+                   End With
+                   PriceLabour(m)
+                   TakeLists()
+                   m.TabControl3.SelectTab(8)
+                   garvidor.FCGXT.TabControl3.SelectTab(0)
+                   For Each way In {"项目清单-按定额生成", "基础单价-按定额生成", "基础单价-按清单生成"}
+                       PickReport(garvidor.FCGXT.m_BZTree, garvidor.FCGXT.Grid5, "17-工程单价分析表", "投标人")
+                       garvidor.FCGXT.ComboBox5.Text = way
+                       garvidor.FCGXT.Button2.PerformClick()
+                       Dim names = Sheet(garvidor.FCGXT.Grid1).Where(Function(r) r.StartsWith("单价编号|")).Select(Function(r) r.Split("|"c)(3))
+                       Assert.Equal({If(way.StartsWith("基础单价"), "土方基价", "一般土方开挖")}, names)
+                   Next
+               End Sub)
+    End Sub
+
     ' 招标代理费 is charged band by band at the rate of the chosen kind (工程/服务/货物); up to 100万 only the first band.
     <Fact>
     Public Sub AgencyFee_ChargedBandByBandAtTheKindsRate()
