@@ -562,8 +562,8 @@ Partial Public Class CG_QD
                         Next
                     End If
                 Else
-                    ' This branch writes every mix, with the same parsing and block layout as
-                    ' above. Below each quantity it fills only {HLJE}, not {BCHLJE}.
+                    ' This branch writes every mix, with the same parsing, block layout and fills
+                    ' as above.
                     qdz = Split(.Cell(i, 12).Text, ",")
                     byzll = 0
                     bazlj = 0
@@ -646,6 +646,14 @@ Partial Public Class CG_QD
                                     End If
                                     FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 1, n).Text = bchlje
                                 End If
+                                If FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = "{BCHLJE}" Then
+                                    If bazhlj2 <> 0 And Val(Split(CGCLCX(bcbe2), "┆").GetValue(4)) <> 0 Then
+                                        bchlje = FormatNumber(bazhlj2 * Split(CGCLCX(bcbe2), "┆").GetValue(4), 2, True, 0, 0)
+                                    Else
+                                        bchlje = ""
+                                    End If
+                                    FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = bchlje
+                                End If
                             Case "{SNFY}" '水泥总价
                                 If bazhlj2 <> 0 Then
                                     bchlje = FormatNumber(bazhlj2 * Split(CGCLCX(bcbe2), "┆").GetValue(3), 2, True, 0, 0)
@@ -664,6 +672,14 @@ Partial Public Class CG_QD
                                     End If
                                     FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 1, n).Text = bchlje
                                 End If
+                                If FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = "{BCHLJE}" Then
+                                    If bazhlj2 <> 0 And Val(Split(CGCLCX(bcbe2), "┆").GetValue(4)) <> 0 Then
+                                        bchlje = FormatNumber(bazhlj2 * Split(CGCLCX(bcbe2), "┆").GetValue(4), 2, True, 0, 0)
+                                    Else
+                                        bchlje = ""
+                                    End If
+                                    FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = bchlje
+                                End If
                             Case "{XGLHL}" '小骨料含量
                                 FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1), n).Text = bmjl
                                 If FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 1, n).Text = "{HLJE}" Then
@@ -673,6 +689,14 @@ Partial Public Class CG_QD
                                         bchlje = ""
                                     End If
                                     FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 1, n).Text = bchlje
+                                End If
+                                If FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = "{BCHLJE}" Then
+                                    If bmjl <> 0 And Val(Split(CGCLCX(bcbmjl), "┆").GetValue(4)) <> 0 Then
+                                        bchlje = FormatNumber(bmjl * Split(CGCLCX(bcbmjl), "┆").GetValue(4), 2, True, 0, 0)
+                                    Else
+                                        bchlje = ""
+                                    End If
+                                    FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = bchlje
                                 End If
                             Case "{XGLFY}" '小骨料总价
                                 If bmjl <> 0 Then
@@ -695,6 +719,14 @@ Partial Public Class CG_QD
                                     End If
                                     FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 1, n).Text = bchlje
                                 End If
+                                If FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = "{BCHLJE}" Then
+                                    If byzll <> 0 And Val(Split(CGCLCX(bcbcgl), "┆").GetValue(4)) <> 0 Then
+                                        bchlje = FormatNumber(byzll * Split(CGCLCX(bcbcgl), "┆").GetValue(4), 2, True, 0, 0)
+                                    Else
+                                        bchlje = ""
+                                    End If
+                                    FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = bchlje
+                                End If
                             Case "{CGLFY}" '粗骨料总价
                                 If byzll <> 0 Then
                                     bchlje = FormatNumber(byzll * Split(CGCLCX(bcbcgl), "┆").GetValue(3), 2, True, 0, 0)
@@ -715,6 +747,14 @@ Partial Public Class CG_QD
                                         bchlje = ""
                                     End If
                                     FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 1, n).Text = bchlje
+                                End If
+                                If FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = "{BCHLJE}" Then
+                                    If bazzl <> 0 And Val(Split(CGCLCX(byzlj2), "┆").GetValue(4)) <> 0 Then
+                                        bchlje = FormatNumber(bazzl * Split(CGCLCX(byzlj2), "┆").GetValue(4), 2, True, 0, 0)
+                                    Else
+                                        bchlje = ""
+                                    End If
+                                    FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = bchlje
                                 End If
                             Case "{WJJFY}" '外加剂总价
                                 If bazzl <> 0 Then
@@ -737,6 +777,14 @@ Partial Public Class CG_QD
                                     End If
                                     FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 1, n).Text = bchlje
                                 End If
+                                If FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = "{BCHLJE}" Then
+                                    If bazlj <> 0 And Val(Split(CGCLCX(byzlj), "┆").GetValue(4)) <> 0 Then
+                                        bchlje = FormatNumber(bazlj * Split(CGCLCX(byzlj), "┆").GetValue(4), 2, True, 0, 0)
+                                    Else
+                                        bchlje = ""
+                                    End If
+                                    FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = bchlje
+                                End If
                             Case "{FMHFY}" '粉煤灰总价
                                 If bazlj <> 0 Then
                                     bchlje = FormatNumber(bazlj * Split(CGCLCX(byzlj), "┆").GetValue(3), 2, True, 0, 0)
@@ -753,6 +801,14 @@ Partial Public Class CG_QD
                                         bchlje = ""
                                     End If
                                     FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 1, n).Text = bchlje
+                                End If
+                                If FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = "{BCHLJE}" Then
+                                    If bachl <> 0 And Val(Split(CGCLCX(byzll2), "┆").GetValue(4)) <> 0 Then
+                                        bchlje = FormatNumber(bachl * Split(CGCLCX(byzll2), "┆").GetValue(4), 3, True, 0, 0)
+                                    Else
+                                        bchlje = ""
+                                    End If
+                                    FCGXT.Grid1.Cell(m + (ll + 1) * (LSH - 1) + 2, n).Text = bchlje
                                 End If
                             Case "{SHFY}" '水总价
                                 If bachl <> 0 Then
