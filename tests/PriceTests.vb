@@ -985,12 +985,7 @@ Public Class PriceTests
     Public Sub UnitPriceRecalc_PricesTheQuotaRowsOfEachGrid()
         ReportTests.SampleWithQuota()
         UI.Run(Sub()
-                   With garvidor.FJCDJ.GridM
-                       .Rows = 1 : .AddItem("", True) : .Cell(1, 5).Tag = "1"
-                       For c = 23 To 32 : .Cell(1, c).Text = garvidor.FXMQD.GridM.Cell(5, c).Text : Next
-                       .Cell(1, 6).Text = "土方基价" : .Cell(1, 12).Text = "1"
-                       garvidor.JCDJTREE()
-                   End With
+                   ReportTests.BasePriceRow()
                    With garvidor.FCLK.GRID1
                        For r = 1 To .Rows - 1
                            If .Cell(r, 1).Text = "C0001" Then .Cell(r, 8).Text = "85"

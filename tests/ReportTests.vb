@@ -458,6 +458,16 @@ Public Class ReportTests
         m.ToolStripButton12.PerformClick()
     End Sub
 
+    ''' <summary>基础单价 row 1 土方基价: the bill's quota row 5 (人工 C0001) under its own name.</summary>
+    Friend Shared Sub BasePriceRow()
+        With garvidor.FJCDJ.GridM
+            .Rows = 1 : .AddItem("", True) : .Cell(1, 5).Tag = "1"
+            For c = 23 To 32 : .Cell(1, c).Text = garvidor.FXMQD.GridM.Cell(5, c).Text : Next
+            .Cell(1, 6).Text = "土方基价" : .Cell(1, 12).Text = "1"
+            garvidor.JCDJTREE()
+        End With
+    End Sub
+
     ''' <summary>The sample with quota 10001 (人工 C0001 16.8 工日/100m3, 不计费) applied under 一般土方开挖 (row 4 → quota row 5).</summary>
     Friend Shared Function SampleWithQuota() As garvidor.FrmMAIN
         UI.OpenSample()
@@ -509,13 +519,7 @@ Public Class ReportTests
     Public Sub Recalculate_ZeroPriceAndOverLimitListsAndStatistics()
         Dim m = SampleWithQuota()
         UI.Run(Sub()
-                   ' 基础单价 row 1: the bill's quota row 5 (人工 C0001, unpriced) under its own name.
-                   With garvidor.FJCDJ.GridM
-                       .Rows = 1 : .AddItem("", True) : .Cell(1, 5).Tag = "1"
-                       For c = 23 To 32 : .Cell(1, c).Text = garvidor.FXMQD.GridM.Cell(5, c).Text : Next
-                       .Cell(1, 6).Text = "土方基价" : .Cell(1, 12).Text = "1"
-                       garvidor.JCDJTREE()
-                   End With
+                   BasePriceRow()
                    UI.Messages.Clear()
                    m.ToolStripButton12.PerformClick()
                    Dim lists = TakeLists()
